@@ -3,8 +3,8 @@ Option Explicit On
 Imports System.Data.Common
 Imports System.Resources
 
-Imports Configuration = Deklarit.Data.Configuration
-Imports DeklaritTransaction = Deklarit.Data.DeklaritTransaction
+Imports Configuration = DeKlaritPatientTracking.Configuration
+Imports DeklaritTransaction = DeKlaritPatientTracking.DeklaritTransaction
 Imports Deklarit.Data
 
 Public Class vwPatientBerlinPosDataReader

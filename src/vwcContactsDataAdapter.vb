@@ -543,7 +543,7 @@ Public Class vwcContactsDataAdapter
         If (Me.Transaction Is Nothing) Then
             ' With no transaction set, the one in this thread's named data slot is used. If the
             ' slot is empty, it stays Nothing and reads open their own connection.
-            Me.Transaction = Thread.GetData(Thread.GetNamedDataSlot(Deklarit.Data.DeklaritTransaction.TransactionSlotName))
+            Me.Transaction = Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName))
         End If
 
     End Sub

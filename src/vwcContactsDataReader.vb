@@ -242,7 +242,7 @@ Public Class vwcContactsDataReader
         If (Me.Transaction Is Nothing) Then
             ' With no transaction set, the one in this thread's named data slot is used. If the
             ' slot is empty, it stays Nothing.
-            Me.Transaction = Thread.GetData(Thread.GetNamedDataSlot(Deklarit.Data.DeklaritTransaction.TransactionSlotName))
+            Me.Transaction = Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName))
         End If
     End Sub
 End Class

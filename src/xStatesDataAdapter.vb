@@ -146,7 +146,7 @@ Implements IDataAdapter, IxStatesDataAdapter
 		Return Fill(dataSet, CType(dataRecord("StateID"), Long))
 	End Function
 
-  Public Overridable Function Fill(ByVal dataSet As xStatesDataSet, ByVal stateID As Long) As Integer
+  Public Overridable Function Fill(ByVal dataSet As xStatesDataSet, ByVal stateID As Long) As Integer Implements IxStatesDataAdapter.Fill
     ' Throws xStatesNotFoundException when no state has this key. The message is the "inex"
     ' resource formatted with the table name.
     If Not FillByStateID(dataSet, stateID) Then Throw New xStatesNotFoundException(String.Format( _
@@ -159,7 +159,7 @@ Implements IDataAdapter, IxStatesDataAdapter
   '''<SUMMARY>
   ''' Fill will load the first page that has not been loaded yet
 	''' </SUMMARY>
-	Public Overridable Function Fill(ByVal dataSet As xStatesDataSet) As Integer
+	Public Overridable Function Fill(ByVal dataSet As xStatesDataSet) As Integer Implements IxStatesDataAdapter.Fill
     If Not fillDataParameters Is Nothing Then
       ' After GetFillParameters, the caller's StateID value is parsed from its string form and one
       ' state is loaded. That value must therefore be set to a number before Fill.
@@ -178,7 +178,7 @@ Implements IDataAdapter, IxStatesDataAdapter
     Return 0
   End Function
 
-  Public Overridable Function FillByStateID(ByVal dataSet As xStatesDataSet, ByVal stateID As Long) As Boolean
+  Public Overridable Function FillByStateID(ByVal dataSet As xStatesDataSet, ByVal stateID As Long) As Boolean Implements IxStatesDataAdapter.FillByStateID
 		InitializeMembers()
 		xStatesSet = dataSet
 		' A detached row carries the key into ScanByStateID. It is added to the table only if the
@@ -216,7 +216,7 @@ Implements IDataAdapter, IxStatesDataAdapter
 	''' startRow is the zero-based number of rows skipped in StateID order. A negative maxRows loads
 	''' everything from there.
 	''' </summary>
-	Public Overridable Function FillPage(ByVal dataSet As xStatesDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+	Public Overridable Function FillPage(ByVal dataSet As xStatesDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxStatesDataAdapter.FillPage
 		InitializeMembers()
 		xStatesSet = dataSet
 		Try
@@ -229,7 +229,7 @@ Implements IDataAdapter, IxStatesDataAdapter
 	End Function
 
 
-	Public Overridable Function GetRecordCount() As Int32
+	Public Overridable Function GetRecordCount() As Int32 Implements IxStatesDataAdapter.GetRecordCount
 		Try
 			InitializeMembers()
 			Return GetInternalRecordCount()
