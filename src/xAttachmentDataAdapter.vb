@@ -131,14 +131,14 @@ Public Class xAttachmentDataAdapter
 	''' <summary>
 	''' Throws xAttachmentNotFoundException when no row has this id. Otherwise it always returns 0.
 	''' </summary>
-	Overridable Overloads Function Fill(ByVal dataSet As xAttachmentDataSet, ByVal attachmentID As Long) As Integer
+	Overridable Overloads Function Fill(ByVal dataSet As xAttachmentDataSet, ByVal attachmentID As Long) As Integer Implements IxAttachmentDataAdapter.Fill
 		If Not FillByAttachmentID(dataSet, attachmentID) Then
 			Throw New xAttachmentNotFoundException(String.Format(System.Globalization.CultureInfo.InvariantCulture, resourceManager.GetString("inex"), New Object() {resourceManagerTables.GetString("xAttachment")}))
 		End If
 		Return 0
 	End Function
 
-	Overridable Overloads Function Fill(ByVal dataSet As xAttachmentDataSet) As Integer
+	Overridable Overloads Function Fill(ByVal dataSet As xAttachmentDataSet) As Integer Implements IxAttachmentDataAdapter.Fill
 		' Once GetFillParameters has been called, this overload loads only the record whose id is
 		' in that parameter's Value instead of every row. That Value must be set before the call.
 		If Not (fillDataParameters Is Nothing) Then
@@ -158,7 +158,7 @@ Public Class xAttachmentDataAdapter
 		Return 0
 	End Function
 
-	Public Overridable Function FillByAttachmentID(ByVal dataSet As xAttachmentDataSet, ByVal attachmentID As Long) As Boolean
+	Public Overridable Function FillByAttachmentID(ByVal dataSet As xAttachmentDataSet, ByVal attachmentID As Long) As Boolean Implements IxAttachmentDataAdapter.FillByAttachmentID
 		InitializeMembers()
 		xAttachmentSet = dataSet
 		' This row is not added to the table. It only carries the key used as the query parameter,
@@ -179,7 +179,7 @@ Public Class xAttachmentDataAdapter
 		FillByAttachmentID = True
 	End Function
 
-	Public Overridable Function FillByAttachmentTypeID(ByVal dataSet As xAttachmentDataSet, ByVal attachmentTypeID As Long) As Integer
+	Public Overridable Function FillByAttachmentTypeID(ByVal dataSet As xAttachmentDataSet, ByVal attachmentTypeID As Long) As Integer Implements IxAttachmentDataAdapter.FillByAttachmentTypeID
 		InitializeMembers()
 		xAttachmentSet = dataSet
 		rowxAttachment = xAttachmentSet.xAttachment.NewxAttachmentRow()
@@ -196,7 +196,7 @@ Public Class xAttachmentDataAdapter
 	''' <summary>
 	''' startRow counts the rows to skip in AttachmentID order, so the first page is startRow 0.
 	''' </summary>
-	Public Overridable Function FillPageByAttachmentTypeID(ByVal dataSet As xAttachmentDataSet, ByVal attachmentTypeID As Long, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer 
+	Public Overridable Function FillPageByAttachmentTypeID(ByVal dataSet As xAttachmentDataSet, ByVal attachmentTypeID As Long, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxAttachmentDataAdapter.FillPageByAttachmentTypeID
 		InitializeMembers()
 		xAttachmentSet = dataSet
 		rowxAttachment = xAttachmentSet.xAttachment.NewxAttachmentRow()
@@ -210,7 +210,7 @@ Public Class xAttachmentDataAdapter
 		Return 0
 	End Function
 
-	Public Overridable Function GetRecordCountByAttachmentTypeID(ByVal attachmentTypeID As Long) As Integer
+	Public Overridable Function GetRecordCountByAttachmentTypeID(ByVal attachmentTypeID As Long) As Integer Implements IxAttachmentDataAdapter.GetRecordCountByAttachmentTypeID
 		Try
 			InitializeMembers()
 			GetRecordCountByAttachmentTypeID = GetInternalRecordCountByAttachmentTypeID(attachmentTypeID)
@@ -254,7 +254,7 @@ Public Class xAttachmentDataAdapter
 		End If
 	End Function
 
-	Public Overridable Function FillPage(ByVal dataSet As xAttachmentDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+	Public Overridable Function FillPage(ByVal dataSet As xAttachmentDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxAttachmentDataAdapter.FillPage
 		InitializeMembers()
 		xAttachmentSet = dataSet
 		Try
@@ -266,7 +266,7 @@ Public Class xAttachmentDataAdapter
 		Return 0
 	End Function
 
-	Public Overridable Function GetRecordCount() As Integer
+	Public Overridable Function GetRecordCount() As Integer Implements IxAttachmentDataAdapter.GetRecordCount
 		Try
 			InitializeMembers()
 			GetRecordCount = GetInternalRecordCount()

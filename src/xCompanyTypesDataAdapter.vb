@@ -134,7 +134,7 @@ Public Class xCompanyTypesDataAdapter
       Return Me.Fill(dataSet, CType(dataRecord.Item("CompanyTypeID"), Long))
   End Function
 
-  Public Overridable Function Fill(ByVal dataSet As xCompanyTypesDataSet, ByVal companyTypeID As Long) As Integer
+  Public Overridable Function Fill(ByVal dataSet As xCompanyTypesDataSet, ByVal companyTypeID As Long) As Integer Implements IxCompanyTypesDataAdapter.Fill
       If Not Me.FillByCompanyTypeID(dataSet, companyTypeID) Then
           ' A missing record is reported as an exception rather than as a return value.
           Throw New xCompanyTypesNotFoundException(String.Format(System.Globalization.CultureInfo.InvariantCulture, resourceManager.GetString("inex"), resourceManagerTables.GetString("xCompanyTypes")))
@@ -142,7 +142,7 @@ Public Class xCompanyTypesDataAdapter
       Return 0
   End Function ' Fill
 
-  Public Overridable Function Fill(ByVal dataSet As xCompanyTypesDataSet) As Integer
+  Public Overridable Function Fill(ByVal dataSet As xCompanyTypesDataSet) As Integer Implements IxCompanyTypesDataAdapter.Fill
       If Not fillDataParameters Is Nothing Then
           ' Once GetFillParameters has been called, Fill loads only the row whose ID is in
           ' parameter 0. Its Value must convert to text that parses as a Long, or this throws.
@@ -160,7 +160,7 @@ Public Class xCompanyTypesDataAdapter
       Return 0
   End Function ' Fill
 
-  Public Overridable Function FillByCompanyTypeID(ByVal dataSet As xCompanyTypesDataSet, ByVal companyTypeID As Long) As Boolean
+  Public Overridable Function FillByCompanyTypeID(ByVal dataSet As xCompanyTypesDataSet, ByVal companyTypeID As Long) As Boolean Implements IxCompanyTypesDataAdapter.FillByCompanyTypeID
       Me.InitializeMembers()
       Me.xCompanyTypesSet = dataSet
       ' This row is never added to the table. It only carries the key into the scan parameter,

@@ -85,7 +85,7 @@ Public Class xPrivilegesDataAdapter
         Return Fill(dataSet, CLng(dataRecord("PrivilegeID")))
     End Function
 
-    Public Overridable Function Fill(ByVal dataSet As xPrivilegesDataSet, ByVal privilegeID As Long) As Integer
+    Public Overridable Function Fill(ByVal dataSet As xPrivilegesDataSet, ByVal privilegeID As Long) As Integer Implements IxPrivilegesDataAdapter.Fill
         ' Loading by key throws when no row exists, so callers never get an empty result
         ' silently. The return value is 0 even on success.
         If Not FillByPrivilegeID(dataSet, privilegeID) Then
@@ -94,7 +94,7 @@ Public Class xPrivilegesDataAdapter
         Return 0
     End Function
 
-    Public Overridable Function Fill(ByVal dataSet As xPrivilegesDataSet) As Integer
+    Public Overridable Function Fill(ByVal dataSet As xPrivilegesDataSet) As Integer Implements IxPrivilegesDataAdapter.Fill
         ' Once GetFillParameters has been called, this overload loads the single privilege
         ' whose ID is in parameter 0. The value must parse as a Long, and a missing row raises
         ' xPrivilegesNotFoundException.
@@ -115,7 +115,7 @@ Public Class xPrivilegesDataAdapter
 
     End Function
 
-    Public Overridable Function FillByPrivilegeID(ByVal dataSet As xPrivilegesDataSet, ByVal privilegeID As Long) As Boolean
+    Public Overridable Function FillByPrivilegeID(ByVal dataSet As xPrivilegesDataSet, ByVal privilegeID As Long) As Boolean Implements IxPrivilegesDataAdapter.FillByPrivilegeID
         InitializeMembers()
         xPrivilegesSet = dataSet
         rowxPrivileges = xPrivilegesSet.xPrivileges.NewxPrivilegesRow
@@ -152,7 +152,7 @@ Public Class xPrivilegesDataAdapter
     ''' startRow is the number of rows to skip, in PrivilegeID order, and maxRows is the page
     ''' size. Loaded rows are accepted, so they are not seen as changes.
     ''' </summary>
-    Public Overridable Function FillPage(ByVal dataSet As xPrivilegesDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+    Public Overridable Function FillPage(ByVal dataSet As xPrivilegesDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxPrivilegesDataAdapter.FillPage
         InitializeMembers()
         xPrivilegesSet = dataSet
         Try
@@ -167,7 +167,7 @@ Public Class xPrivilegesDataAdapter
     ''' <summary>
     ''' This counts every row in the table and opens its own DataStore for the call.
     ''' </summary>
-    Public Overridable Function GetRecordCount() As Integer
+    Public Overridable Function GetRecordCount() As Integer Implements IxPrivilegesDataAdapter.GetRecordCount
         Try
             InitializeMembers()
             Return GetInternalRecordCount()

@@ -7,15 +7,31 @@ Imports System.Threading
 Namespace Deklarit.Data
 
     ''' <summary>
-    ''' How a command treats the errors it meets; combined with Or.
+    ''' How a command treats the errors it meets; combined with Or. The generated code names each
+    ''' kind in several ways; names of one kind share its value.
     ''' </summary>
     <Flags()>
     Public Enum ErrorMask
         None = 0
         ''' <summary>A duplicate key does not throw; DupKey tells of it.</summary>
         AcceptDuplicates = 1
-        ''' <summary>A statement that finds no row to change is not an error.</summary>
+        DupKeyError = AcceptDuplicates
+        DupKeyInsert = AcceptDuplicates
+        Duplicate = AcceptDuplicates
+        DuplicateKeyError = AcceptDuplicates
+        ErrDupKey = AcceptDuplicates
+        IgnoreRowAlreadyExists = AcceptDuplicates
+        ''' <summary>A statement that finds no row is not an error.</summary>
         IgnoreMissing = 2
+        AcceptOneEmptyRow = IgnoreMissing
+        NoDataFound = IgnoreMissing
+        NotFoundIgnore = IgnoreMissing
+        ''' <summary>A foreign key that stops a statement is told by ForeignKeyError.</summary>
+        ForeignKey = 4
+        ErrFkNoKey = ForeignKey
+        ForeignKeyError = ForeignKey
+        ForeignKeyInsert = ForeignKey
+        ReturnNullOnConstraintError = ForeignKey
     End Enum
 
     Public Interface IDbmsHandler
@@ -46,6 +62,20 @@ Namespace Deklarit.Data
         Function GetDeklaritTransaction(ByVal level As IsolationLevel) As IDeklaritTransaction
     End Interface
 
+    Public NotInheritable Class QueryHelper
+        Private Sub New()
+        End Sub
+
+        ''' <summary>
+        ''' The caller's filter as a condition that goes before the query's own: "(filter) AND ",
+        ''' or nothing when there is no filter.
+        ''' </summary>
+        Public Shared Function AddFilterString(ByVal filter As String) As String
+            If String.IsNullOrWhiteSpace(filter) Then Return String.Empty
+            Return "(" & filter & ") AND "
+        End Function
+    End Class
+
     Public NotInheritable Class Helpers
         Private Sub New()
         End Sub
@@ -59,6 +89,41 @@ Namespace Deklarit.Data
     ''' Typed reads of a record's fields; a null field reads as the type's empty value.
     ''' </summary>
     Public Class DbReader
+        Public Function GetInt16(ByVal record As IDataRecord, ByVal index As Integer, ByRef isNull As Boolean) As Short
+            isNull = record.IsDBNull(index)
+            Return GetInt16(record, index)
+        End Function
+
+        Public Function GetInt32(ByVal record As IDataRecord, ByVal index As Integer, ByRef isNull As Boolean) As Integer
+            isNull = record.IsDBNull(index)
+            Return GetInt32(record, index)
+        End Function
+
+        Public Function GetInt64(ByVal record As IDataRecord, ByVal index As Integer, ByRef isNull As Boolean) As Long
+            isNull = record.IsDBNull(index)
+            Return GetInt64(record, index)
+        End Function
+
+        Public Function GetString(ByVal record As IDataRecord, ByVal index As Integer, ByRef isNull As Boolean) As String
+            isNull = record.IsDBNull(index)
+            Return GetString(record, index)
+        End Function
+
+        Public Function GetBoolean(ByVal record As IDataRecord, ByVal index As Integer, ByRef isNull As Boolean) As Boolean
+            isNull = record.IsDBNull(index)
+            Return GetBoolean(record, index)
+        End Function
+
+        Public Function GetDecimal(ByVal record As IDataRecord, ByVal index As Integer, ByRef isNull As Boolean) As Decimal
+            isNull = record.IsDBNull(index)
+            Return GetDecimal(record, index)
+        End Function
+
+        Public Function GetDateTime(ByVal record As IDataRecord, ByVal index As Integer, ByRef isNull As Boolean) As DateTime
+            isNull = record.IsDBNull(index)
+            Return GetDateTime(record, index)
+        End Function
+
         Public Function GetInt16(ByVal record As IDataRecord, ByVal index As Integer) As Short
             Return If(record.IsDBNull(index), 0S, Convert.ToInt16(record.GetValue(index)))
         End Function
@@ -151,6 +216,13 @@ Namespace Deklarit.Data
             If transaction Is Nothing AndAlso m_ReadWrite IsNot Nothing Then transaction = m_ReadWrite.Transaction
             If transaction Is Nothing Then Return New ReadOnlyConnection(OpenOwn(), Nothing, True)
             Return New ReadOnlyConnection(transaction.Connection, transaction, False)
+        End Function
+
+        ''' <summary>
+        ''' Reads on a connection and transaction that the caller owns.
+        ''' </summary>
+        Public Function GetReadOnlyExternalConnection(ByVal connection As IDbConnection, ByVal transaction As IDbTransaction) As ReadOnlyConnection
+            Return New ReadOnlyConnection(connection, transaction, False)
         End Function
 
         Public Sub CloseConnection(ByVal connection As ReadOnlyConnection)
@@ -333,6 +405,14 @@ Namespace Deklarit.Data
         End Sub
 
         ''' <summary>
+        ''' Sets a date parameter; no date (Nothing, DBNull or the empty date) is sent as null.
+        ''' </summary>
+        Public Sub SetParameterDateObject(ByVal index As Integer, ByVal value As Object)
+            If TypeOf value Is DateTime AndAlso CDate(value) = DateTime.MinValue Then value = Nothing
+            SetParameter(index, value)
+        End Sub
+
+        ''' <summary>
         ''' Runs the statement and moves to its first row; HasMoreRows tells whether there is one.
         ''' A row locked by another writer sets Locked and gives an empty reader.
         ''' </summary>
@@ -342,6 +422,10 @@ Namespace Deklarit.Data
                 reader = m_Command.ExecuteReader()
             Catch ex As DbException When IsLockError(ex)
                 m_Locked = True
+                m_HasMoreRows = False
+                Return New DataTable().CreateDataReader()
+            Catch ex As DbException When IsForeignKeyError(ex)
+                m_ForeignKeyError = True
                 m_HasMoreRows = False
                 Return New DataTable().CreateDataReader()
             Catch ex As DbException When IsDuplicateError(ex) AndAlso (m_ErrorMask And ErrorMask.AcceptDuplicates) <> 0
@@ -358,12 +442,12 @@ Namespace Deklarit.Data
         End Function
 
         ''' <summary>
-        ''' Runs a statement that returns no rows. A foreign key that stops it sets ForeignKeyError;
+        ''' Runs a statement that returns no rows and gives the count of rows it touched. A foreign key that stops it sets ForeignKeyError;
         ''' a duplicate key sets DupKey where the mask accepts duplicates, and throws otherwise.
         ''' </summary>
-        Public Sub ExecuteStmt()
+        Public Function ExecuteStmt() As Integer
             Try
-                m_Command.ExecuteNonQuery()
+                Return m_Command.ExecuteNonQuery()
             Catch ex As DbException When IsForeignKeyError(ex)
                 m_ForeignKeyError = True
             Catch ex As DbException When IsDuplicateError(ex) AndAlso (m_ErrorMask And ErrorMask.AcceptDuplicates) <> 0
@@ -371,7 +455,8 @@ Namespace Deklarit.Data
             Catch ex As DbException When IsLockError(ex)
                 m_Locked = True
             End Try
-        End Sub
+            Return 0
+        End Function
 
         Private Shared Function IsForeignKeyError(ByVal ex As DbException) As Boolean
             Return ex.Message.IndexOf("FOREIGN KEY", StringComparison.OrdinalIgnoreCase) >= 0

@@ -64,6 +64,35 @@ Namespace Deklarit.Utils
             Dim text As String = If(value Is Nothing OrElse Convert.IsDBNull(value), String.Empty, value.ToString())
             Return String.Equals(text.TrimEnd(), If(stored, String.Empty).TrimEnd(), StringComparison.Ordinal)
         End Function
+
+        Public Shared Function RTrim(ByVal value As String) As String
+            Return If(value, String.Empty).TrimEnd()
+        End Function
+
+        Public Shared Function PadRight(ByVal value As String, ByVal length As Integer, ByVal pad As String) As String
+            Return If(value, String.Empty).PadRight(length, pad(0))
+        End Function
+    End Class
+
+    Public NotInheritable Class DateTimeUtil
+        Private Sub New()
+        End Sub
+
+        ''' <summary>
+        ''' Compares a kept date with a stored one; Nothing and DBNull stand for the empty date.
+        ''' </summary>
+        Public Shared Function ObjectDateEquals(ByVal value As Object, ByVal stored As DateTime) As Boolean
+            Dim kept As DateTime = If(value Is Nothing OrElse Convert.IsDBNull(value), DateTime.MinValue, CDate(value))
+            Return kept = stored
+        End Function
+
+        ''' <summary>
+        ''' The date part of a date value; a value that is no date is returned as it is.
+        ''' </summary>
+        Public Shared Function ResetTimeObject(ByVal value As Object) As Object
+            If TypeOf value Is DateTime Then Return CDate(value).Date
+            Return value
+        End Function
     End Class
 
     Public NotInheritable Class DataSetUtil
