@@ -30,6 +30,21 @@ Public Module TestDatabase
     End Function
 
     ''' <summary>
+    ''' Runs a statement on the database the library points at, for rows of tables whose
+    ''' objects a test doesn't go through.
+    ''' </summary>
+    Public Sub Execute(ByVal sql As String)
+        Dim connection As IDbConnection = Configuration.GetConnection()
+        Try
+            Dim command As IDbCommand = connection.CreateCommand()
+            command.CommandText = sql
+            command.ExecuteNonQuery()
+        Finally
+            connection.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Every value of the given column that a reader returns, in its order.
     ''' </summary>
     Public Function ReadColumn(ByVal reader As IDataReader, ByVal column As String) As List(Of Object)
