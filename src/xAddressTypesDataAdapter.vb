@@ -57,7 +57,7 @@ Public Class xAddressTypesDataAdapter
     dsDefault = New DataStore(New SqlServerHandler(), "System.Data.SqlClient", Configuration.ConnectionString, DeklaritTransaction.TransactionSlotName)
   End Sub
 
-  Public Property Transaction() As IDbTransaction Implements IxAddressTypesDataAdapter.Transaction
+  Public Property Transaction() As IDbTransaction
     Get
       Return Me.daCurrentTransaction
     End Get
@@ -113,7 +113,7 @@ Public Class xAddressTypesDataAdapter
   Public Overridable Overloads Function Fill( _
      ByVal dataSet As xAddressTypesDataSet, _
      ByVal dataRecord As IDataRecord _
-         ) As Integer Implements IxAddressTypesDataAdapter.Fill
+         ) As Integer
     ' The record must hold a non-null AddressTypeID that converts to Long.
     Return Fill(dataSet, CLng(dataRecord("AddressTypeID")))
   End Function
@@ -121,7 +121,7 @@ Public Class xAddressTypesDataAdapter
   Public Overridable Overloads Function Fill( _
      ByVal dataSet As xAddressTypesDataSet, _
      ByVal dataRecord As DataRow _
-         ) As Integer Implements IxAddressTypesDataAdapter.Fill
+         ) As Integer
 
     Return Fill(dataSet, CLng(dataRecord("AddressTypeID")))
   End Function
@@ -195,7 +195,7 @@ Public Class xAddressTypesDataAdapter
   Public Overridable Overloads Function FillByAddressTypeID( _
     ByVal dataSet As xAddressTypesDataSet, _
     ByVal addressTypeID As Long _
-        ) As Boolean
+        ) As Boolean Implements IxAddressTypesDataAdapter.FillByAddressTypeID
 
     InitializeMembers()
     Me.xAddressTypesSet = dataSet
@@ -253,7 +253,7 @@ Public Class xAddressTypesDataAdapter
   '''<param name="startRow">The zero-based index of the first row to load.</param>
   '''<param name="maxRows">The maximum number of rows to load.</param>
   Public Overridable Overloads Function FillPage(ByVal dataSet As xAddressTypesDataSet, _
-      ByVal startRow As Int32, ByVal maxRows As Int32) As Integer
+      ByVal startRow As Int32, ByVal maxRows As Int32) As Integer Implements IxAddressTypesDataAdapter.FillPage
 
     InitializeMembers()
     Me.xAddressTypesSet = dataSet
@@ -272,7 +272,7 @@ Public Class xAddressTypesDataAdapter
     Return 0
   End Function
 
-  Public Overridable Function GetRecordCount() As Integer
+  Public Overridable Function GetRecordCount() As Integer Implements IxAddressTypesDataAdapter.GetRecordCount
     Try
 
       InitializeMembers()
@@ -307,7 +307,7 @@ Public Class xAddressTypesDataAdapter
   ''' Returns the parameters used for the Fill method. If no parameters are required, it returns nothing. 
   ''' This method is usefull in the implementation of paging and in the development of stored procedure
   ''' </summary>
-  Public Overridable Function GetFillParameters() As IDataParameter() Implements IxAddressTypesDataAdapter.GetFillParameters
+  Public Overridable Function GetFillParameters() As IDataParameter() Implements System.Data.IDataAdapter.GetFillParameters
     ' The parameter is created once and reused, so later Fill(dataSet) calls read their key from
     ' it.
     If Me.fillDataParameters Is Nothing Then
@@ -844,7 +844,7 @@ Public Class xAddressTypesDataAdapter
   ''' <summary>
   ''' Raised after a Insert, Update, or Delete operation.
   ''' </summary>
-  Public Event xAddressTypesUpdated As xAddressTypesUpdateEventHandler Implements IxAddressTypesDataAdapter.xAddressTypesUpdated
+  Public Event xAddressTypesUpdated As xAddressTypesUpdateEventHandler
 
   ''' <summary>
   ''' Raises the xAddressTypesUpdated event.
@@ -857,7 +857,7 @@ Public Class xAddressTypesDataAdapter
   ''' <summary>
   ''' Raised before a Insert, Update, or Delete operation.
   ''' </summary>
-  Public Event xAddressTypesUpdating As xAddressTypesUpdateEventHandler Implements IxAddressTypesDataAdapter.xAddressTypesUpdating
+  Public Event xAddressTypesUpdating As xAddressTypesUpdateEventHandler
 
   ''' <summary>
   ''' Raises the xAddressTypesUpdating event.

@@ -76,7 +76,7 @@ Public Class xAttachmentTypeDataAdapter
         dsDefault = New DataStore(New Deklarit.Data.SqlServerHandler, "System.Data.SqlClient", Configuration.ConnectionString, DeklaritTransaction.TransactionSlotName)
     End Sub
 
-    Public Property Transaction() As IDBTransaction Implements IxAttachmentTypeDataAdapter.Transaction
+    Public Property Transaction() As IDBTransaction
         Get
             Return daCurrentTransaction
         End Get
@@ -121,7 +121,7 @@ Public Class xAttachmentTypeDataAdapter
         Return tables
     End Function
 
-    Public Overridable Overloads Function Fill(ByVal dataSet As xAttachmentTypeDataSet, ByVal dataRecord As IDataRecord) As Integer Implements IxAttachmentTypeDataAdapter.Fill
+    Public Overridable Overloads Function Fill(ByVal dataSet As xAttachmentTypeDataSet, ByVal dataRecord As IDataRecord) As Integer
         Return Fill(dataSet, CLng(dataRecord.Item("AttachmentTypeID")))
     End Function
 
@@ -138,7 +138,7 @@ Public Class xAttachmentTypeDataAdapter
         Return 0
     End Function
 
-    Public Overridable Overloads Function Fill(ByVal dataSet As xAttachmentTypeDataSet) As Integer
+    Public Overridable Overloads Function Fill(ByVal dataSet As xAttachmentTypeDataSet) As Integer Implements IxAttachmentTypeDataAdapter.Fill
         If Not fillDataParameters Is Nothing Then
             ' GetFillParameters creates this parameter, and the caller must set its Value to an ID
             ' before calling Fill. The value is parsed from its string form as Int64.

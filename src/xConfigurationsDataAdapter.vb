@@ -76,7 +76,7 @@ End Function
 	return Fill(dataSet,CType(dataRecord("ConfigurationKey"),String))
 End Function
 
-Public Overridable Function Fill(ByVal dataSet As xConfigurationsDataSet, ByVal configurationKey As String) As Integer
+Public Overridable Function Fill(ByVal dataSet As xConfigurationsDataSet, ByVal configurationKey As String) As Integer Implements IxConfigurationsDataAdapter.Fill
 	' Unlike FillByConfigurationKey, a missing key raises xConfigurationsNotFoundException
 	' instead of returning False.
 	If Not FillByConfigurationKey(dataSet,configurationKey) THEN
@@ -86,7 +86,7 @@ Public Overridable Function Fill(ByVal dataSet As xConfigurationsDataSet, ByVal 
 End Function
 
 ' Fills a ConfigurationsDataSet
-   Public Overridable Function Fill(ByVal dataSet As xConfigurationsDataSet) As Integer
+   Public Overridable Function Fill(ByVal dataSet As xConfigurationsDataSet) As Integer Implements IxConfigurationsDataAdapter.Fill
 	' After GetFillParameters, Fill loads only the key in the parameter's Value. That Value
 	' must be set first, because ToString is called on it.
 	If Not fillDataParameters is Nothing Then
@@ -104,7 +104,7 @@ End Function
 	Return 0
 End Function
 
-Public Overridable Function FillByConfigurationKey(ByVal dataSet As xConfigurationsDataSet, configurationKey As String) As Boolean
+Public Overridable Function FillByConfigurationKey(ByVal dataSet As xConfigurationsDataSet, configurationKey As String) As Boolean Implements IxConfigurationsDataAdapter.FillByConfigurationKey
 	InitializeMembers()
 	xConfigurationsSet = dataSet
 	' A detached row carries the key to ScanByConfigurationKey, which reads it as the query
@@ -139,7 +139,7 @@ End Function
    End Function
 
    'This method fills the dataset according to specified paging parameters.
-Public Overridable Function FillPage(ByVal dataSet As xConfigurationsDataSet,ByVal startRow as Integer, ByVal maxRows as Integer) As Integer
+Public Overridable Function FillPage(ByVal dataSet As xConfigurationsDataSet,ByVal startRow as Integer, ByVal maxRows as Integer) As Integer Implements IxConfigurationsDataAdapter.FillPage
 	InitializeMembers()
 	xConfigurationsSet = dataSet
 	Try
@@ -152,7 +152,7 @@ Public Overridable Function FillPage(ByVal dataSet As xConfigurationsDataSet,ByV
 End Function
 
 ' Return records count 
-Public Overridable Function GetRecordCount() As Integer
+Public Overridable Function GetRecordCount() As Integer Implements IxConfigurationsDataAdapter.GetRecordCount
 	Dim count as Integer
 	Try
 		InitializeMembers()

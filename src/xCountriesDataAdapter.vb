@@ -204,7 +204,7 @@ Public Class xCountriesDataAdapter
 
 #Region " IDataAdapter Implementation "
 
-    Public Property Transaction As System.Data.IDbTransaction Implements IxCountriesDataAdapter.Transaction
+    Public Property Transaction As System.Data.IDbTransaction
 
         Get
             Return daCurrentTransaction
@@ -264,11 +264,11 @@ Public Class xCountriesDataAdapter
     ''' <summary>
     ''' CLng throws if CountryID is DBNull or missing from the record.
     ''' </summary>
-    Public Overridable Overloads Function Fill(ByVal dataSet As xCountriesDataSet, ByVal dataRecord As System.Data.IDataRecord) As Integer Implements IxCountriesDataAdapter.Fill
+    Public Overridable Overloads Function Fill(ByVal dataSet As xCountriesDataSet, ByVal dataRecord As System.Data.IDataRecord) As Integer
         Return Fill(dataSet, CLng(dataRecord("CountryID")))
     End Function
 
-    Public Overridable Overloads Function Fill(ByVal dataSet As xCountriesDataSet, ByVal dataRecord As System.Data.DataRow) As Integer Implements IxCountriesDataAdapter.Fill
+    Public Overridable Overloads Function Fill(ByVal dataSet As xCountriesDataSet, ByVal dataRecord As System.Data.DataRow) As Integer
         Return Fill(dataSet, CLng(dataRecord("CountryID")))
     End Function
 
@@ -362,7 +362,7 @@ Public Class xCountriesDataAdapter
         Return 0
     End Function
 
-    Public Overridable Function GetRecordCount() As Integer
+    Public Overridable Function GetRecordCount() As Integer Implements IxCountriesDataAdapter.GetRecordCount
         Try
             InitializeMembers()
             Return GetInternalRecordCount()
@@ -388,7 +388,7 @@ Public Class xCountriesDataAdapter
         Return recordCount
     End Function
 
-    Public Overridable Function GetFillParameters() As System.Data.IDataParameter() Implements System.Data.IDataAdapter.GetFillParameters, IxCountriesDataAdapter.GetFillParameters
+    Public Overridable Function GetFillParameters() As System.Data.IDataParameter() Implements System.Data.IDataAdapter.GetFillParameters
         If fillDataParameters Is Nothing Then
             Dim fac As DbProviderFactory = DbProviderFactories.GetFactory("System.Data.SqlClient")
             Dim fillDataParam0 As DbParameter = fac.CreateParameter

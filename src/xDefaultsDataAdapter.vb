@@ -51,7 +51,7 @@ Public Class xDefaultsDataAdapter
         ' that call.
         dsDefault = New DataStore(New SqlServerHandler, "System.Data.SqlClient", Configuration.ConnectionString, DeklaritTransaction.TransactionSlotName)
     End Sub
-    Public Property Transaction() As IDbTransaction Implements IxDefaultsDataAdapter.Transaction
+    Public Property Transaction() As IDbTransaction
         Get
             Return daCurrentTransaction
         End Get
@@ -105,13 +105,13 @@ Public Class xDefaultsDataAdapter
     ''' <summary>
     ''' Throws when no row has this ID. Otherwise it always returns 0.
     ''' </summary>
-    Public Overridable Function Fill(ByVal dataSet As xDefaultsDataSet, ByVal defaultID As Long) As Integer
+    Public Overridable Function Fill(ByVal dataSet As xDefaultsDataSet, ByVal defaultID As Long) As Integer Implements IxDefaultsDataAdapter.Fill
         If (Not FillByDefaultID(dataSet, defaultID)) Then
             Throw New xDefaultsNotFoundException(String.Format(CultureInfo.InvariantCulture, resourceManager.GetString("inex"), resourceManagerTables.GetString("xDefaults")))
         End If
         Return 0
     End Function
-    Public Overridable Function Fill(ByVal dataSet As xDefaultsDataSet) As Integer
+    Public Overridable Function Fill(ByVal dataSet As xDefaultsDataSet) As Integer Implements IxDefaultsDataAdapter.Fill
         ' Once GetFillParameters has been called, every Fill of a typed dataset loads by ID.
         ' The parameter's Value must be set, because its text is parsed as a Long.
         If (Not fillDataParameters Is Nothing) Then
@@ -129,7 +129,7 @@ Public Class xDefaultsDataAdapter
         End If
         Return 0
     End Function
-    Public Overridable Function FillByDefaultID(ByVal dataSet As xDefaultsDataSet, ByVal defaultID As Long) As Boolean
+    Public Overridable Function FillByDefaultID(ByVal dataSet As xDefaultsDataSet, ByVal defaultID As Long) As Boolean Implements IxDefaultsDataAdapter.FillByDefaultID
         InitializeMembers()
         xDefaultsSet = dataSet
         ' The detached row only carries the ID that ScanByDefaultID passes as the query
@@ -166,7 +166,7 @@ Public Class xDefaultsDataAdapter
     End Function
 #End Region
 #Region "Paged Fill Methods"
-    Public Overridable Function FillPage(ByVal dataSet As xDefaultsDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+    Public Overridable Function FillPage(ByVal dataSet As xDefaultsDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxDefaultsDataAdapter.FillPage
         InitializeMembers()
         xDefaultsSet = dataSet
         Try
@@ -179,7 +179,7 @@ Public Class xDefaultsDataAdapter
     End Function
 #End Region
 #Region "RecordCount Methods"
-    Public Overridable Function GetRecordCount() As Integer
+    Public Overridable Function GetRecordCount() As Integer Implements IxDefaultsDataAdapter.GetRecordCount
         Try
             InitializeMembers()
             Return GetInternalRecordCount()

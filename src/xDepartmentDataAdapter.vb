@@ -96,7 +96,7 @@ Public Class xDepartmentDataAdapter
 		Return Fill(dataSet, CType(dataRecord.Item("DepartmentID"), Int64))
 	End Function
 
-	Public Overridable Overloads Function Fill(dataSet As xDepartmentDataSet, departmentID As Int64) As Integer
+	Public Overridable Overloads Function Fill(dataSet As xDepartmentDataSet, departmentID As Int64) As Integer Implements IxDepartmentDataAdapter.Fill
 		' A missing record is reported as an exception rather than as a return value.
 		If Not FillByDepartmentID(dataSet, departmentID) Then
 			Throw new xDepartmentNotFoundException(String.Format(CultureInfo.InvariantCulture, resourceManager.GetString("inex"), resourceManagerTables.GetString("xDepartment")))
@@ -127,7 +127,7 @@ Public Class xDepartmentDataAdapter
 	End Function
 
 	' Fill a single row given the primary key(s)
-	Public Overridable Overloads Function FillByDepartmentID(dataSet As xDepartmentDataSet, departmentID As Int64) As Boolean
+	Public Overridable Overloads Function FillByDepartmentID(dataSet As xDepartmentDataSet, departmentID As Int64) As Boolean Implements IxDepartmentDataAdapter.FillByDepartmentID
 		InitializeMembers()
 		xDepartmentSet = dataSet
 		' A detached row carries the key into ScanByDepartmentID. It is only added to the

@@ -140,7 +140,7 @@ Public Class xErrorLoggingDataAdapter
         Return Fill(dataSet, CType(dataRecord("LogId"), Long))
     End Function
 
-    Public Overridable Function Fill(ByVal dataSet As xErrorLoggingDataSet, ByVal logId As Long) As Integer
+    Public Overridable Function Fill(ByVal dataSet As xErrorLoggingDataSet, ByVal logId As Long) As Integer Implements IxErrorLoggingDataAdapter.Fill
         If Not (Me.FillByLogId(dataSet, logId)) Then
             ' A missing LogId is reported as an exception here, whereas FillByLogId returns False.
             Throw New xErrorLoggingNotFoundException(String.Format(CultureInfo.InvariantCulture, resourceManager.GetString("inex"), resourceManagerTables.GetString("xErrorLogging")))
@@ -148,7 +148,7 @@ Public Class xErrorLoggingDataAdapter
         Return Nothing
     End Function
 
-    Public Overridable Function Fill(ByVal dataSet As xErrorLoggingDataSet) As Integer
+    Public Overridable Function Fill(ByVal dataSet As xErrorLoggingDataSet) As Integer Implements IxErrorLoggingDataAdapter.Fill
         ' After GetFillParameters, Fill loads a single entry, so fillDataParameters(0).Value must
         ' hold a LogId first. An unknown LogId raises xErrorLoggingNotFoundException.
         If Not (fillDataParameters Is Nothing) Then
@@ -170,7 +170,7 @@ Public Class xErrorLoggingDataAdapter
         Return Nothing
     End Function
 
-    Public Overridable Function FillByLogId(ByVal dataSet As xErrorLoggingDataSet, ByVal logId As Long) As Boolean
+    Public Overridable Function FillByLogId(ByVal dataSet As xErrorLoggingDataSet, ByVal logId As Long) As Boolean Implements IxErrorLoggingDataAdapter.FillByLogId
         Me.InitializeMembers()
 
         xErrorLoggingSet = dataSet
@@ -195,7 +195,7 @@ Public Class xErrorLoggingDataAdapter
         End If
     End Function
 
-    Public Overridable Function FillByUserID(ByVal dataSet As xErrorLoggingDataSet, ByVal userID As Long) As Integer
+    Public Overridable Function FillByUserID(ByVal dataSet As xErrorLoggingDataSet, ByVal userID As Long) As Integer Implements IxErrorLoggingDataAdapter.FillByUserID
         Me.InitializeMembers()
 
         xErrorLoggingSet = dataSet
@@ -215,7 +215,7 @@ Public Class xErrorLoggingDataAdapter
         Return Nothing
     End Function
 
-    Public Overridable Function FillPageByUserID(ByVal dataSet As xErrorLoggingDataSet, ByVal userID As Long, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+    Public Overridable Function FillPageByUserID(ByVal dataSet As xErrorLoggingDataSet, ByVal userID As Long, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxErrorLoggingDataAdapter.FillPageByUserID
         Me.InitializeMembers()
 
         xErrorLoggingSet = dataSet
@@ -234,7 +234,7 @@ Public Class xErrorLoggingDataAdapter
         Return Nothing
     End Function
 
-    Public Overridable Function GetRecordCountByUserID(ByVal userID As Long) As Integer
+    Public Overridable Function GetRecordCountByUserID(ByVal userID As Long) As Integer Implements IxErrorLoggingDataAdapter.GetRecordCountByUserID
         Dim i As Integer
         Try
             Me.InitializeMembers()
@@ -295,7 +295,7 @@ Public Class xErrorLoggingDataAdapter
 
 #End Region
 
-    Public Overridable Function FillPage(ByVal dataSet As xErrorLoggingDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+    Public Overridable Function FillPage(ByVal dataSet As xErrorLoggingDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxErrorLoggingDataAdapter.FillPage
         Me.InitializeMembers()
 
         xErrorLoggingSet = dataSet
@@ -311,7 +311,7 @@ Public Class xErrorLoggingDataAdapter
         Return Nothing
     End Function
 
-    Public Overridable Function GetRecordCount() As Integer
+    Public Overridable Function GetRecordCount() As Integer Implements IxErrorLoggingDataAdapter.GetRecordCount
         Dim i As Integer
         Try
             Me.InitializeMembers()

@@ -126,11 +126,11 @@ Public Class xLicenseServerDataAdapter
 
 #Region " Typed Datasets "
 
-    Public Overridable Function Fill(ByVal dataSet As xLicenseServerDataSet, ByVal dataRecord As IDataRecord) As Integer Implements IxLicenseServerDataAdapter.Fill
+    Public Overridable Function Fill(ByVal dataSet As xLicenseServerDataSet, ByVal dataRecord As IDataRecord) As Integer
         Return (Fill(dataSet, CStr(dataRecord("LicenseServerKey"))))
     End Function
 
-    Public Overridable Function Fill(ByVal dataSet As xLicenseServerDataSet, ByVal dataRecord As DataRow) As Integer Implements IxLicenseServerDataAdapter.Fill
+    Public Overridable Function Fill(ByVal dataSet As xLicenseServerDataSet, ByVal dataRecord As DataRow) As Integer
         Return (Fill(dataSet, CStr(dataRecord("LicenseServerKey"))))
     End Function
 
@@ -165,7 +165,7 @@ Public Class xLicenseServerDataAdapter
     End Function
 
     'NOTE: SELECT returns R/O Data  
-    Public Overridable Function FillByLicenseServerKey(ByVal dataSet As xLicenseServerDataSet, ByVal licenseServerKey As String) As Boolean
+    Public Overridable Function FillByLicenseServerKey(ByVal dataSet As xLicenseServerDataSet, ByVal licenseServerKey As String) As Boolean Implements IxLicenseServerDataAdapter.FillByLicenseServerKey
 
         InitializeMembers()
         xLicenseServerSet = dataSet
@@ -215,7 +215,7 @@ Public Class xLicenseServerDataAdapter
 
     'NOTE:  FillPage, getting all rows of the first level and all 
     'child rows for each parent row.  The SELECT returns R/O Data.
-    Public Overridable Function FillPage(ByVal dataSet As xLicenseServerDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+    Public Overridable Function FillPage(ByVal dataSet As xLicenseServerDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxLicenseServerDataAdapter.FillPage
 
         InitializeMembers()
         xLicenseServerSet = dataSet
@@ -242,7 +242,7 @@ Public Class xLicenseServerDataAdapter
     '''  in order to provide DataGrid paging.
     ''' </summary>
     ''' <Returns>The number of rows currently available from the query</Returns>
-    Public Overridable Function GetRecordCount() As Integer
+    Public Overridable Function GetRecordCount() As Integer Implements IxLicenseServerDataAdapter.GetRecordCount
         Try
             InitializeMembers()
             Return GetInternalRecordCount()
@@ -275,7 +275,7 @@ Public Class xLicenseServerDataAdapter
 
     'Returns the command parameters that were used to fill a given dataset.  
     'This is usefull for very stateless application architectures.
-    Public Overridable Function GetFillParameters() As IDataParameter() Implements IxLicenseServerDataAdapter.GetFillParameters
+    Public Overridable Function GetFillParameters() As IDataParameter() Implements System.Data.IDataAdapter.GetFillParameters
         'Fill parameters may not be set - check for null and create them.
         If fillDataParameters Is Nothing Then
             Dim dbProviderFactory As DbProviderFactory = DbProviderFactories.GetFactory("System.Data.SqlClient")

@@ -76,7 +76,7 @@ Public Class xLicensesDataAdapter
 	''' inside a transaction you can safely assign a currently running transaction.
 	''' This property is automatically updated when you begin a transaction from inside
 	''' the data adapter when it is still empty.</summary>
-	Property Transaction() As IDbTransaction Implements Deklarit.Data.IDataAdapter.Transaction
+	Property Transaction() As IDbTransaction
 		Get
 			Return daCurrentTransaction
 		End Get
@@ -170,7 +170,7 @@ Public Class xLicensesDataAdapter
 	
 	
 	
-	Overridable Overloads Function FillByLicenseKey(ByVal dataSet As xLicensesDataSet, ByVal licenseKey As String) As Boolean
+	Overridable Overloads Function FillByLicenseKey(ByVal dataSet As xLicensesDataSet, ByVal licenseKey As String) As Boolean Implements IxLicensesDataAdapter.FillByLicenseKey
 		InitializeMembers
 		xLicensesSet = dataSet
 		' The new row only carries the key for the query. It joins the table only if a record is
@@ -211,7 +211,7 @@ Public Class xLicensesDataAdapter
 	''' <summary>
 	''' startRow is a zero-based offset in LicenseKey order.
 	''' </summary>
-	Overridable Overloads Function FillPage(ByVal dataSet as xLicensesDataSet,ByVal startRow As Int32, ByVal maxRows As Int32) As Integer
+	Overridable Overloads Function FillPage(ByVal dataSet as xLicensesDataSet,ByVal startRow As Int32, ByVal maxRows As Int32) As Integer Implements IxLicensesDataAdapter.FillPage
 		' Get records
 		InitializeMembers
 		xLicensesSet = dataSet
@@ -224,7 +224,7 @@ Public Class xLicensesDataAdapter
 		Return 0
 	End Function
 
-	Public Overridable Function GetRecordCount() As Integer 
+	Public Overridable Function GetRecordCount() As Integer Implements IxLicensesDataAdapter.GetRecordCount
 		' This local hides the field of the same name.
 		Dim recordCount As Int32
 		Try

@@ -148,7 +148,7 @@ Public Class xPostcodesDataAdapter
 
   Public Overloads Overridable Function Fill(
           ByVal dataSet As xPostcodesDataSet,
-          ByVal postcodeID As Int64) As Int32
+          ByVal postcodeID As Int64) As Int32 Implements IxPostcodesDataAdapter.Fill
     If Not FillByPostcodeID(dataSet,
            postcodeID) Then
       Throw New xPostcodesNotFoundException(String.Format(System.Globalization.CultureInfo.InvariantCulture,
@@ -160,7 +160,7 @@ Public Class xPostcodesDataAdapter
   End Function
 
   Public Overloads Overridable Function Fill(ByVal dataSet As xPostcodesDataSet) _
-                                    As Int32 
+                                    As Int32 Implements IxPostcodesDataAdapter.Fill
     ' After GetFillParameters has been called, Fill loads only the record whose PostcodeID is in
     ' the first parameter, and throws xPostcodesNotFoundException if there is none. Otherwise
     ' every row is loaded.
@@ -187,7 +187,7 @@ Public Class xPostcodesDataAdapter
   End Function
 
   Public Overloads Overridable Function FillByPostcodeID(ByVal dataSet As xPostcodesDataSet,
-            ByVal postcodeID As Int64) As Boolean
+            ByVal postcodeID As Int64) As Boolean Implements IxPostcodesDataAdapter.FillByPostcodeID
 
     '-- Initialize data members? --'
     InitializeMembers()
@@ -236,7 +236,7 @@ Public Class xPostcodesDataAdapter
   End Function
 
   Public Overloads Overridable Function FillPage(ByVal dataSet As xPostcodesDataSet,
-          ByVal startRow As Int32, ByVal maxRows As Int32) As Int32
+          ByVal startRow As Int32, ByVal maxRows As Int32) As Int32 Implements IxPostcodesDataAdapter.FillPage
     '-- Initialize data members? --'
     InitializeMembers()
 
@@ -254,7 +254,7 @@ Public Class xPostcodesDataAdapter
     Return 0
   End Function
 
-  Public Overloads Overridable Function GetRecordCount() As Int32
+  Public Overloads Overridable Function GetRecordCount() As Int32 Implements IxPostcodesDataAdapter.GetRecordCount
     Dim count As Int32
     Try
       '-- Initialize data members? --'

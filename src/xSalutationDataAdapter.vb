@@ -108,7 +108,7 @@ Public Class xSalutationDataAdapter
     Return Fill(dataSet, CType(dataRecord("SalutationID"), Long))
   End Function
 
-  Public Overridable Overloads Function Fill(ByVal dataSet As xSalutationDataSet, ByVal salutationID As Long) As Integer
+  Public Overridable Overloads Function Fill(ByVal dataSet As xSalutationDataSet, ByVal salutationID As Long) As Integer Implements IxSalutationDataAdapter.Fill
     ' Throws instead of returning when no row has the given key.
     If (Not FillBySalutationID(dataSet, salutationID)) Then
       Throw (New xSalutationNotFoundException(String.Format(CultureInfo.InvariantCulture, resourceManager.GetString("inex"), New Object() {resourceManagerTables.GetString("xSalutation")})))
@@ -116,7 +116,7 @@ Public Class xSalutationDataAdapter
     Return 0
   End Function
 
-  Public Overridable Overloads Function Fill(ByVal dataSet As xSalutationDataSet) As Integer
+  Public Overridable Overloads Function Fill(ByVal dataSet As xSalutationDataSet) As Integer Implements IxSalutationDataAdapter.Fill
     ' After GetFillParameters has been called, Fill loads the single row whose SalutationID is
     ' the parameter's Value. That Value must be set and parse as Long.
     If (Not (fillDataParameters) Is Nothing) Then
@@ -136,7 +136,7 @@ Public Class xSalutationDataAdapter
   End Function
 
 
-  Public Overridable Overloads Function FillBySalutationID(ByVal dataSet As xSalutationDataSet, ByVal salutationID As Long) As Boolean
+  Public Overridable Overloads Function FillBySalutationID(ByVal dataSet As xSalutationDataSet, ByVal salutationID As Long) As Boolean Implements IxSalutationDataAdapter.FillBySalutationID
     InitializeMembers()
     xSalutationSet = dataSet
     ' This row is not added to the table. It only carries the key for the query parameter until
@@ -177,7 +177,7 @@ Public Class xSalutationDataAdapter
   ''' startRow is the number of rows to skip in SalutationID order. A negative maxRows loads all
   ''' rows and ignores startRow.
   ''' </summary>
-  Public Overridable Function FillPage(ByVal dataSet As xSalutationDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+  Public Overridable Function FillPage(ByVal dataSet As xSalutationDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxSalutationDataAdapter.FillPage
     InitializeMembers()
     xSalutationSet = dataSet
     Try
@@ -189,7 +189,7 @@ Public Class xSalutationDataAdapter
     Return 0
   End Function
 
-  Public Overridable Function GetRecordCount() As Integer
+  Public Overridable Function GetRecordCount() As Integer Implements IxSalutationDataAdapter.GetRecordCount
     Dim rowCount As Int32
     Try
       InitializeMembers()

@@ -98,14 +98,14 @@ Public Class xStatusDataAdapter
 	End Function
 
 
-	Public Overridable Function Fill(dataSet As xStatusDataSet, statusID As Int64) As Integer
+	Public Overridable Function Fill(dataSet As xStatusDataSet, statusID As Int64) As Integer Implements IxStatusDataAdapter.Fill
 		If (Not FillByStatusID(dataSet, statusID)) Then
 			Throw New xStatusNotFoundException(String.Format(CultureInfo.InvariantCulture, resourceManagerMessages.GetString("inex"), resourceManagerTables.GetString("xStatus")))
 		End If
 		Return 0
 	End Function
 
-	Public Overridable Function Fill(dataSet As xStatusDataSet) As Integer
+	Public Overridable Function Fill(dataSet As xStatusDataSet) As Integer Implements IxStatusDataAdapter.Fill
 		' Once GetFillParameters has been called, this overload loads only the row whose StatusID
 		' is in parameter 0. The Value must be set to a number. A missing row throws
 		' xStatusNotFoundException.
@@ -129,7 +129,7 @@ Public Class xStatusDataAdapter
 	End Function
 
 
-	Public Overridable Function FillByStatusID(dataSet As xStatusDataSet, statusID As Int64) As Boolean
+	Public Overridable Function FillByStatusID(dataSet As xStatusDataSet, statusID As Int64) As Boolean Implements IxStatusDataAdapter.FillByStatusID
 		InitializeMembers()
 		xStatusSet = dataSet
 		' This row is never added to the table. It only carries the key used as the query
@@ -176,7 +176,7 @@ Public Class xStatusDataAdapter
 	' All other functionality, in terms of ADO.NET conventions, is retained.
 	' the startRow parameter is the starting row number to return.
 	' the maxRows parameter is the total number of rows to return, starting from the start row or row 0 if it is ommitted.
-	Public Overridable Function FillPage(ByVal dataSet As xStatusDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+	Public Overridable Function FillPage(ByVal dataSet As xStatusDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxStatusDataAdapter.FillPage
 		InitializeMembers()
 		xStatusSet = dataSet
 		Try
@@ -190,7 +190,7 @@ Public Class xStatusDataAdapter
 	End Function
 
 
-	Public Overridable Function GetRecordCount() As Integer
+	Public Overridable Function GetRecordCount() As Integer Implements IxStatusDataAdapter.GetRecordCount
 		Dim recordCountRet As Integer
 		Try
 			InitializeMembers()
@@ -220,7 +220,7 @@ Public Class xStatusDataAdapter
 	End Function
 
 	Private fillDataParameters() As DbParameter
-	Public Overridable Function GetFillParameters() As IDataParameter() Implements IDataAdapter.GetFillParameters, IxStatusDataAdapter.GetFillParameters
+	Public Overridable Function GetFillParameters() As IDataParameter() Implements IDataAdapter.GetFillParameters
 		' Fill parameters for  XStatus
 
 		If (fillDataParameters Is Nothing) Then

@@ -64,7 +64,7 @@ Public Class xSuburbsDataAdapter
 		dsDefault = New DataStore(New SqlServerHandler, "System.Data.SqlClient", Configuration.ConnectionString, DeklaritTransaction.TransactionSlotName)
 	End Sub
 
-	Property Transaction() As System.Data.IDbTransaction Implements System.Data.IDataAdapter.Transaction, IxSuburbsDataAdapter.Transaction
+	Property Transaction() As System.Data.IDbTransaction
 		Get
 			Return daCurrentTransaction
 		End Get
@@ -128,7 +128,7 @@ Public Class xSuburbsDataAdapter
 		Return Fill(dataSet, CType(dataRecord.Item("SuburbID"), System.Int64))
 	End Function
 
-	Overridable Function Fill(ByVal dataSet As xSuburbsDataSet, ByVal suburbID As System.Int64) As Integer
+	Overridable Function Fill(ByVal dataSet As xSuburbsDataSet, ByVal suburbID As System.Int64) As Integer Implements IxSuburbsDataAdapter.Fill
 
 		If FillBySuburbID(dataSet, suburbID) = False Then
 			' Loading by key throws when no suburb has that key, instead of returning an empty
@@ -138,7 +138,7 @@ Public Class xSuburbsDataAdapter
 		Return 0
 	End Function
 
-	Overridable Function Fill(ByVal dataSet As xSuburbsDataSet) As Integer
+	Overridable Function Fill(ByVal dataSet As xSuburbsDataSet) As Integer Implements IxSuburbsDataAdapter.Fill
 
 		' Once GetFillParameters has been called, Fill loads only the suburb whose key is in
 		' that parameter. Its value must parse as Int64.
@@ -158,7 +158,7 @@ Public Class xSuburbsDataAdapter
 	End Function
 
 
-	Overridable Function FillBySuburbID(ByVal dataSet As xSuburbsDataSet, ByVal suburbID As System.Int64) As Boolean
+	Overridable Function FillBySuburbID(ByVal dataSet As xSuburbsDataSet, ByVal suburbID As System.Int64) As Boolean Implements IxSuburbsDataAdapter.FillBySuburbID
 
 		InitializeMembers()
 		xSuburbsSet = dataSet
@@ -203,7 +203,7 @@ Public Class xSuburbsDataAdapter
 
 	End Function
 
-	Overridable Function FillPage(ByVal dataSet As xSuburbsDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+	Overridable Function FillPage(ByVal dataSet As xSuburbsDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxSuburbsDataAdapter.FillPage
 
 		InitializeMembers()
 		xSuburbsSet = dataSet
@@ -218,7 +218,7 @@ Public Class xSuburbsDataAdapter
 		Return 0
 	End Function
 
-	Overridable Function GetRecordCount() As Integer
+	Overridable Function GetRecordCount() As Integer Implements IxSuburbsDataAdapter.GetRecordCount
 		Try
 			InitializeMembers()
 			Return GetInternalRecordCount()
@@ -247,7 +247,7 @@ Public Class xSuburbsDataAdapter
 		Return recordCount
 	End Function
 
-	Overridable Function GetFillParameters() As System.Data.IDataParameter() Implements System.Data.IDataAdapter.GetFillParameters, IxSuburbsDataAdapter.GetFillParameters
+	Overridable Function GetFillParameters() As System.Data.IDataParameter() Implements System.Data.IDataAdapter.GetFillParameters
 
 		' Built only once. The same array, and so any value set on it, is returned on later
 		' calls.

@@ -113,7 +113,7 @@ Public Class xUsersDataAdapter
     End Function
 
     Public Overridable Overloads Function Fill(ByVal dataSet As xUsersDataSet, _
-                                                ByVal userID As Long) As Integer
+                                                ByVal userID As Long) As Integer Implements IxUsersDataAdapter.Fill
         If (Not FillByUserID(dataSet, userID)) Then
             Dim CI As System.Globalization.CultureInfo
             CI = System.Globalization.CultureInfo.InvariantCulture
@@ -123,7 +123,7 @@ Public Class xUsersDataAdapter
         Return 0
     End Function
 
-    Public Overridable Overloads Function Fill(ByVal dataSet As xUsersDataSet) As Integer
+    Public Overridable Overloads Function Fill(ByVal dataSet As xUsersDataSet) As Integer Implements IxUsersDataAdapter.Fill
         If (Not fillDataParameters Is Nothing) Then
             Fill(dataSet, _
                  Long.Parse(fillDataParameters(0).Value.ToString))
@@ -143,7 +143,7 @@ Public Class xUsersDataAdapter
     End Function
 
     Public Overridable Overloads Function FillByUserID(ByVal dataSet As xUsersDataSet, _
-                                            ByVal userID As Long) As Boolean
+                                            ByVal userID As Long) As Boolean Implements IxUsersDataAdapter.FillByUserID
         InitializeMembers()
         xUsersSet = dataSet
         rowxUsers = xUsersSet.xUsers.NewxUsersRow()
@@ -164,7 +164,7 @@ Public Class xUsersDataAdapter
     End Function
 
     Public Overridable Overloads Function FillByPrivilegeID(ByVal dataSet As xUsersDataSet, _
-                                            ByVal privilegeID As Long) As Integer
+                                            ByVal privilegeID As Long) As Integer Implements IxUsersDataAdapter.FillByPrivilegeID
         InitializeMembers()
         xUsersSet = dataSet
         rowxUsers = xUsersSet.xUsers.NewxUsersRow()
@@ -184,7 +184,7 @@ Public Class xUsersDataAdapter
     Public Overridable Overloads Function FillPageByPrivilegeID(ByVal dataSet As xUsersDataSet, _
                                                  ByVal privilegeID As Long, _
                                                  ByVal startRow As Integer, _
-                                                 ByVal maxRows As Integer) As Integer
+                                                 ByVal maxRows As Integer) As Integer Implements IxUsersDataAdapter.FillPageByPrivilegeID
 
         InitializeMembers()
         xUsersSet = dataSet
@@ -202,7 +202,7 @@ Public Class xUsersDataAdapter
     End Function
 
 
-    Public Overridable Overloads Function GetRecordCountByPrivilegeID(ByVal privilegeID As Long) As Integer
+    Public Overridable Overloads Function GetRecordCountByPrivilegeID(ByVal privilegeID As Long) As Integer Implements IxUsersDataAdapter.GetRecordCountByPrivilegeID
         Try
             InitializeMembers()
             Return GetInternalRecordCountByPrivilegeID(privilegeID)
@@ -246,7 +246,7 @@ Public Class xUsersDataAdapter
 
     Public Overridable Shadows Function FillPage(ByVal dataSet As xUsersDataSet, _
                                                  ByVal startRow As Integer, _
-                                                 ByVal maxRows As Integer) As Integer
+                                                 ByVal maxRows As Integer) As Integer Implements IxUsersDataAdapter.FillPage
 
         InitializeMembers()
         xUsersSet = dataSet
@@ -259,7 +259,7 @@ Public Class xUsersDataAdapter
         Return 0
     End Function
 
-    Public Overridable Overloads Function GetRecordCount() As Integer
+    Public Overridable Overloads Function GetRecordCount() As Integer Implements IxUsersDataAdapter.GetRecordCount
         Try
             InitializeMembers()
             Return GetInternalRecordCount()

@@ -18,20 +18,46 @@ Namespace Deklarit.Data
         DupKeyError = AcceptDuplicates
         DupKeyInsert = AcceptDuplicates
         Duplicate = AcceptDuplicates
+        CheckUnique = AcceptDuplicates
+        DupKey = AcceptDuplicates
+        DupKeyMask = AcceptDuplicates
+        DuplicateKey = AcceptDuplicates
         DuplicateKeyError = AcceptDuplicates
+        Duplicates = AcceptDuplicates
         ErrDupKey = AcceptDuplicates
+        IgnoreDupKeys = AcceptDuplicates
         IgnoreRowAlreadyExists = AcceptDuplicates
         ''' <summary>A statement that finds no row is not an error.</summary>
         IgnoreMissing = 2
         AcceptOneEmptyRow = IgnoreMissing
         NoDataFound = IgnoreMissing
+        NotFound = IgnoreMissing
         NotFoundIgnore = IgnoreMissing
+        NotFoundOnDelete = IgnoreMissing
         ''' <summary>A foreign key that stops a statement is told by ForeignKeyError.</summary>
         ForeignKey = 4
+        DeleteProtectError = ForeignKey
+        Deletes = ForeignKey
         ErrFkNoKey = ForeignKey
         ForeignKeyError = ForeignKey
         ForeignKeyInsert = ForeignKey
+        ForeignKeyMask = ForeignKey
+        HasForeignKey = ForeignKey
+        HasForeignKeyCheck = ForeignKey
+        InvalidDelete = ForeignKey
+        InvalidInsert = ForeignKey
+        ON_DELETE_RESTRICT_ERROR = ForeignKey
+        REQUIRED_DEPENDENCY_CHECK_ERROR = ForeignKey
         ReturnNullOnConstraintError = ForeignKey
+        ReturnOnForeignKeyError = ForeignKey
+        ''' <summary>The statement reads back the key it generated; carried, not acted on.</summary>
+        ReadsIdentity = 8
+        AutoIncrementError = ReadsIdentity
+        CheckAutoNumber = ReadsIdentity
+        HasReadResult = ReadsIdentity
+        HasReadback = ReadsIdentity
+        ''' <summary>A null parameter is an error; carried, not acted on.</summary>
+        ErrorOnNullParameters = 16
     End Enum
 
     Public Interface IDbmsHandler
