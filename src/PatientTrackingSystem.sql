@@ -140,3 +140,105 @@ CREATE TABLE [ptPatientTherapyInfo] (
     [HumidifierID] BIGINT NOT NULL REFERENCES [ptHumidifier] ([HumidifierID]),
     [MachineID] BIGINT NOT NULL REFERENCES [ptMachine] ([MachineID])
 );
+
+CREATE TABLE [xAddressTypes] (
+    [AddressTypeID] BIGINT IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    [AddressTypeName] VARCHAR(50) NOT NULL,
+    [AddressTypeShow] BIT NOT NULL
+);
+
+CREATE TABLE [xCountries] (
+    [CountryID] BIGINT IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    [CountryCode] VARCHAR(50) NOT NULL,
+    [CountryName] VARCHAR(50) NOT NULL
+);
+
+CREATE TABLE [xPostcodes] (
+    [PostcodeID] BIGINT IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    [PostcodeNumber] VARCHAR(50) NOT NULL
+);
+
+CREATE TABLE [xSuburbs] (
+    [SuburbID] BIGINT IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    [SuburbName] VARCHAR(50) NOT NULL
+);
+
+CREATE TABLE [xAddresses] (
+    [AddressID] BIGINT IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    [AddressLine1] VARCHAR(50) NULL,
+    [AddressLine2] VARCHAR(50) NULL,
+    [SuburbID] BIGINT NULL REFERENCES [xSuburbs] ([SuburbID]),
+    [StateID] BIGINT NULL REFERENCES [xStates] ([StateID]),
+    [AddressTypeID] BIGINT NULL REFERENCES [xAddressTypes] ([AddressTypeID]),
+    [PostcodeID] BIGINT NULL REFERENCES [xPostcodes] ([PostcodeID]),
+    [CountryID] BIGINT NULL REFERENCES [xCountries] ([CountryID]),
+    [CompanyID] BIGINT NULL REFERENCES [xCompanies] ([CompanyID])
+);
+
+CREATE TABLE [xSalutation] (
+    [SalutationID] BIGINT IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    [SalutationName] VARCHAR(50) NOT NULL
+);
+
+CREATE TABLE [xDepartment] (
+    [DepartmentID] BIGINT IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    [DepartmentCode] VARCHAR(50) NOT NULL,
+    [DepartmentName] VARCHAR(50) NOT NULL,
+    [DepartmentIsActive] BIT NOT NULL
+);
+
+CREATE TABLE [xContacts] (
+    [ContactID] BIGINT IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    [ContactCode] VARCHAR(50) NULL,
+    [ContactPosition] VARCHAR(50) NULL,
+    [ContactFirstName] VARCHAR(50) NULL,
+    [ContactLastName] VARCHAR(50) NULL,
+    [ContactInitials] VARCHAR(50) NULL,
+    [ContactPhone1] VARCHAR(50) NULL,
+    [ContactPhone2] VARCHAR(50) NULL,
+    [ContactMobile] VARCHAR(50) NULL,
+    [ContactFax] VARCHAR(50) NULL,
+    [ContactEmail] VARCHAR(50) NULL,
+    [ContactNote] VARCHAR(50) NULL,
+    [ContactIsActive] BIT NULL,
+    [ContactPicture] IMAGE NULL,
+    [SalutationID] BIGINT NULL REFERENCES [xSalutation] ([SalutationID]),
+    [CompanyID] BIGINT NULL REFERENCES [xCompanies] ([CompanyID]),
+    [DepartmentID] BIGINT NULL REFERENCES [xDepartment] ([DepartmentID])
+);
+
+CREATE TABLE [xErrorLogging] (
+    [LogId] BIGINT IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    [LogDescription] INT NULL,
+    [LogDate] DATETIME NULL,
+    [UserID] BIGINT NOT NULL REFERENCES [xUsers] ([UserID])
+);
+
+CREATE TABLE [xConfigurations] (
+    [ConfigurationKey] VARCHAR(50) NOT NULL PRIMARY KEY,
+    [ConfigurationValue] VARCHAR(250) NULL,
+    [ConfigurationPC] VARCHAR(50) NULL
+);
+
+CREATE TABLE [xDefaults] (
+    [DefaultID] BIGINT IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    [DefaultKey] VARCHAR(50) NOT NULL,
+    [DefaultValue] VARCHAR(255) NULL
+);
+
+CREATE TABLE [xLicenses] (
+    [LicenseKey] VARCHAR(250) NOT NULL PRIMARY KEY,
+    [LicenseValue] VARCHAR(250) NULL,
+    [LicenseDate] DATETIME NULL
+);
+
+CREATE TABLE [xLicenseServer] (
+    [LicenseServerKey] VARCHAR(250) NOT NULL PRIMARY KEY,
+    [LicenseServerValue] VARCHAR(250) NULL,
+    [LicenseServerDate] DATETIME NULL
+);
+
+CREATE TABLE [xStatus] (
+    [StatusID] BIGINT IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    [StatusName] VARCHAR(50) NOT NULL
+);

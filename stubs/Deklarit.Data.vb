@@ -8,13 +8,14 @@ Namespace Deklarit.Data
 
     ''' <summary>
     ''' How a command treats the errors it meets; combined with Or. The generated code names each
-    ''' kind in several ways; names of one kind share its value.
+    ''' kind in several ways; names of one kind share its value (16 for duplicates, as callers
+    ''' also write it).
     ''' </summary>
     <Flags()>
     Public Enum ErrorMask
         None = 0
         ''' <summary>A duplicate key does not throw; DupKey tells of it.</summary>
-        AcceptDuplicates = 1
+        AcceptDuplicates = 16
         DupKeyError = AcceptDuplicates
         DupKeyInsert = AcceptDuplicates
         Duplicate = AcceptDuplicates
@@ -28,14 +29,14 @@ Namespace Deklarit.Data
         IgnoreDupKeys = AcceptDuplicates
         IgnoreRowAlreadyExists = AcceptDuplicates
         ''' <summary>A statement that finds no row is not an error.</summary>
-        IgnoreMissing = 2
+        IgnoreMissing = 1
         AcceptOneEmptyRow = IgnoreMissing
         NoDataFound = IgnoreMissing
         NotFound = IgnoreMissing
         NotFoundIgnore = IgnoreMissing
         NotFoundOnDelete = IgnoreMissing
         ''' <summary>A foreign key that stops a statement is told by ForeignKeyError.</summary>
-        ForeignKey = 4
+        ForeignKey = 2
         DeleteProtectError = ForeignKey
         Deletes = ForeignKey
         ErrFkNoKey = ForeignKey
@@ -51,13 +52,13 @@ Namespace Deklarit.Data
         ReturnNullOnConstraintError = ForeignKey
         ReturnOnForeignKeyError = ForeignKey
         ''' <summary>The statement reads back the key it generated; carried, not acted on.</summary>
-        ReadsIdentity = 8
+        ReadsIdentity = 4
         AutoIncrementError = ReadsIdentity
         CheckAutoNumber = ReadsIdentity
         HasReadResult = ReadsIdentity
         HasReadback = ReadsIdentity
         ''' <summary>A null parameter is an error; carried, not acted on.</summary>
-        ErrorOnNullParameters = 16
+        ErrorOnNullParameters = 8
     End Enum
 
     Public Interface IDbmsHandler

@@ -273,7 +273,182 @@ Namespace SqlServerOnSqlite
         End Function
 
         Protected Overrides Function ExecuteDbDataReader(ByVal behavior As CommandBehavior) As DbDataReader
-            Return Ready().ExecuteReader(behavior)
+            Return New TSqlDataReader(Ready().ExecuteReader(behavior))
+        End Function
+    End Class
+
+    ''' <summary>
+    ''' Gives each column's values in the .NET type that SQL Server gives for its declared type
+    ''' (SQLite keeps integers as Int64, dates as text and money as real numbers).
+    ''' </summary>
+    Public Class TSqlDataReader
+        Inherits DbDataReader
+
+        Private ReadOnly m_Inner As DbDataReader
+
+        Friend Sub New(ByVal inner As DbDataReader)
+            m_Inner = inner
+        End Sub
+
+        Public Overrides Function GetFieldType(ByVal ordinal As Integer) As Type
+            Dim declared As String = m_Inner.GetDataTypeName(ordinal).ToUpperInvariant()
+            If declared.StartsWith("VARCHAR", StringComparison.Ordinal) Then Return GetType(String)
+            Select Case declared
+                Case "BIGINT" : Return GetType(Long)
+                Case "INT" : Return GetType(Integer)
+                Case "SMALLINT" : Return GetType(Short)
+                Case "BIT" : Return GetType(Boolean)
+                Case "DATETIME" : Return GetType(DateTime)
+                Case "MONEY" : Return GetType(Decimal)
+                Case "IMAGE" : Return GetType(Byte())
+                Case Else : Return m_Inner.GetFieldType(ordinal)
+            End Select
+        End Function
+
+        Public Overrides Function GetValue(ByVal ordinal As Integer) As Object
+            If m_Inner.IsDBNull(ordinal) Then Return DBNull.Value
+            Dim type As Type = GetFieldType(ordinal)
+            If type Is GetType(DateTime) Then Return m_Inner.GetDateTime(ordinal)
+            If type Is GetType(Byte()) Then Return m_Inner.GetFieldValue(Of Byte())(ordinal)
+            Return Convert.ChangeType(m_Inner.GetValue(ordinal), type, Globalization.CultureInfo.InvariantCulture)
+        End Function
+
+        Public Overrides Function GetValues(ByVal values As Object()) As Integer
+            Dim count As Integer = Math.Min(values.Length, FieldCount)
+            For i As Integer = 0 To count - 1
+                values(i) = GetValue(i)
+            Next
+            Return count
+        End Function
+
+        Default Public Overrides ReadOnly Property Item(ByVal ordinal As Integer) As Object
+            Get
+                Return GetValue(ordinal)
+            End Get
+        End Property
+
+        Default Public Overrides ReadOnly Property Item(ByVal name As String) As Object
+            Get
+                Return GetValue(GetOrdinal(name))
+            End Get
+        End Property
+
+        Public Overrides ReadOnly Property Depth() As Integer
+            Get
+                Return m_Inner.Depth
+            End Get
+        End Property
+
+        Public Overrides ReadOnly Property FieldCount() As Integer
+            Get
+                Return m_Inner.FieldCount
+            End Get
+        End Property
+
+        Public Overrides ReadOnly Property HasRows() As Boolean
+            Get
+                Return m_Inner.HasRows
+            End Get
+        End Property
+
+        Public Overrides ReadOnly Property IsClosed() As Boolean
+            Get
+                Return m_Inner.IsClosed
+            End Get
+        End Property
+
+        Public Overrides ReadOnly Property RecordsAffected() As Integer
+            Get
+                Return m_Inner.RecordsAffected
+            End Get
+        End Property
+
+        Public Overrides Sub Close()
+            m_Inner.Close()
+        End Sub
+
+        Public Overrides Function Read() As Boolean
+            Return m_Inner.Read()
+        End Function
+
+        Public Overrides Function NextResult() As Boolean
+            Return m_Inner.NextResult()
+        End Function
+
+        Public Overrides Function IsDBNull(ByVal ordinal As Integer) As Boolean
+            Return m_Inner.IsDBNull(ordinal)
+        End Function
+
+        Public Overrides Function GetName(ByVal ordinal As Integer) As String
+            Return m_Inner.GetName(ordinal)
+        End Function
+
+        Public Overrides Function GetOrdinal(ByVal name As String) As Integer
+            Return m_Inner.GetOrdinal(name)
+        End Function
+
+        Public Overrides Function GetDataTypeName(ByVal ordinal As Integer) As String
+            Return m_Inner.GetDataTypeName(ordinal)
+        End Function
+
+        Public Overrides Function GetBoolean(ByVal ordinal As Integer) As Boolean
+            Return m_Inner.GetBoolean(ordinal)
+        End Function
+
+        Public Overrides Function GetByte(ByVal ordinal As Integer) As Byte
+            Return m_Inner.GetByte(ordinal)
+        End Function
+
+        Public Overrides Function GetBytes(ByVal ordinal As Integer, ByVal dataOffset As Long, ByVal buffer As Byte(), ByVal bufferOffset As Integer, ByVal length As Integer) As Long
+            Return m_Inner.GetBytes(ordinal, dataOffset, buffer, bufferOffset, length)
+        End Function
+
+        Public Overrides Function GetChar(ByVal ordinal As Integer) As Char
+            Return m_Inner.GetChar(ordinal)
+        End Function
+
+        Public Overrides Function GetChars(ByVal ordinal As Integer, ByVal dataOffset As Long, ByVal buffer As Char(), ByVal bufferOffset As Integer, ByVal length As Integer) As Long
+            Return m_Inner.GetChars(ordinal, dataOffset, buffer, bufferOffset, length)
+        End Function
+
+        Public Overrides Function GetDateTime(ByVal ordinal As Integer) As DateTime
+            Return m_Inner.GetDateTime(ordinal)
+        End Function
+
+        Public Overrides Function GetDecimal(ByVal ordinal As Integer) As Decimal
+            Return m_Inner.GetDecimal(ordinal)
+        End Function
+
+        Public Overrides Function GetDouble(ByVal ordinal As Integer) As Double
+            Return m_Inner.GetDouble(ordinal)
+        End Function
+
+        Public Overrides Function GetFloat(ByVal ordinal As Integer) As Single
+            Return m_Inner.GetFloat(ordinal)
+        End Function
+
+        Public Overrides Function GetGuid(ByVal ordinal As Integer) As Guid
+            Return m_Inner.GetGuid(ordinal)
+        End Function
+
+        Public Overrides Function GetInt16(ByVal ordinal As Integer) As Short
+            Return m_Inner.GetInt16(ordinal)
+        End Function
+
+        Public Overrides Function GetInt32(ByVal ordinal As Integer) As Integer
+            Return m_Inner.GetInt32(ordinal)
+        End Function
+
+        Public Overrides Function GetInt64(ByVal ordinal As Integer) As Long
+            Return m_Inner.GetInt64(ordinal)
+        End Function
+
+        Public Overrides Function GetString(ByVal ordinal As Integer) As String
+            Return m_Inner.GetString(ordinal)
+        End Function
+
+        Public Overrides Function GetEnumerator() As Collections.IEnumerator
+            Return New DbEnumerator(Me)
         End Function
     End Class
 

@@ -52,7 +52,7 @@ Public Class SearchTests
         Assert.Equal(1, adapter.GetRecordCount("ann", "secret", True))
 
         Dim reader As New sLogonDataReader()
-        Assert.Equal(New Object() {9}, TestDatabase.ReadColumn(reader.Open("ann", "secret", True), "PrivilegeLevel").Select(Function(v) CInt(v)).Cast(Of Object)().ToArray())
+        Assert.Equal(New Object() {9}, TestDatabase.ReadColumn(reader.Open("ann", "secret", True), "PrivilegeLevel").ToArray())
         reader.Close()
     End Sub
 

@@ -1,0 +1,71 @@
+Imports System.Collections.Generic
+
+''' <summary>
+''' The job every editable object shares, called by name as a program written against any of the
+''' adapter interfaces would: save rows, give the first the changed value, delete the last, then Fill, Fill by key,
+''' FillBy(key), FillPage past the first page, GetRecordCount and the reader's Open and OpenBy(key).
+''' </summary>
+Public Module EditableJob
+
+    ''' <summary>
+    ''' Runs the job and gives back the keys of the saved rows, the last one deleted.
+    ''' </summary>
+    Public Function Run(ByVal adapter As Object, ByVal newSet As Func(Of DataSet), ByVal newReader As Func(Of Object),
+                        ByVal table As String, ByVal key As String, ByVal field As String, ByVal changed As Object,
+                        ByVal notFound As Type, ByVal ParamArray rows As Dictionary(Of String, Object)()) As Object()
+        Dim saved As DataSet = newSet()
+        For Each values As Dictionary(Of String, Object) In rows
+            Dim row As DataRow = saved.Tables(table).NewRow()
+            For Each pair As KeyValuePair(Of String, Object) In values
+                row(pair.Key) = pair.Value
+            Next
+            saved.Tables(table).Rows.Add(row)
+        Next
+        adapter.Update(saved)
+        Dim keys As Object() = saved.Tables(table).Rows.Cast(Of DataRow)().Select(Function(r) r(key)).ToArray()
+        Dim last As Integer = keys.Length - 1
+        saved.Tables(table).Rows.Find(keys(0))(field) = changed
+        saved.Tables(table).Rows.Find(keys(last)).Delete()
+        adapter.Update(saved)
+
+        Dim expected As New List(Of Object) From {changed}
+        expected.AddRange(rows.Skip(1).Take(last - 1).Select(Function(r) r(field)))
+        Dim all As DataSet = newSet()
+        adapter.Fill(all)
+        Assert.Equal(expected, Column(all.Tables(table), field))
+        Assert.Equal(last, CInt(adapter.GetRecordCount()))
+
+        Dim one As DataSet = newSet()
+        Assert.True(CBool(CallByName(adapter, "FillBy" & key, CallType.Method, one, keys(1))))
+        Assert.Equal({rows(1)(field)}, Column(one.Tables(table), field))
+        Dim ex As Exception = Record.Exception(Sub() adapter.Fill(newSet(), keys(last)))
+        Assert.IsType(notFound, ex)
+        Dim page As DataSet = newSet()
+        adapter.FillPage(page, 1, keys.Length)
+        Assert.Equal(keys.Skip(1).Take(last - 1), Column(page.Tables(table), key))
+
+        Dim reader As Object = newReader()
+        Assert.Equal(expected, TestDatabase.ReadColumn(reader.Open(), field))
+        reader.Close()
+        reader = newReader()
+        Assert.Equal({rows(1)(field)}, TestDatabase.ReadColumn(CallByName(reader, "OpenBy" & key, CallType.Method, keys(1)), field))
+        reader.Close()
+        Return keys
+    End Function
+
+    Public Function Column(ByVal table As DataTable, ByVal name As String) As List(Of Object)
+        Return table.Rows.Cast(Of DataRow)().Select(Function(r) r(name)).ToList()
+    End Function
+
+    ''' <summary>
+    ''' A row's values by column name, from name-value pairs.
+    ''' </summary>
+    Public Function Values(ByVal ParamArray pairs As Object()) As Dictionary(Of String, Object)
+        Dim result As New Dictionary(Of String, Object)
+        For i As Integer = 0 To pairs.Length - 1 Step 2
+            result(CStr(pairs(i))) = pairs(i + 1)
+        Next
+        Return result
+    End Function
+
+End Module
