@@ -3,9 +3,24 @@ Imports System.Collections.Generic
 ''' <summary>
 ''' The job every editable object shares, called by name as a program written against any of the
 ''' adapter interfaces would: save rows, give the first the changed value, delete the last, then Fill, Fill by key,
-''' FillBy(key), FillPage past the first page, GetRecordCount and the reader's Open and OpenBy(key).
+''' FillBy(key), FillPage past the first page, GetRecordCount and the reader's Open and OpenBy(key);
+''' each write is told by the adapter's Updating and Updated events.
 ''' </summary>
 Public Module EditableJob
+
+    Private ReadOnly Told As New List(Of String)
+
+    Private Sub Tell(ByVal sender As Object, ByVal e As EventArgs)
+        Told.Add(CObj(e).StatementType.ToString())
+    End Sub
+
+    Private Sub Listen(ByVal adapter As Object, ByVal table As String)
+        Told.Clear()
+        For Each name As String In {table & "Updating", table & "Updated"}
+            Dim handler As Reflection.EventInfo = adapter.GetType().GetEvent(name)
+            handler.AddEventHandler(adapter, [Delegate].CreateDelegate(handler.EventHandlerType, GetType(EditableJob).GetMethod("Tell", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)))
+        Next
+    End Sub
 
     ''' <summary>
     ''' Runs the job and gives back the keys of the saved rows, the last one deleted.
@@ -21,12 +36,16 @@ Public Module EditableJob
             Next
             saved.Tables(table).Rows.Add(row)
         Next
+        Listen(adapter, table)
         adapter.Update(saved)
+        Assert.Equal(Enumerable.Repeat("Insert", 2 * rows.Length), Told)
+        Told.Clear()
         Dim keys As Object() = saved.Tables(table).Rows.Cast(Of DataRow)().Select(Function(r) r(key)).ToArray()
         Dim last As Integer = keys.Length - 1
         saved.Tables(table).Rows.Find(keys(0))(field) = changed
         saved.Tables(table).Rows.Find(keys(last)).Delete()
         adapter.Update(saved)
+        Assert.Equal({"Update", "Update", "Delete", "Delete"}, Told)
 
         Dim expected As New List(Of Object) From {changed}
         expected.AddRange(rows.Skip(1).Take(last - 1).Select(Function(r) r(field)))

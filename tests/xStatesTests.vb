@@ -66,4 +66,18 @@ Public Class xStatesTests
         Assert.Equal("Queensland", stored.xStates(0).StateName)
     End Sub
 
+    <Fact>
+    Public Sub AnUpdatingHandlerThatThrowsUndoesTheWholeUpdate()
+        TestDatabase.Create()
+        Dim adapter As New xStatesDataAdapter()
+        AddHandler adapter.xStatesUpdating, Sub(sender, e)
+                                                If e.Row.StateName = "Bad" Then Throw New InvalidOperationException()
+                                            End Sub
+        Dim states As New xStatesDataSet()
+        states.xStates.AddxStatesRow("Good")
+        states.xStates.AddxStatesRow("Bad")
+        Assert.Throws(Of InvalidOperationException)(Sub() adapter.Update(states))
+        Assert.Equal(0, adapter.GetRecordCount())
+    End Sub
+
 End Class
