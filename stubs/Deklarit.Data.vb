@@ -449,19 +449,21 @@ Namespace Deklarit.Data
                 reader = m_Command.ExecuteReader()
             Catch ex As DbException When IsLockError(ex)
                 m_Locked = True
-                m_HasMoreRows = False
-                Return New DataTable().CreateDataReader()
+                Return NoRows()
             Catch ex As DbException When IsForeignKeyError(ex)
                 m_ForeignKeyError = True
-                m_HasMoreRows = False
-                Return New DataTable().CreateDataReader()
+                Return NoRows()
             Catch ex As DbException When IsDuplicateError(ex) AndAlso (m_ErrorMask And ErrorMask.AcceptDuplicates) <> 0
                 m_DupKey = True
-                m_HasMoreRows = False
-                Return New DataTable().CreateDataReader()
+                Return NoRows()
             End Try
             m_HasMoreRows = reader.Read()
             Return reader
+        End Function
+
+        Private Function NoRows() As IDataReader
+            m_HasMoreRows = False
+            Return New DataTable().CreateDataReader()
         End Function
 
         Public Function ExecuteReader(ByVal behavior As CommandBehavior) As IDataReader

@@ -15,7 +15,7 @@ Public Class ChildTableTests
         saved.xAttachment.AddxAttachmentRow(8, "c.pdf", 2)
         saved.xAttachment.AddxAttachmentRow(8, "d.pdf", 2)
         adapter.Update(saved)
-        Dim ids As Long() = saved.xAttachment.Cast(Of xAttachmentDataSet.xAttachmentRow)().Select(Function(r) r.AttachmentID).ToArray()
+        Dim ids As Long() = Keys(saved)
         saved.xAttachment.FindByAttachmentID(ids(0)).AttachmentFileName = "letter.pdf"
         saved.xAttachment.FindByAttachmentID(ids(3)).Delete()
         adapter.Update(saved)
@@ -30,14 +30,14 @@ Public Class ChildTableTests
         Assert.Throws(Of xAttachmentDataAdapter.xAttachmentNotFoundException)(Sub() adapter.Fill(New xAttachmentDataSet(), ids(3)))
         Dim page As New xAttachmentDataSet()
         adapter.FillPage(page, 1, 1)
-        Assert.Equal({ids(1)}, page.xAttachment.Cast(Of xAttachmentDataSet.xAttachmentRow)().Select(Function(r) r.AttachmentID))
+        Assert.Equal({ids(1)}, Keys(page))
 
         Dim byType As New xAttachmentDataSet()
         adapter.FillByAttachmentTypeID(byType, 2)
-        Assert.Equal({ids(1), ids(2)}, byType.xAttachment.Cast(Of xAttachmentDataSet.xAttachmentRow)().Select(Function(r) r.AttachmentID))
+        Assert.Equal({ids(1), ids(2)}, Keys(byType))
         Dim typePage As New xAttachmentDataSet()
         adapter.FillPageByAttachmentTypeID(typePage, 2, 1, 5)
-        Assert.Equal({ids(2)}, typePage.xAttachment.Cast(Of xAttachmentDataSet.xAttachmentRow)().Select(Function(r) r.AttachmentID))
+        Assert.Equal({ids(2)}, Keys(typePage))
         Assert.Equal(2, adapter.GetRecordCountByAttachmentTypeID(2))
 
         Dim reader As New xAttachmentDataReader()
@@ -73,7 +73,7 @@ Public Class ChildTableTests
         saved.ptPatientStage.AddptPatientStageRow(2, 2, #3/6/2026#, #4/6/2026#, 2, "third")
         saved.ptPatientStage.AddptPatientStageRow(2, 1, #3/7/2026#, #4/7/2026#, 1, "fourth")
         adapter.Update(saved)
-        Dim ids As Long() = saved.ptPatientStage.Cast(Of ptPatientStageDataSet.ptPatientStageRow)().Select(Function(r) r.PatientStageID).ToArray()
+        Dim ids As Long() = Keys(saved)
         saved.ptPatientStage.FindByPatientStageID(ids(0)).PatientStageNote = "changed"
         saved.ptPatientStage.FindByPatientStageID(ids(3)).Delete()
         adapter.Update(saved)
@@ -91,14 +91,14 @@ Public Class ChildTableTests
         adapter.FillPage(page, 2, 5)
         Assert.Equal({ids(2)}, Keys(page))
 
-        Assert.Equal({ids(0), ids(1)}, Keys(Filled(Sub(d) adapter.FillByPatientID(d, 1))))
-        Assert.Equal({ids(1)}, Keys(Filled(Sub(d) adapter.FillPageByPatientID(d, 1, 1, 5))))
+        Assert.Equal({ids(0), ids(1)}, Keys(Filled(New ptPatientStageDataSet(), Sub(d) adapter.FillByPatientID(d, 1))))
+        Assert.Equal({ids(1)}, Keys(Filled(New ptPatientStageDataSet(), Sub(d) adapter.FillPageByPatientID(d, 1, 1, 5))))
         Assert.Equal(2, adapter.GetRecordCountByPatientID(1))
-        Assert.Equal({ids(1), ids(2)}, Keys(Filled(Sub(d) adapter.FillByStageID(d, 2))))
-        Assert.Equal({ids(1)}, Keys(Filled(Sub(d) adapter.FillPageByStageID(d, 2, 0, 1))))
+        Assert.Equal({ids(1), ids(2)}, Keys(Filled(New ptPatientStageDataSet(), Sub(d) adapter.FillByStageID(d, 2))))
+        Assert.Equal({ids(1)}, Keys(Filled(New ptPatientStageDataSet(), Sub(d) adapter.FillPageByStageID(d, 2, 0, 1))))
         Assert.Equal(1, adapter.GetRecordCountByStageID(1))
-        Assert.Equal({ids(0)}, Keys(Filled(Sub(d) adapter.FillByOutcomeID(d, 1))))
-        Assert.Equal({ids(2)}, Keys(Filled(Sub(d) adapter.FillPageByOutcomeID(d, 2, 1, 5))))
+        Assert.Equal({ids(0)}, Keys(Filled(New ptPatientStageDataSet(), Sub(d) adapter.FillByOutcomeID(d, 1))))
+        Assert.Equal({ids(2)}, Keys(Filled(New ptPatientStageDataSet(), Sub(d) adapter.FillPageByOutcomeID(d, 2, 1, 5))))
         Assert.Equal(2, adapter.GetRecordCountByOutcomeID(2))
 
         Dim reader As New ptPatientStageDataReader()
@@ -122,16 +122,6 @@ Public Class ChildTableTests
         Assert.Throws(Of ptPatientStageDataAdapter.ptStageForeignKeyNotFoundException)(Sub() adapter.Update(orphan))
     End Sub
 
-    Private Shared Function Filled(ByVal fill As Action(Of ptPatientStageDataSet)) As ptPatientStageDataSet
-        Dim data As New ptPatientStageDataSet()
-        fill(data)
-        Return data
-    End Function
-
-    Private Shared Function Keys(ByVal data As ptPatientStageDataSet) As Long()
-        Return data.ptPatientStage.Cast(Of ptPatientStageDataSet.ptPatientStageRow)().Select(Function(r) r.PatientStageID).ToArray()
-    End Function
-
     <Fact>
     Public Sub ptPatientTherapyInfoSavesChangesDeletesFillsByIndexAndReads()
         TestDatabase.Create()
@@ -154,9 +144,9 @@ Public Class ChildTableTests
             saved.ptPatientTherapyInfo.AddptPatientTherapyInfoRow(row)
         Next
         adapter.Update(saved)
-        Dim ids As Long() = TherapyKeys(saved)
+        Dim ids As Long() = Keys(saved)
         ' Empty numeric fields read back as zero, so rows are changed as read, not as saved.
-        saved = Therapy(Sub(d) adapter.Fill(d))
+        saved = Filled(New ptPatientTherapyInfoDataSet(), Sub(d) adapter.Fill(d))
         saved.ptPatientTherapyInfo.FindByPatientTherapyInfoID(ids(0)).PatientTherapyInfoPressure = "changed"
         saved.ptPatientTherapyInfo.FindByPatientTherapyInfoID(ids(3)).Delete()
         adapter.Update(saved)
@@ -170,16 +160,16 @@ Public Class ChildTableTests
         Assert.True(adapter.FillByPatientTherapyInfoID(one, ids(1)))
         Assert.Equal("P1", one.ptPatientTherapyInfo(0).PatientTherapyInfoPressure)
         Assert.Throws(Of ptPatientTherapyInfoDataAdapter.ptPatientTherapyInfoNotFoundException)(Sub() adapter.Fill(New ptPatientTherapyInfoDataSet(), ids(3)))
-        Assert.Equal({ids(2)}, TherapyKeys(Therapy(Sub(d) adapter.FillPage(d, 2, 5))))
+        Assert.Equal({ids(2)}, Keys(Filled(New ptPatientTherapyInfoDataSet(), Sub(d) adapter.FillPage(d, 2, 5))))
 
-        Assert.Equal({ids(0), ids(1)}, TherapyKeys(Therapy(Sub(d) adapter.FillByPatientID(d, 1))))
-        Assert.Equal({ids(1)}, TherapyKeys(Therapy(Sub(d) adapter.FillPageByPatientID(d, 1, 1, 5))))
+        Assert.Equal({ids(0), ids(1)}, Keys(Filled(New ptPatientTherapyInfoDataSet(), Sub(d) adapter.FillByPatientID(d, 1))))
+        Assert.Equal({ids(1)}, Keys(Filled(New ptPatientTherapyInfoDataSet(), Sub(d) adapter.FillPageByPatientID(d, 1, 1, 5))))
         Assert.Equal(1, adapter.GetRecordCountByPatientID(2))
-        Assert.Equal({ids(1), ids(2)}, TherapyKeys(Therapy(Sub(d) adapter.FillByMachineID(d, 2))))
-        Assert.Equal({ids(2)}, TherapyKeys(Therapy(Sub(d) adapter.FillPageByMachineID(d, 2, 1, 1))))
+        Assert.Equal({ids(1), ids(2)}, Keys(Filled(New ptPatientTherapyInfoDataSet(), Sub(d) adapter.FillByMachineID(d, 2))))
+        Assert.Equal({ids(2)}, Keys(Filled(New ptPatientTherapyInfoDataSet(), Sub(d) adapter.FillPageByMachineID(d, 2, 1, 1))))
         Assert.Equal(1, adapter.GetRecordCountByMachineID(1))
-        Assert.Equal({ids(0), ids(2)}, TherapyKeys(Therapy(Sub(d) adapter.FillByHumidifierID(d, 1))))
-        Assert.Equal({ids(0)}, TherapyKeys(Therapy(Sub(d) adapter.FillPageByHumidifierID(d, 1, 0, 1))))
+        Assert.Equal({ids(0), ids(2)}, Keys(Filled(New ptPatientTherapyInfoDataSet(), Sub(d) adapter.FillByHumidifierID(d, 1))))
+        Assert.Equal({ids(0)}, Keys(Filled(New ptPatientTherapyInfoDataSet(), Sub(d) adapter.FillPageByHumidifierID(d, 1, 0, 1))))
         Assert.Equal(1, adapter.GetRecordCountByHumidifierID(2))
 
         Dim reader As New ptPatientTherapyInfoDataReader()
@@ -208,14 +198,16 @@ Public Class ChildTableTests
         Assert.Throws(Of ptPatientTherapyInfoDataAdapter.ptMachineForeignKeyNotFoundException)(Sub() adapter.Update(orphan))
     End Sub
 
-    Private Shared Function Therapy(ByVal fill As Action(Of ptPatientTherapyInfoDataSet)) As ptPatientTherapyInfoDataSet
-        Dim data As New ptPatientTherapyInfoDataSet()
+    Private Shared Function Filled(Of T As DataSet)(ByVal data As T, ByVal fill As Action(Of T)) As T
         fill(data)
         Return data
     End Function
 
-    Private Shared Function TherapyKeys(ByVal data As ptPatientTherapyInfoDataSet) As Long()
-        Return data.ptPatientTherapyInfo.Cast(Of ptPatientTherapyInfoDataSet.ptPatientTherapyInfoRow)().Select(Function(r) r.PatientTherapyInfoID).ToArray()
+    ''' <summary>
+    ''' The keys, first column of the DataSet's table, in the order the rows were loaded.
+    ''' </summary>
+    Private Shared Function Keys(ByVal data As DataSet) As Long()
+        Return data.Tables(0).Rows.Cast(Of DataRow)().Select(Function(r) CLng(r(0))).ToArray()
     End Function
 
 End Class

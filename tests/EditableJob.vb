@@ -72,6 +72,18 @@ Public Module EditableJob
         Return keys
     End Function
 
+    ''' <summary>
+    ''' After the given statement makes a row of another table name the row with this key, deleting
+    ''' it is refused with the given exception.
+    ''' </summary>
+    Public Sub RefusesDeletingANamedRow(ByVal adapter As Object, ByVal data As DataSet, ByVal table As String, ByVal key As Object,
+                                        ByVal namingSql As String, ByVal refused As Type)
+        adapter.Fill(data)
+        TestDatabase.Execute(namingSql)
+        data.Tables(table).Rows.Find(key).Delete()
+        Assert.IsType(refused, Record.Exception(Sub() adapter.Update(data)))
+    End Sub
+
     Public Function Column(ByVal table As DataTable, ByVal name As String) As List(Of Object)
         Return table.Rows.Cast(Of DataRow)().Select(Function(r) r(name)).ToList()
     End Function

@@ -3,10 +3,6 @@
 ''' </summary>
 Public Class SearchTests
 
-    Private Shared Function Column(ByVal table As DataTable, ByVal name As String) As Object()
-        Return table.Rows.Cast(Of DataRow)().Select(Function(r) r(name)).ToArray()
-    End Function
-
     <Fact>
     Public Sub sCompaniesFindsCompaniesByCodeAndName()
         TestDatabase.Create()

@@ -12,11 +12,9 @@ Public Class WrittenDataSetTests
         Dim keys As Object() = Run(adapter, Function() New xAddressTypesDataSet(), Function() New xAddressTypesDataReader(), "xAddressTypes", "AddressTypeID", "AddressTypeName", "changed",
             GetType(xAddressTypesDataAdapter.xAddressTypesNotFoundException),
             Values("AddressTypeName", "Home", "AddressTypeShow", True), Values("AddressTypeName", "Work", "AddressTypeShow", True), Values("AddressTypeName", "Post", "AddressTypeShow", False))
-        Dim types As New xAddressTypesDataSet()
-        adapter.Fill(types)
-        TestDatabase.Execute("INSERT INTO [xAddresses] ([AddressLine1], [AddressTypeID]) VALUES ('1 Main St', " & keys(1) & ")")
-        types.xAddressTypes.FindByAddressTypeID(keys(1)).Delete()
-        Assert.Throws(Of xAddressTypesDataAdapter.xAddressesInvalidDeleteException)(Sub() adapter.Update(types))
+        RefusesDeletingANamedRow(adapter, New xAddressTypesDataSet(), "xAddressTypes", keys(1),
+            "INSERT INTO [xAddresses] ([AddressLine1], [AddressTypeID]) VALUES ('1 Main St', " & keys(1) & ")",
+            GetType(xAddressTypesDataAdapter.xAddressesInvalidDeleteException))
     End Sub
 
     <Fact>
@@ -26,11 +24,9 @@ Public Class WrittenDataSetTests
         Dim keys As Object() = Run(adapter, Function() New xAttachmentTypeDataSet(), Function() New xAttachmentTypeDataReader(), "xAttachmentType", "AttachmentTypeID", "AttachmentTypeDescription", "changed",
             GetType(xAttachmentTypeDataAdapter.xAttachmentTypeNotFoundException),
             Values("AttachmentTypeDescription", "Letter", "AttachmentTypeIsActive", True), Values("AttachmentTypeDescription", "Scan", "AttachmentTypeIsActive", True), Values("AttachmentTypeDescription", "Photo", "AttachmentTypeIsActive", True))
-        Dim types As New xAttachmentTypeDataSet()
-        adapter.Fill(types)
-        TestDatabase.Execute("INSERT INTO [xAttachment] ([ForeignID], [AttachmentFileName], [AttachmentTypeID]) VALUES (1, 'a.pdf', " & keys(1) & ")")
-        types.xAttachmentType.FindByAttachmentTypeID(keys(1)).Delete()
-        Assert.Throws(Of xAttachmentTypeDataAdapter.xAttachmentInvalidDeleteException)(Sub() adapter.Update(types))
+        RefusesDeletingANamedRow(adapter, New xAttachmentTypeDataSet(), "xAttachmentType", keys(1),
+            "INSERT INTO [xAttachment] ([ForeignID], [AttachmentFileName], [AttachmentTypeID]) VALUES (1, 'a.pdf', " & keys(1) & ")",
+            GetType(xAttachmentTypeDataAdapter.xAttachmentInvalidDeleteException))
     End Sub
 
     <Fact>
@@ -54,11 +50,9 @@ Public Class WrittenDataSetTests
         Dim keys As Object() = Run(adapter, Function() New xCountriesDataSet(), Function() New xCountriesDataReader(), "xCountries", "CountryID", "CountryName", "changed",
             GetType(xCountriesDataAdapter.xCountriesNotFoundException),
             Values("CountryCode", "AU", "CountryName", "Australia"), Values("CountryCode", "NZ", "CountryName", "New Zealand"), Values("CountryCode", "FJ", "CountryName", "Fiji"))
-        Dim countries As New xCountriesDataSet()
-        adapter.Fill(countries)
-        TestDatabase.Execute("INSERT INTO [xAddresses] ([AddressLine1], [CountryID]) VALUES ('1 Main St', " & keys(1) & ")")
-        countries.xCountries.FindByCountryID(keys(1)).Delete()
-        Assert.Throws(Of xCountriesDataAdapter.xAddressesInvalidDeleteException)(Sub() adapter.Update(countries))
+        RefusesDeletingANamedRow(adapter, New xCountriesDataSet(), "xCountries", keys(1),
+            "INSERT INTO [xAddresses] ([AddressLine1], [CountryID]) VALUES ('1 Main St', " & keys(1) & ")",
+            GetType(xCountriesDataAdapter.xAddressesInvalidDeleteException))
     End Sub
 
     <Fact>
@@ -76,11 +70,9 @@ Public Class WrittenDataSetTests
         Dim keys As Object() = Run(adapter, Function() New xDepartmentDataSet(), Function() New xDepartmentDataReader(), "xDepartment", "DepartmentID", "DepartmentName", "changed",
             GetType(xDepartmentDataAdapter.xDepartmentNotFoundException),
             Values("DepartmentCode", "SL", "DepartmentName", "Sleep", "DepartmentIsActive", True), Values("DepartmentCode", "RE", "DepartmentName", "Respiratory", "DepartmentIsActive", True), Values("DepartmentCode", "AD", "DepartmentName", "Admin", "DepartmentIsActive", False))
-        Dim departments As New xDepartmentDataSet()
-        adapter.Fill(departments)
-        TestDatabase.Execute("INSERT INTO [xContacts] ([ContactFirstName], [DepartmentID]) VALUES ('Ann', " & keys(1) & ")")
-        departments.xDepartment.FindByDepartmentID(keys(1)).Delete()
-        Assert.Throws(Of xDepartmentDataAdapter.xContactsInvalidDeleteException)(Sub() adapter.Update(departments))
+        RefusesDeletingANamedRow(adapter, New xDepartmentDataSet(), "xDepartment", keys(1),
+            "INSERT INTO [xContacts] ([ContactFirstName], [DepartmentID]) VALUES ('Ann', " & keys(1) & ")",
+            GetType(xDepartmentDataAdapter.xContactsInvalidDeleteException))
     End Sub
 
     <Fact>
@@ -149,11 +141,9 @@ Public Class WrittenDataSetTests
         Dim keys As Object() = Run(adapter, Function() New xPostcodesDataSet(), Function() New xPostcodesDataReader(), "xPostcodes", "PostcodeID", "PostcodeNumber", "changed",
             GetType(xPostcodesDataAdapter.xPostcodesNotFoundException),
             Values("PostcodeNumber", "3000"), Values("PostcodeNumber", "4000"), Values("PostcodeNumber", "7000"))
-        Dim postcodes As New xPostcodesDataSet()
-        adapter.Fill(postcodes)
-        TestDatabase.Execute("INSERT INTO [xAddresses] ([AddressLine1], [PostcodeID]) VALUES ('1 Main St', " & keys(1) & ")")
-        postcodes.xPostcodes.FindByPostcodeID(keys(1)).Delete()
-        Assert.Throws(Of xPostcodesDataAdapter.xAddressesInvalidDeleteException)(Sub() adapter.Update(postcodes))
+        RefusesDeletingANamedRow(adapter, New xPostcodesDataSet(), "xPostcodes", keys(1),
+            "INSERT INTO [xAddresses] ([AddressLine1], [PostcodeID]) VALUES ('1 Main St', " & keys(1) & ")",
+            GetType(xPostcodesDataAdapter.xAddressesInvalidDeleteException))
     End Sub
 
     <Fact>
@@ -163,11 +153,9 @@ Public Class WrittenDataSetTests
         Dim keys As Object() = Run(adapter, Function() New xSalutationDataSet(), Function() New xSalutationDataReader(), "xSalutation", "SalutationID", "SalutationName", "changed",
             GetType(xSalutationDataAdapter.xSalutationNotFoundException),
             Values("SalutationName", "Mr"), Values("SalutationName", "Ms"), Values("SalutationName", "Dr"))
-        Dim salutations As New xSalutationDataSet()
-        adapter.Fill(salutations)
-        TestDatabase.Execute("INSERT INTO [xContacts] ([ContactFirstName], [SalutationID]) VALUES ('Ann', " & keys(1) & ")")
-        salutations.xSalutation.FindBySalutationID(keys(1)).Delete()
-        Assert.Throws(Of xSalutationDataAdapter.xContactsInvalidDeleteException)(Sub() adapter.Update(salutations))
+        RefusesDeletingANamedRow(adapter, New xSalutationDataSet(), "xSalutation", keys(1),
+            "INSERT INTO [xContacts] ([ContactFirstName], [SalutationID]) VALUES ('Ann', " & keys(1) & ")",
+            GetType(xSalutationDataAdapter.xContactsInvalidDeleteException))
     End Sub
 
     <Fact>
@@ -185,11 +173,9 @@ Public Class WrittenDataSetTests
         Dim keys As Object() = Run(adapter, Function() New xSuburbsDataSet(), Function() New xSuburbsDataReader(), "xSuburbs", "SuburbID", "SuburbName", "changed",
             GetType(xSuburbsDataAdapter.xSuburbsNotFoundException),
             Values("SuburbName", "Carlton"), Values("SuburbName", "Fitzroy"), Values("SuburbName", "Kew"))
-        Dim suburbs As New xSuburbsDataSet()
-        adapter.Fill(suburbs)
-        TestDatabase.Execute("INSERT INTO [xAddresses] ([AddressLine1], [SuburbID]) VALUES ('1 Main St', " & keys(1) & ")")
-        suburbs.xSuburbs.FindBySuburbID(keys(1)).Delete()
-        Assert.Throws(Of xSuburbsDataAdapter.xAddressesInvalidDeleteException)(Sub() adapter.Update(suburbs))
+        RefusesDeletingANamedRow(adapter, New xSuburbsDataSet(), "xSuburbs", keys(1),
+            "INSERT INTO [xAddresses] ([AddressLine1], [SuburbID]) VALUES ('1 Main St', " & keys(1) & ")",
+            GetType(xSuburbsDataAdapter.xAddressesInvalidDeleteException))
     End Sub
 
     <Fact>
@@ -213,11 +199,9 @@ Public Class WrittenDataSetTests
         Assert.Equal({"bob", "cat"}, TestDatabase.ReadColumn(reader.OpenByPrivilegeID(2), "UserName"))
         reader.Close()
 
-        Dim users As New xUsersDataSet()
-        adapter.Fill(users)
-        TestDatabase.Execute("INSERT INTO [xErrorLogging] ([LogDescription], [UserID]) VALUES (1, " & keys(1) & ")")
-        users.xUsers.FindByUserID(keys(1)).Delete()
-        Assert.Throws(Of xUsersDataAdapter.xErrorLoggingInvalidDeleteException)(Sub() adapter.Update(users))
+        RefusesDeletingANamedRow(adapter, New xUsersDataSet(), "xUsers", keys(1),
+            "INSERT INTO [xErrorLogging] ([LogDescription], [UserID]) VALUES (1, " & keys(1) & ")",
+            GetType(xUsersDataAdapter.xErrorLoggingInvalidDeleteException))
     End Sub
 
 End Class
