@@ -466,7 +466,7 @@ Public Class xAddressesDataAdapter
   ''' </summary>
   ''' <param name="dataSet">a <see cref="xAddressesDataSet">xAddressesDataSet</see>
   ''' ...</param>
-  Public Overridable Function Fill(ByVal dataSet As xAddressesDataSet, ByVal addressID As Long) As Integer
+  Public Overridable Function Fill(ByVal dataSet As xAddressesDataSet, ByVal addressID As Long) As Integer Implements IxAddressesDataAdapter.Fill
     ' A missing AddressID raises xAddressesNotFoundException; otherwise the result is always 0.
     If Not FillByAddressID(dataSet, addressID) Then
       Throw New xAddressesNotFoundException(String.Format(CultureInfo.InvariantCulture, resourceManager.GetString("inex"), resourceManagerTables.GetString("xAddresses")))
@@ -479,7 +479,7 @@ Public Class xAddressesDataAdapter
   ''' </summary>
   ''' <param name="dataSet">a <see cref="xAddressesDataSet">xAddressesDataSet</see>
   ''' ...</param>
-  Public Overridable Function Fill(ByVal dataSet As xAddressesDataSet) As Integer
+  Public Overridable Function Fill(ByVal dataSet As xAddressesDataSet) As Integer Implements IxAddressesDataAdapter.Fill
     ' Once GetFillParameters has been called, this overload fills by the AddressID in that
     ' parameter. Its Value must be set to a number first, or the parse throws.
     If Not fillDataParameters Is Nothing Then
@@ -507,7 +507,7 @@ Public Class xAddressesDataAdapter
   ''' </summary>
   ''' <param name="dataSet">a <see cref="xAddressesDataSet">xAddressesDataSet</see>
   ''' ...</param>
-  Public Overridable Function FillByAddressID(ByVal dataSet As xAddressesDataSet, ByVal addressID As Long) As Boolean
+  Public Overridable Function FillByAddressID(ByVal dataSet As xAddressesDataSet, ByVal addressID As Long) As Boolean Implements IxAddressesDataAdapter.FillByAddressID
     InitializeMembers()
     xAddressesSet = CType(dataSet, xAddressesDataSet)
     ' This detached row only carries the key to the scan. If no address matches, it is never
@@ -533,7 +533,7 @@ Public Class xAddressesDataAdapter
   ''' </summary>
   ''' <param name="dataSet">a <see cref="xAddressesDataSet">xAddressesDataSet</see>
   ''' ...</param>
-  Public Overridable Function FillByPostcodeID(ByVal dataSet As xAddressesDataSet, ByVal postcodeID As Long) As Integer
+  Public Overridable Function FillByPostcodeID(ByVal dataSet As xAddressesDataSet, ByVal postcodeID As Long) As Integer Implements IxAddressesDataAdapter.FillByPostcodeID
     InitializeMembers()
     xAddressesSet = CType(dataSet, xAddressesDataSet)
     rowxAddresses = xAddressesSet.xAddresses.NewxAddressesRow
@@ -554,7 +554,7 @@ Public Class xAddressesDataAdapter
   ''' </summary>
   ''' <param name="dataSet">a <see cref="xAddressesDataSet">xAddressesDataSet</see>
   ''' ...</param>
-  Public Overridable Function FillPageByPostcodeID(ByVal dataSet As xAddressesDataSet, ByVal postcodeID As Long, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+  Public Overridable Function FillPageByPostcodeID(ByVal dataSet As xAddressesDataSet, ByVal postcodeID As Long, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxAddressesDataAdapter.FillPageByPostcodeID
     InitializeMembers()
     xAddressesSet = CType(dataSet, xAddressesDataSet)
     rowxAddresses = xAddressesSet.xAddresses.NewxAddressesRow
@@ -575,7 +575,7 @@ Public Class xAddressesDataAdapter
   ''' </summary>
   ''' <param name="postcodeID"></param>
   ''' <remarks>Simply calls the internal record count function (necessary because this may be called from multiple scan methods).</remarks>
-  Public Overridable Function GetRecordCountByPostcodeID(ByVal postcodeID As Long) As Integer
+  Public Overridable Function GetRecordCountByPostcodeID(ByVal postcodeID As Long) As Integer Implements IxAddressesDataAdapter.GetRecordCountByPostcodeID
     Dim theCount As Integer
     Try
       InitializeMembers()
@@ -612,7 +612,7 @@ Public Class xAddressesDataAdapter
   ''' </summary>
   ''' <param name="dataSet">a <see cref="xAddressesDataSet">xAddressesDataSet</see>
   ''' ...</param>
-  Public Overridable Function FillByAddressTypeID(ByVal dataSet As xAddressesDataSet, ByVal addressTypeID As Long) As Integer
+  Public Overridable Function FillByAddressTypeID(ByVal dataSet As xAddressesDataSet, ByVal addressTypeID As Long) As Integer Implements IxAddressesDataAdapter.FillByAddressTypeID
     InitializeMembers()
     xAddressesSet = CType(dataSet, xAddressesDataSet)
     rowxAddresses = xAddressesSet.xAddresses.NewxAddressesRow
@@ -632,7 +632,7 @@ Public Class xAddressesDataAdapter
   ''' </summary>
   ''' <param name="dataSet">a <see cref="xAddressesDataSet">xAddressesDataSet</see>
   ''' ...</param>
-  Public Overridable Function FillPageByAddressTypeID(ByVal dataSet As xAddressesDataSet, ByVal addressTypeID As Long, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+  Public Overridable Function FillPageByAddressTypeID(ByVal dataSet As xAddressesDataSet, ByVal addressTypeID As Long, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxAddressesDataAdapter.FillPageByAddressTypeID
     InitializeMembers()
     xAddressesSet = CType(dataSet, xAddressesDataSet)
     rowxAddresses = xAddressesSet.xAddresses.NewxAddressesRow
@@ -652,7 +652,7 @@ Public Class xAddressesDataAdapter
   ''' </summary>
   ''' <param name="addressTypeID"></param>
   ''' <remarks>Simply calls the internal record count function (necessary because this may be called from multiple scan methods).</remarks>
-  Public Overridable Function GetRecordCountByAddressTypeID(ByVal addressTypeID As Long) As Integer
+  Public Overridable Function GetRecordCountByAddressTypeID(ByVal addressTypeID As Long) As Integer Implements IxAddressesDataAdapter.GetRecordCountByAddressTypeID
     Dim theCount As Integer
     Try
       InitializeMembers()
@@ -686,7 +686,7 @@ Public Class xAddressesDataAdapter
   ''' </summary>
   ''' <param name="dataSet">a <see cref="xAddressesDataSet">xAddressesDataSet</see>
   ''' ...</param>
-  Public Overridable Function FillByStateID(ByVal dataSet As xAddressesDataSet, ByVal stateID As Long) As Integer
+  Public Overridable Function FillByStateID(ByVal dataSet As xAddressesDataSet, ByVal stateID As Long) As Integer Implements IxAddressesDataAdapter.FillByStateID
     InitializeMembers()
     xAddressesSet = CType(dataSet, xAddressesDataSet)
     rowxAddresses = xAddressesSet.xAddresses.NewxAddressesRow
@@ -706,7 +706,7 @@ Public Class xAddressesDataAdapter
   ''' </summary>
   ''' <param name="dataSet">a <see cref="xAddressesDataSet">xAddressesDataSet</see>
   ''' ...</param>
-  Public Overridable Function FillPageByStateID(ByVal dataSet As xAddressesDataSet, ByVal stateID As Long, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+  Public Overridable Function FillPageByStateID(ByVal dataSet As xAddressesDataSet, ByVal stateID As Long, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxAddressesDataAdapter.FillPageByStateID
     InitializeMembers()
     xAddressesSet = CType(dataSet, xAddressesDataSet)
     rowxAddresses = xAddressesSet.xAddresses.NewxAddressesRow
@@ -726,7 +726,7 @@ Public Class xAddressesDataAdapter
   ''' </summary>
   ''' <param name="stateID"></param>
   ''' <remarks>Simply calls the internal record count function (necessary because this may be called from multiple scan methods).</remarks>
-  Public Overridable Function GetRecordCountByStateID(ByVal stateID As Long) As Integer
+  Public Overridable Function GetRecordCountByStateID(ByVal stateID As Long) As Integer Implements IxAddressesDataAdapter.GetRecordCountByStateID
     Dim theCount As Integer
     Try
       InitializeMembers()
@@ -760,7 +760,7 @@ Public Class xAddressesDataAdapter
   ''' </summary>
   ''' <param name="dataSet">a <see cref="xAddressesDataSet">xAddressesDataSet</see>
   ''' ...</param>
-  Public Overridable Function FillBySuburbID(ByVal dataSet As xAddressesDataSet, ByVal suburbID As Long) As Integer
+  Public Overridable Function FillBySuburbID(ByVal dataSet As xAddressesDataSet, ByVal suburbID As Long) As Integer Implements IxAddressesDataAdapter.FillBySuburbID
     InitializeMembers()
     xAddressesSet = CType(dataSet, xAddressesDataSet)
     rowxAddresses = xAddressesSet.xAddresses.NewxAddressesRow
@@ -780,7 +780,7 @@ Public Class xAddressesDataAdapter
   ''' </summary>
   ''' <param name="dataSet">a <see cref="xAddressesDataSet">xAddressesDataSet</see>
   ''' ...</param>
-  Public Overridable Function FillPageBySuburbID(ByVal dataSet As xAddressesDataSet, ByVal suburbID As Long, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+  Public Overridable Function FillPageBySuburbID(ByVal dataSet As xAddressesDataSet, ByVal suburbID As Long, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxAddressesDataAdapter.FillPageBySuburbID
     InitializeMembers()
     xAddressesSet = CType(dataSet, xAddressesDataSet)
     rowxAddresses = xAddressesSet.xAddresses.NewxAddressesRow
@@ -800,7 +800,7 @@ Public Class xAddressesDataAdapter
   ''' </summary>
   ''' <param name="suburbID"></param>
   ''' <remarks>Simply calls the internal record count function (necessary because this may be called from multiple scan methods).</remarks>
-  Public Overridable Function GetRecordCountBySuburbID(ByVal suburbID As Long) As Integer
+  Public Overridable Function GetRecordCountBySuburbID(ByVal suburbID As Long) As Integer Implements IxAddressesDataAdapter.GetRecordCountBySuburbID
     Dim theCount As Integer
     Try
       InitializeMembers()
@@ -834,7 +834,7 @@ Public Class xAddressesDataAdapter
   ''' </summary>
   ''' <param name="dataSet">a <see cref="xAddressesDataSet">xAddressesDataSet</see>
   ''' ...</param>
-  Public Overridable Function FillByCountryID(ByVal dataSet As xAddressesDataSet, ByVal countryID As Long) As Integer
+  Public Overridable Function FillByCountryID(ByVal dataSet As xAddressesDataSet, ByVal countryID As Long) As Integer Implements IxAddressesDataAdapter.FillByCountryID
     InitializeMembers()
     xAddressesSet = CType(dataSet, xAddressesDataSet)
     rowxAddresses = xAddressesSet.xAddresses.NewxAddressesRow
@@ -854,7 +854,7 @@ Public Class xAddressesDataAdapter
   ''' </summary>
   ''' <param name="dataSet">a <see cref="xAddressesDataSet">xAddressesDataSet</see>
   ''' ...</param>
-  Public Overridable Function FillPageByCountryID(ByVal dataSet As xAddressesDataSet, ByVal countryID As Long, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+  Public Overridable Function FillPageByCountryID(ByVal dataSet As xAddressesDataSet, ByVal countryID As Long, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxAddressesDataAdapter.FillPageByCountryID
     InitializeMembers()
     xAddressesSet = CType(dataSet, xAddressesDataSet)
     rowxAddresses = xAddressesSet.xAddresses.NewxAddressesRow
@@ -874,7 +874,7 @@ Public Class xAddressesDataAdapter
   ''' </summary>
   ''' <param name="countryID"></param>
   ''' <remarks>Simply calls the internal record count function (necessary because this may be called from multiple scan methods).</remarks>
-  Public Overridable Function GetRecordCountByCountryID(ByVal countryID As Long) As Integer
+  Public Overridable Function GetRecordCountByCountryID(ByVal countryID As Long) As Integer Implements IxAddressesDataAdapter.GetRecordCountByCountryID
     Dim theCount As Integer
     Try
       InitializeMembers()
@@ -908,7 +908,7 @@ Public Class xAddressesDataAdapter
   ''' </summary>
   ''' <param name="dataSet">a <see cref="xAddressesDataSet">xAddressesDataSet</see>
   ''' ...</param>
-  Public Overridable Function FillByCompanyID(ByVal dataSet As xAddressesDataSet, ByVal companyID As Long) As Integer
+  Public Overridable Function FillByCompanyID(ByVal dataSet As xAddressesDataSet, ByVal companyID As Long) As Integer Implements IxAddressesDataAdapter.FillByCompanyID
     InitializeMembers()
     xAddressesSet = CType(dataSet, xAddressesDataSet)
     rowxAddresses = xAddressesSet.xAddresses.NewxAddressesRow
@@ -928,7 +928,7 @@ Public Class xAddressesDataAdapter
   ''' </summary>
   ''' <param name="dataSet">a <see cref="xAddressesDataSet">xAddressesDataSet</see>
   ''' ...</param>
-  Public Overridable Function FillPageByCompanyID(ByVal dataSet As xAddressesDataSet, ByVal companyID As Long, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+  Public Overridable Function FillPageByCompanyID(ByVal dataSet As xAddressesDataSet, ByVal companyID As Long, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxAddressesDataAdapter.FillPageByCompanyID
     InitializeMembers()
     xAddressesSet = CType(dataSet, xAddressesDataSet)
     rowxAddresses = xAddressesSet.xAddresses.NewxAddressesRow
@@ -948,7 +948,7 @@ Public Class xAddressesDataAdapter
   ''' </summary>
   ''' <param name="companyID"></param>
   ''' <remarks>Simply calls the internal record count function (necessary because this may be called from multiple scan methods).</remarks>
-  Public Overridable Function GetRecordCountByCompanyID(ByVal companyID As Long) As Integer
+  Public Overridable Function GetRecordCountByCompanyID(ByVal companyID As Long) As Integer Implements IxAddressesDataAdapter.GetRecordCountByCompanyID
     Dim theCount As Integer
     Try
       InitializeMembers()
@@ -990,7 +990,7 @@ Public Class xAddressesDataAdapter
     End If
   End Function
 
-  Public Overridable Function FillPage(ByVal dataSet As xAddressesDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+  Public Overridable Function FillPage(ByVal dataSet As xAddressesDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxAddressesDataAdapter.FillPage
     InitializeMembers()
     xAddressesSet = CType(dataSet, xAddressesDataSet)
     Try
@@ -1007,7 +1007,7 @@ Public Class xAddressesDataAdapter
   ''' Returns the record count obtained from the Select.
   ''' </summary>
   ''' <remarks>Simply calls the internal record count function (necessary because this may be called from multiple scan methods).</remarks>
-  Public Overridable Function GetRecordCount() As Integer
+  Public Overridable Function GetRecordCount() As Integer Implements IxAddressesDataAdapter.GetRecordCount
     Dim theCount As Integer
     Try
       InitializeMembers()

@@ -112,7 +112,7 @@ Public Class xCompaniesDataAdapter
     ''' </summary>
     ''' <param name="companyID">Value for the CompanyID column to be filled in</param>
     ''' <returns>Always 0</returns>
-    Public Overridable Function Fill(ByVal dataSet As xCompaniesDataSet, ByVal companyID As Int64) As Integer
+    Public Overridable Function Fill(ByVal dataSet As xCompaniesDataSet, ByVal companyID As Int64) As Integer Implements IxCompaniesDataAdapter.Fill
 
         If (Not FillByCompanyID(dataSet, companyID)) Then
             ' FillByCompanyID returned False, meaning no row has this CompanyID.
@@ -161,7 +161,7 @@ Public Class xCompaniesDataAdapter
     ''' <param name="companyID">The CompanyID column to be filled in</param>
     ''' <param name="dataSet">An xCompaniesDataSet instance.</param>
     ''' <returns>True if a row existed in the table, false if no rows exist with the specified key values</returns>
-    Public Overridable Function FillByCompanyID(ByVal dataSet As xCompaniesDataSet, ByVal companyID As Int64) As Boolean
+    Public Overridable Function FillByCompanyID(ByVal dataSet As xCompaniesDataSet, ByVal companyID As Int64) As Boolean Implements IxCompaniesDataAdapter.FillByCompanyID
         Me.InitializeMembers()
         Me.xCompaniesSet = dataSet
         ' A detached row holding only the key. The scan reads CompanyID from it for
@@ -194,7 +194,7 @@ Public Class xCompaniesDataAdapter
     ''' <param name="companyTypeID">The CompanyTypeID column to be filled in</param>
     ''' <param name="dataSet">An xCompaniesDataSet instance.</param>
     ''' <returns>Always 0</returns>
-    Public Overridable Function FillByCompanyTypeID(ByVal dataSet As xCompaniesDataSet, ByVal companyTypeID As Int64) As Integer
+    Public Overridable Function FillByCompanyTypeID(ByVal dataSet As xCompaniesDataSet, ByVal companyTypeID As Int64) As Integer Implements IxCompaniesDataAdapter.FillByCompanyTypeID
         Me.InitializeMembers()
         Me.xCompaniesSet = dataSet
         Me.rowxCompanies = Me.xCompaniesSet.xCompanies.NewxCompaniesRow
@@ -223,7 +223,7 @@ Public Class xCompaniesDataAdapter
     ''' <param name="companyTypeID">The CompanyTypeID column to be filled in</param>
     ''' <param name="dataSet">An xCompaniesDataSet instance.</param>
     ''' <returns>Always 0</returns>
-    Public Overridable Function FillPageByCompanyTypeID(ByVal dataSet As xCompaniesDataSet, ByVal companyTypeID As Int64, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+    Public Overridable Function FillPageByCompanyTypeID(ByVal dataSet As xCompaniesDataSet, ByVal companyTypeID As Int64, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxCompaniesDataAdapter.FillPageByCompanyTypeID
         Me.InitializeMembers()
         Me.xCompaniesSet = dataSet
         Me.rowxCompanies = Me.xCompaniesSet.xCompanies.NewxCompaniesRow
@@ -243,7 +243,7 @@ Public Class xCompaniesDataAdapter
         Return 0
     End Function
 
-    Public Overridable Function GetRecordCountByCompanyTypeID(ByVal companyTypeID As Int64) As Integer
+    Public Overridable Function GetRecordCountByCompanyTypeID(ByVal companyTypeID As Int64) As Integer Implements IxCompaniesDataAdapter.GetRecordCountByCompanyTypeID
         Try
             Me.InitializeMembers()
             Return Me.GetInternalRecordCountByCompanyTypeID(companyTypeID)
@@ -298,7 +298,7 @@ Public Class xCompaniesDataAdapter
     '''from startRow to the end is retrieved. Pass -1 to retrieve all rows.</param>
     ''' <returns>Always 0</returns>
     ''' <remarks>All rows starting from key values set up in the current xCompaniesDataSet.xCompanies will be selected.</remarks>
-    Public Overridable Function FillPage(ByVal dataSet As xCompaniesDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+    Public Overridable Function FillPage(ByVal dataSet As xCompaniesDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxCompaniesDataAdapter.FillPage
 
         Me.InitializeMembers()
 

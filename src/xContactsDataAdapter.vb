@@ -69,7 +69,7 @@ Public Class xContactsDataAdapter
 	''' A transaction set here is passed to GetReadWriteConnection in Update, and it takes
 	''' precedence over the thread-slot transaction.
 	''' </summary>
-	Public Property Transaction() As IDbTransaction Implements IxContactsDataAdapter.Transaction
+	Public Property Transaction() As IDbTransaction
 		Get
 			Return Me.daCurrentTransaction
 		End Get
@@ -130,7 +130,7 @@ Public Class xContactsDataAdapter
 		Return Fill(dataSet, CType(dataRecord("ContactID"), Int64))
 	End Function
 
-	Public Overridable Function Fill(ByVal dataSet As xContactsDataSet, ByVal contactID As Int64) As Integer
+	Public Overridable Function Fill(ByVal dataSet As xContactsDataSet, ByVal contactID As Int64) As Integer Implements IxContactsDataAdapter.Fill
 		If Not FillByContactID(dataSet, contactID) Then
 			Throw New xContactsNotFoundException(String.Format(CultureInfo.InvariantCulture, resourceManager.GetString("inex"), resourceManagerTables.GetString("xContacts")))
 		End If
@@ -139,7 +139,7 @@ Public Class xContactsDataAdapter
 	End Function
 
 
-	Public Overridable Function Fill(ByVal dataSet As xContactsDataSet) As Integer
+	Public Overridable Function Fill(ByVal dataSet As xContactsDataSet) As Integer Implements IxContactsDataAdapter.Fill
 		If Not fillDataParameters Is Nothing Then
 			' This branch runs only after GetFillParameters was called. The first parameter's
 			' Value must then hold a number, because a Nothing value or non-numeric text throws. A
@@ -159,7 +159,7 @@ Public Class xContactsDataAdapter
 		Return 0
 	End Function
 
-	Public Overridable Function FillByContactID(ByVal dataSet As xContactsDataSet, ByVal contactID As Int64) As Boolean
+	Public Overridable Function FillByContactID(ByVal dataSet As xContactsDataSet, ByVal contactID As Int64) As Boolean Implements IxContactsDataAdapter.FillByContactID
 		InitializeMembers()
 		Me.xContactsSet = dataSet
 		' This row is never added to the table. It only carries the ContactID the scan binds as
@@ -181,7 +181,7 @@ Public Class xContactsDataAdapter
 		Return True
 	End Function
 
-	Public Overridable Function FillByCompanyID(ByVal dataSet As xContactsDataSet, ByVal companyID As Int64) As Integer
+	Public Overridable Function FillByCompanyID(ByVal dataSet As xContactsDataSet, ByVal companyID As Int64) As Integer Implements IxContactsDataAdapter.FillByCompanyID
 		InitializeMembers()
 		Me.xContactsSet = dataSet
 		rowxContacts = xContactsSet.xContacts.NewxContactsRow()
@@ -200,7 +200,7 @@ Public Class xContactsDataAdapter
 	''' startRow is the number of rows to skip, counted from zero. For example, startRow = 20 with
 	''' maxRows = 10 gives the 21st to 30th contacts of the company by ContactID.
 	''' </summary>
-	Public Overridable Function FillPageByCompanyID(ByVal dataSet As xContactsDataSet, ByVal companyID As Int64, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+	Public Overridable Function FillPageByCompanyID(ByVal dataSet As xContactsDataSet, ByVal companyID As Int64, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxContactsDataAdapter.FillPageByCompanyID
 		InitializeMembers()
 		Me.xContactsSet = dataSet
 		rowxContacts = xContactsSet.xContacts.NewxContactsRow()
@@ -216,7 +216,7 @@ Public Class xContactsDataAdapter
 	End Function
 
 
-	Public Overridable Function GetRecordCountByCompanyID(ByVal companyID As Int64) As Integer
+	Public Overridable Function GetRecordCountByCompanyID(ByVal companyID As Int64) As Integer Implements IxContactsDataAdapter.GetRecordCountByCompanyID
 		' The Finally disposes the DataStore even when the count fails.
 		Try
 			InitializeMembers()
@@ -248,7 +248,7 @@ Public Class xContactsDataAdapter
 		Return recordCount
 	End Function
 
-	Public Overridable Function FillBySalutationID(ByVal dataSet As xContactsDataSet, ByVal salutationID As Int64) As Integer
+	Public Overridable Function FillBySalutationID(ByVal dataSet As xContactsDataSet, ByVal salutationID As Int64) As Integer Implements IxContactsDataAdapter.FillBySalutationID
 		InitializeMembers()
 		Me.xContactsSet = dataSet
 		rowxContacts = xContactsSet.xContacts.NewxContactsRow()
@@ -263,7 +263,7 @@ Public Class xContactsDataAdapter
 		Return 0
 	End Function
 
-	Public Overridable Function FillPageBySalutationID(ByVal dataSet As xContactsDataSet, ByVal salutationID As Int64, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+	Public Overridable Function FillPageBySalutationID(ByVal dataSet As xContactsDataSet, ByVal salutationID As Int64, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxContactsDataAdapter.FillPageBySalutationID
 		InitializeMembers()
 		Me.xContactsSet = dataSet
 		rowxContacts = xContactsSet.xContacts.NewxContactsRow()
@@ -279,7 +279,7 @@ Public Class xContactsDataAdapter
 	End Function
 
 
-	Public Overridable Function GetRecordCountBySalutationID(ByVal salutationID As Int64) As Integer
+	Public Overridable Function GetRecordCountBySalutationID(ByVal salutationID As Int64) As Integer Implements IxContactsDataAdapter.GetRecordCountBySalutationID
 		Try
 			InitializeMembers()
 			Return GetInternalRecordCountBySalutationID(salutationID)
@@ -310,7 +310,7 @@ Public Class xContactsDataAdapter
 		Return recordCount
 	End Function
 
-	Public Overridable Function FillByDepartmentID(ByVal dataSet As xContactsDataSet, ByVal departmentID As Int64) As Integer
+	Public Overridable Function FillByDepartmentID(ByVal dataSet As xContactsDataSet, ByVal departmentID As Int64) As Integer Implements IxContactsDataAdapter.FillByDepartmentID
 		InitializeMembers()
 		Me.xContactsSet = dataSet
 		rowxContacts = xContactsSet.xContacts.NewxContactsRow()
@@ -325,7 +325,7 @@ Public Class xContactsDataAdapter
 		Return 0
 	End Function
 
-	Public Overridable Function FillPageByDepartmentID(ByVal dataSet As xContactsDataSet, ByVal departmentID As Int64, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+	Public Overridable Function FillPageByDepartmentID(ByVal dataSet As xContactsDataSet, ByVal departmentID As Int64, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxContactsDataAdapter.FillPageByDepartmentID
 		InitializeMembers()
 		Me.xContactsSet = dataSet
 		rowxContacts = xContactsSet.xContacts.NewxContactsRow()
@@ -341,7 +341,7 @@ Public Class xContactsDataAdapter
 	End Function
 
 
-	Public Overridable Function GetRecordCountByDepartmentID(ByVal departmentID As Int64) As Integer
+	Public Overridable Function GetRecordCountByDepartmentID(ByVal departmentID As Int64) As Integer Implements IxContactsDataAdapter.GetRecordCountByDepartmentID
 		Try
 			InitializeMembers()
 			Return GetInternalRecordCountByDepartmentID(departmentID)
@@ -387,7 +387,7 @@ Public Class xContactsDataAdapter
 		End If
 	End Function
 
-	Public Overridable Function FillPage(ByVal dataSet As xContactsDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+	Public Overridable Function FillPage(ByVal dataSet As xContactsDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxContactsDataAdapter.FillPage
 		InitializeMembers()
 		Me.xContactsSet = dataSet
 		Try
@@ -401,7 +401,7 @@ Public Class xContactsDataAdapter
 	End Function
 
 
-	Public Overridable Function GetRecordCount() As Integer
+	Public Overridable Function GetRecordCount() As Integer Implements IxContactsDataAdapter.GetRecordCount
 		Try
 			InitializeMembers()
 			Return GetInternalRecordCount()

@@ -25,6 +25,8 @@ Namespace Deklarit.Data
         DuplicateKey = AcceptDuplicates
         DuplicateKeyError = AcceptDuplicates
         Duplicates = AcceptDuplicates
+        DuplicatedKey = AcceptDuplicates
+        UniqueIndexError = AcceptDuplicates
         ErrDupKey = AcceptDuplicates
         IgnoreDupKeys = AcceptDuplicates
         IgnoreRowAlreadyExists = AcceptDuplicates
@@ -32,6 +34,7 @@ Namespace Deklarit.Data
         IgnoreMissing = 1
         AcceptOneEmptyRow = IgnoreMissing
         NoDataFound = IgnoreMissing
+        NoRecordError = IgnoreMissing
         NotFound = IgnoreMissing
         NotFoundIgnore = IgnoreMissing
         NotFoundOnDelete = IgnoreMissing
@@ -43,6 +46,8 @@ Namespace Deklarit.Data
         ForeignKeyError = ForeignKey
         ForeignKeyInsert = ForeignKey
         ForeignKeyMask = ForeignKey
+        ForeignKeyViolation = ForeignKey
+        FkNotFound = ForeignKey
         HasForeignKey = ForeignKey
         HasForeignKeyCheck = ForeignKey
         InvalidDelete = ForeignKey
@@ -55,6 +60,7 @@ Namespace Deklarit.Data
         ReadsIdentity = 4
         AutoIncrementError = ReadsIdentity
         CheckAutoNumber = ReadsIdentity
+        GetAutoincrementValue = ReadsIdentity
         HasReadResult = ReadsIdentity
         HasReadback = ReadsIdentity
         ''' <summary>A null parameter is an error; carried, not acted on.</summary>

@@ -74,6 +74,19 @@ Namespace Deklarit.Utils
         End Function
     End Class
 
+    Public NotInheritable Class BlobUtil
+        Private Sub New()
+        End Sub
+
+        ''' <summary>
+        ''' Compares a kept value with stored bytes by content; Nothing and DBNull stand for no bytes.
+        ''' </summary>
+        Public Shared Function IsEqual(ByVal value As Object, ByVal stored As Byte()) As Boolean
+            Dim kept As Byte() = If(TryCast(value, Byte()), New Byte() {})
+            Return kept.AsSpan().SequenceEqual(If(stored, New Byte() {}))
+        End Function
+    End Class
+
     Public NotInheritable Class DateTimeUtil
         Private Sub New()
         End Sub

@@ -84,6 +84,24 @@ Public Module EditableJob
         Assert.IsType(refused, Record.Exception(Sub() adapter.Update(data)))
     End Sub
 
+    ''' <summary>
+    ''' FillBy, FillPageBy (past the first row), GetRecordCountBy and the reader's OpenBy of one index
+    ''' give the rows with these values of the field, in key order.
+    ''' </summary>
+    Public Sub ByIndex(ByVal adapter As Object, ByVal newSet As Func(Of DataSet), ByVal newReader As Func(Of Object), ByVal table As String,
+                       ByVal index As String, ByVal value As Object, ByVal field As String, ByVal ParamArray expected As Object())
+        Dim found As DataSet = newSet()
+        CallByName(adapter, "FillBy" & index, CallType.Method, found, value)
+        Assert.Equal(expected, Column(found.Tables(table), field))
+        Dim page As DataSet = newSet()
+        CallByName(adapter, "FillPageBy" & index, CallType.Method, page, value, 1, 5)
+        Assert.Equal(expected.Skip(1), Column(page.Tables(table), field))
+        Assert.Equal(expected.Length, CInt(CallByName(adapter, "GetRecordCountBy" & index, CallType.Method, value)))
+        Dim reader As Object = newReader()
+        Assert.Equal(expected, TestDatabase.ReadColumn(CallByName(reader, "OpenBy" & index, CallType.Method, value), field))
+        reader.Close()
+    End Sub
+
     Public Function Column(ByVal table As DataTable, ByVal name As String) As List(Of Object)
         Return table.Rows.Cast(Of DataRow)().Select(Function(r) r(name)).ToList()
     End Function
