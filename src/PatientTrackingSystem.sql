@@ -106,6 +106,34 @@ CREATE TABLE [ptPatient] (
     [SiteID] BIGINT NOT NULL REFERENCES [ptSite] ([SiteID])
 );
 
+CREATE TABLE [ptPatientAHI] (
+    [PatientAHIID] BIGINT IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    [AHI] MONEY NULL,
+    [PatientAHIDate] DATETIME NULL,
+    [PatientID] BIGINT NOT NULL REFERENCES [ptPatient] ([PatientID])
+);
+
+CREATE TABLE [ptPatientBMI] (
+    [PatientBMIID] BIGINT IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    [BMI] MONEY NULL,
+    [PatientBMIDate] DATETIME NULL,
+    [PatientID] BIGINT NOT NULL REFERENCES [ptPatient] ([PatientID])
+);
+
+CREATE TABLE [ptPatientBerlinPos] (
+    [PatientBerlinPosID] BIGINT IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    [BerlinPos] INT NULL,
+    [PatientBerlinPosDate] DATETIME NULL,
+    [PatientID] BIGINT NOT NULL REFERENCES [ptPatient] ([PatientID])
+);
+
+CREATE TABLE [ptPatientESS] (
+    [PatientESSID] BIGINT IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    [ESS] MONEY NULL,
+    [PatientESSDate] DATETIME NULL,
+    [PatientID] BIGINT NOT NULL REFERENCES [ptPatient] ([PatientID])
+);
+
 CREATE TABLE [ptPatientStage] (
     [PatientStageID] BIGINT IDENTITY(1,1) NOT NULL PRIMARY KEY,
     [PatientStageDate] DATETIME NULL,

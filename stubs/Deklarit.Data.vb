@@ -27,6 +27,8 @@ Namespace Deklarit.Data
         Duplicates = AcceptDuplicates
         DuplicatedKey = AcceptDuplicates
         UniqueIndexError = AcceptDuplicates
+        NoDupRetrieve = AcceptDuplicates
+        IgnoreNullError = AcceptDuplicates
         ErrDupKey = AcceptDuplicates
         IgnoreDupKeys = AcceptDuplicates
         IgnoreRowAlreadyExists = AcceptDuplicates
@@ -35,6 +37,7 @@ Namespace Deklarit.Data
         AcceptOneEmptyRow = IgnoreMissing
         NoDataFound = IgnoreMissing
         NoRecordError = IgnoreMissing
+        ForceNoCheckRowCount = IgnoreMissing
         NotFound = IgnoreMissing
         NotFoundIgnore = IgnoreMissing
         NotFoundOnDelete = IgnoreMissing
@@ -48,6 +51,10 @@ Namespace Deklarit.Data
         ForeignKeyMask = ForeignKey
         ForeignKeyViolation = ForeignKey
         FkNotFound = ForeignKey
+        ForceIntegrityCheck = ForeignKey
+        NoFKRetrieve = ForeignKey
+        IgnoreArithmeticError = ForeignKey
+        Violation = ForeignKey
         HasForeignKey = ForeignKey
         HasForeignKeyCheck = ForeignKey
         InvalidDelete = ForeignKey
