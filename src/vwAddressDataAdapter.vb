@@ -429,7 +429,7 @@ Public Class vwAddressDataAdapter
    ''' <summary>
    ''' One DataStore per adapter instance, built from Configuration.ConnectionString.
    ''' </summary>
-   Dim dsDefault As New DataStore(New SqlServerHandler(), "System.Data.SqlClient", Configuration.ConnectionString, DeklaritLibrary.DeklaritTransaction.TransactionSlotName)
+   Dim dsDefault As New DataStore(New SqlServerHandler(), "System.Data.SqlClient", Configuration.ConnectionString, DeklaritTransaction.TransactionSlotName)
 
 
    Private Sub AddRowXaddresses()
@@ -624,7 +624,7 @@ Public Class vwAddressDataAdapter
        m_CompanyID = 0L
        ' A transaction set explicitly is kept. Otherwise the one stored in the named thread
        ' data slot is used, if any.
-       If Me.Transaction Is Nothing Then Me.Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritLibrary.DeklaritTransaction.TransactionSlotName)), System.Data.IDbTransaction)
+       If Me.Transaction Is Nothing Then Me.Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), System.Data.IDbTransaction)
    End Sub
 
 End Class

@@ -562,7 +562,7 @@ Public Class vwLicensesDataAdapter
 	End Function
 
 	Private Sub Initialize()
-		resourceManager = ResourceManager.Instance
+		resourceManager = Deklarit.Utils.ResourceManager.Instance
 		resourceManagerTables = New System.Resources.ResourceManager("Tables", System.Reflection.Assembly.GetExecutingAssembly())
 
 		AV8strKey = ""

@@ -226,7 +226,7 @@ Public Class vwPatientLostEquipmentDataAdapter
         End Sub
 
         ' strongly typed Fill method. used by stored procs and other DA's
-        Public Overridable Function Fill(ByVal dataSet As vwPatientLostEquipmentDataSet, ByVal dCurrentDate As Date) As Integer
+        Public Overridable Function Fill(ByVal dataSet As vwPatientLostEquipmentDataSet, ByVal dCurrentDate As Date) As Integer Implements IvwPatientLostEquipmentDataAdapter.Fill
             Initialize()
             vwPatientLostEquipmentSet=dataSet
             SetFillParameters(dCurrentDate)
@@ -244,7 +244,7 @@ Public Class vwPatientLostEquipmentDataAdapter
         End Function
 
         ' strongly typed Fill method. used by stored procs and other DA's
-        Public Overridable Function FillPage(ByVal dataSet As vwPatientLostEquipmentDataSet, ByVal dCurrentDate As Date, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+        Public Overridable Function FillPage(ByVal dataSet As vwPatientLostEquipmentDataSet, ByVal dCurrentDate As Date, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwPatientLostEquipmentDataAdapter.FillPage
             Initialize()
             vwPatientLostEquipmentSet=dataSet
             SetFillParameters(dCurrentDate)
@@ -262,7 +262,7 @@ Public Class vwPatientLostEquipmentDataAdapter
         'this method is used to make a select count(*) statement on the main data reader to get the
         ' amount of rows in the result set before fetching all of them, possibly, only to release them
         ' right away 
-        Public Overridable Function GetRecordCount(ByVal dCurrentDate As Date) As Integer
+        Public Overridable Function GetRecordCount(ByVal dCurrentDate As Date) As Integer Implements IvwPatientLostEquipmentDataAdapter.GetRecordCount
             Try
                 SetFillParameters(dCurrentDate)
                 GetRecordCount = GetInternalRecordCount(dCurrentDate)
@@ -313,7 +313,7 @@ Public Class vwPatientLostEquipmentDataAdapter
         End Function
 
         ' only fetches a data page
-        Public Overridable Function FillPage(ByVal dataSet As DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+        Public Overridable Function FillPage(ByVal dataSet As DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwPatientLostEquipmentDataAdapter.FillPage
             vwPatientLostEquipmentSet=CType(dataSet, vwPatientLostEquipmentDataSet)
             If vwPatientLostEquipmentSet Is Nothing Then
                 vwPatientLostEquipmentSet =  new vwPatientLostEquipmentDataSet()
@@ -326,7 +326,7 @@ Public Class vwPatientLostEquipmentDataAdapter
         End Function
 
         ' strongly typed Fill method. used by objects
-        Public Overridable Function Fill(ByVal dataSet As vwPatientLostEquipmentDataSet ) As Integer
+        Public Overridable Function Fill(ByVal dataSet As vwPatientLostEquipmentDataSet ) As Integer Implements IvwPatientLostEquipmentDataAdapter.Fill
             If Not fillDataParameters is nothing Then
                 ' Reuses the date held in the fill parameters, round-tripped through its string
                 ' form and parsed with the current culture; if no date-taking call has built the
@@ -339,7 +339,7 @@ Public Class vwPatientLostEquipmentDataAdapter
         End Function
 
         ' strongly typed Fill page method. used by objects
-        Public Overridable Function FillPage(ByVal dataSet As vwPatientLostEquipmentDataSet, ByVal startRow as Integer, ByVal maxRows as Integer) As Integer
+        Public Overridable Function FillPage(ByVal dataSet As vwPatientLostEquipmentDataSet, ByVal startRow as Integer, ByVal maxRows as Integer) As Integer Implements IvwPatientLostEquipmentDataAdapter.FillPage
             If Not fillDataParameters is nothing Then
                 FillPage(dataSet, Date.Parse(fillDataParameters(0).Value.ToString), startRow, maxRows)
             Else
@@ -448,7 +448,7 @@ Public Class vwPatientLostEquipmentDataAdapter
         rowptPatientTherapyInfo.AcceptChanges()
     End Sub
 
-    Public Property Filter() As String
+    Public Property Filter() As String Implements IvwPatientLostEquipmentDataAdapter.Filter
         Get
             Return filterCondition
         End Get

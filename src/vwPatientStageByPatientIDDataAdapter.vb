@@ -109,7 +109,7 @@ Public Class vwPatientStageByPatientIDDataAdapter
 
     End Sub
 
-    Public Property Transaction() As IDbTransaction Implements IvwPatientStageByPatientIDDataAdapter.Transaction
+    Public Property Transaction() As IDbTransaction
         Get
             Return daCurrentTransaction
         End Get
@@ -118,7 +118,7 @@ Public Class vwPatientStageByPatientIDDataAdapter
         End Set
     End Property
 
-    Public Property Order() As ArrayList Implements IvwPatientStageByPatientIDDataAdapter.Order
+    Public Property Order() As ArrayList
         Get
             Return orderArray
         End Get
@@ -145,7 +145,7 @@ Public Class vwPatientStageByPatientIDDataAdapter
         Return orderString
     End Function
 
-    Public Property MissingMappingAction() As MissingMappingAction Implements IvwPatientStageByPatientIDDataAdapter.MissingMappingAction
+    Public Property MissingMappingAction() As MissingMappingAction Implements System.Data.IDataAdapter.MissingMappingAction
         Get
             Return MissingMappingAction.Passthrough
         End Get
@@ -153,7 +153,7 @@ Public Class vwPatientStageByPatientIDDataAdapter
         End Set
     End Property
 
-    Public Property MissingSchemaAction() As MissingSchemaAction Implements IvwPatientStageByPatientIDDataAdapter.MissingSchemaAction
+    Public Property MissingSchemaAction() As MissingSchemaAction Implements System.Data.IDataAdapter.MissingSchemaAction
         Get
             Return MissingSchemaAction.Ignore
         End Get
@@ -161,14 +161,14 @@ Public Class vwPatientStageByPatientIDDataAdapter
         End Set
     End Property
 
-    Public ReadOnly Property TableMappings() As ITableMappingCollection Implements IvwPatientStageByPatientIDDataAdapter.TableMappings
+    Public ReadOnly Property TableMappings() As ITableMappingCollection Implements System.Data.IDataAdapter.TableMappings
         Get
             Dim tm As New DataTableMappingCollection
             Return tm
         End Get
     End Property
 
-    Public Overridable Function FillSchema(ByVal dataSet As System.Data.DataSet, ByVal schemaType As SchemaType) As DataTable() Implements IvwPatientStageByPatientIDDataAdapter.FillSchema
+    Public Overridable Function FillSchema(ByVal dataSet As System.Data.DataSet, ByVal schemaType As SchemaType) As DataTable() Implements System.Data.IDataAdapter.FillSchema
 
         '****************************************************
         ' This function is not used.
@@ -181,7 +181,7 @@ Public Class vwPatientStageByPatientIDDataAdapter
 
     End Function
 
-    Public Overridable Function [Update](ByVal dataSet As System.Data.DataSet) As Integer Implements IvwPatientStageByPatientIDDataAdapter.Update
+    Public Overridable Function [Update](ByVal dataSet As System.Data.DataSet) As Integer Implements System.Data.IDataAdapter.Update
 
         '****************************************************
         ' This function is not used.
@@ -190,7 +190,7 @@ Public Class vwPatientStageByPatientIDDataAdapter
 
     End Function
 
-    Public Overridable Function GetFillParameters() As IDataParameter() Implements IvwPatientStageByPatientIDDataAdapter.GetFillParameters
+    Public Overridable Function GetFillParameters() As IDataParameter() Implements System.Data.IDataAdapter.GetFillParameters
 
         ' If we have no parameters, create them
         If fillDataParameters Is Nothing Then

@@ -199,7 +199,7 @@ Public Class vwPatientTherapyInfoDataAdapter
 
 #Region "Properties"
 
-    Public Property Transaction() As IDbTransaction Implements IvwPatientTherapyInfoDataAdapter.Transaction
+    Public Property Transaction() As IDbTransaction
         Get
             Return daCurrentTransaction
         End Get
@@ -212,7 +212,7 @@ Public Class vwPatientTherapyInfoDataAdapter
     ''' The setter does not rebuild the ORDER BY text; that happens at the next Fill or
     ''' FillPage. Items must be OrderAttribute instances.
     ''' </summary>
-    Public Property Order() As ArrayList Implements IvwPatientTherapyInfoDataAdapter.Order
+    Public Property Order() As ArrayList
         Get
             Return orderArray
         End Get
@@ -253,7 +253,7 @@ Public Class vwPatientTherapyInfoDataAdapter
     ''' <summary>
     ''' Always Passthrough. Assigned values are ignored.
     ''' </summary>
-    Public Property MissingMappingAction() As MissingMappingAction Implements IvwPatientTherapyInfoDataAdapter.MissingMappingAction
+    Public Property MissingMappingAction() As MissingMappingAction Implements System.Data.IDataAdapter.MissingMappingAction
         Get
             Return System.Data.MissingMappingAction.Passthrough
         End Get
@@ -265,7 +265,7 @@ Public Class vwPatientTherapyInfoDataAdapter
     ''' <summary>
     ''' Always Ignore. Assigned values are ignored.
     ''' </summary>
-    Public Property MissingSchemaAction() As MissingSchemaAction Implements IvwPatientTherapyInfoDataAdapter.MissingSchemaAction
+    Public Property MissingSchemaAction() As MissingSchemaAction Implements System.Data.IDataAdapter.MissingSchemaAction
         Get
             Return System.Data.MissingSchemaAction.Ignore
         End Get
@@ -277,7 +277,7 @@ Public Class vwPatientTherapyInfoDataAdapter
     ''' <summary>
     ''' A new, empty collection is returned on each call, so mappings added to it are not kept.
     ''' </summary>
-    Public ReadOnly Property TableMappings() As ITableMappingCollection Implements IvwPatientTherapyInfoDataAdapter.TableMappings
+    Public ReadOnly Property TableMappings() As ITableMappingCollection Implements System.Data.IDataAdapter.TableMappings
         Get
             Dim mappings As New DataTableMappingCollection
             Return mappings
@@ -286,7 +286,7 @@ Public Class vwPatientTherapyInfoDataAdapter
 
 #End Region
 
-    Public Overridable Function FillSchema(ByVal dataSet As DataSet, ByVal schemaType As System.Data.SchemaType) As System.Data.DataTable() Implements IvwPatientTherapyInfoDataAdapter.FillSchema
+    Public Overridable Function FillSchema(ByVal dataSet As DataSet, ByVal schemaType As System.Data.SchemaType) As System.Data.DataTable() Implements System.Data.IDataAdapter.FillSchema
         Dim dataTables(dataSet.Tables.Count) As DataTable
         dataSet.Tables.CopyTo(dataTables, dataSet.Tables.Count)
         Return dataTables
@@ -295,11 +295,11 @@ Public Class vwPatientTherapyInfoDataAdapter
     ''' <summary>
     ''' This adapter only reads. Any Update call throws.
     ''' </summary>
-    Public Overridable Function Update(ByVal dataSet As DataSet) As Integer Implements IvwPatientTherapyInfoDataAdapter.Update
+    Public Overridable Function Update(ByVal dataSet As DataSet) As Integer Implements System.Data.IDataAdapter.Update
         Throw New InvalidOperationException()
     End Function
 
-    Public Overridable Function GetFillParameters() As IDataParameter() Implements IvwPatientTherapyInfoDataAdapter.GetFillParameters
+    Public Overridable Function GetFillParameters() As IDataParameter() Implements System.Data.IDataAdapter.GetFillParameters
         ' Created once and kept. Later calls return the same array and parameter object.
         If fillDataParameters Is Nothing Then
             Dim dbProviderFac As DbProviderFactory = DbProviderFactories.GetFactory("System.Data.SqlClient")
@@ -320,7 +320,7 @@ Public Class vwPatientTherapyInfoDataAdapter
         End If
     End Sub
 
-    Public Overridable Overloads Function Fill(ByVal dataSet As vwPatientTherapyInfoDataSet, ByVal longPatientID As Int64) As Integer
+    Public Overridable Overloads Function Fill(ByVal dataSet As vwPatientTherapyInfoDataSet, ByVal longPatientID As Int64) As Integer Implements IvwPatientTherapyInfoDataAdapter.Fill
         Initialize()
         vwPatientTherapyInfoSet = dataSet
         SetFillParameters(longPatientID)
@@ -341,7 +341,7 @@ Public Class vwPatientTherapyInfoDataAdapter
         Return 0
     End Function
 
-    Public Overridable Overloads Function FillPage(ByVal dataSet As vwPatientTherapyInfoDataSet, ByVal longPatientID As Int64, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+    Public Overridable Overloads Function FillPage(ByVal dataSet As vwPatientTherapyInfoDataSet, ByVal longPatientID As Int64, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwPatientTherapyInfoDataAdapter.FillPage
         Initialize()
         vwPatientTherapyInfoSet = dataSet
         SetFillParameters(longPatientID)
@@ -363,7 +363,7 @@ Public Class vwPatientTherapyInfoDataAdapter
     ''' Counts all rows of the patient and ignores Filter. It does not call Initialize and does
     ''' not use Transaction.
     ''' </summary>
-    Public Overridable Function GetRecordCount(ByVal longPatientID As Int64) As Integer
+    Public Overridable Function GetRecordCount(ByVal longPatientID As Int64) As Integer Implements IvwPatientTherapyInfoDataAdapter.GetRecordCount
         Try
             SetFillParameters(longPatientID)
             Return GetInternalRecordCount(longPatientID)

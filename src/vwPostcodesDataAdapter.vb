@@ -52,7 +52,7 @@ Public Class vwPostcodesDataAdapter
 		reverseOrderString = GetOrderString(Order, false)
 	End Sub
 
-	Public Property Transaction as System.Data.IDbTransaction Implements IvwPostcodesDataAdapter.Transaction
+	Public Property Transaction as System.Data.IDbTransaction
 		Get
 			Return daCurrentTransaction
 		End Get
@@ -61,7 +61,7 @@ Public Class vwPostcodesDataAdapter
 		End Set
 	End Property
 
-	Public Property Order() As ArrayList Implements IvwPostcodesDataAdapter.Order
+	Public Property Order() As ArrayList
 		Get	
 			Return orderArray
 		End Get
@@ -237,7 +237,7 @@ Public Class vwPostcodesDataAdapter
 		End If
     End Function
 
-    Overridable Public Function FillPage(dataSet As DataSet, startRow As Integer, maxRows As Integer) As Integer
+    Overridable Public Function FillPage(dataSet As DataSet, startRow As Integer, maxRows As Integer) As Integer Implements IvwPostcodesDataAdapter.FillPage
     	Me.vwPostcodesSet = TryCast(dataSet, vwPostcodesDataSet)
 		If Me.vwPostcodesSet Is Nothing Then
 			Me.vwPostcodesSet = new vwPostcodesDataSet()
@@ -255,7 +255,7 @@ Public Class vwPostcodesDataAdapter
 	''' Reuses the prefix already held in the fill parameter. Throws ArgumentException when no
 	''' prefix has been supplied yet.
 	''' </summary>
-	Overridable Public Function Fill(dataSet As vwPostcodesDataSet) As Integer
+	Overridable Public Function Fill(dataSet As vwPostcodesDataSet) As Integer Implements IvwPostcodesDataAdapter.Fill
 		Dim strPostcodeNumber As String
 		If fillDataParameters IsNot Nothing Then
         	strPostcodeNumber = fillDataParameters(0).Value.ToString()
@@ -266,7 +266,7 @@ Public Class vwPostcodesDataAdapter
 		Return 0
 	End Function
 	
-    Overridable Public Function FillPage(ByVal dataSet As vwPostcodesDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+    Overridable Public Function FillPage(ByVal dataSet As vwPostcodesDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwPostcodesDataAdapter.FillPage
 		Dim strPostcodeNumber As String
 		If fillDataParameters IsNot Nothing Then
         	strPostcodeNumber = fillDataParameters(0).Value.ToString()

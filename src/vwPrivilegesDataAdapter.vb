@@ -69,7 +69,7 @@ Public Class vwPrivilegesDataAdapter
         reverseOrderString = GetOrderString(Order, False)
     End Sub
 
-    Public Property Transaction() As System.Data.IDbTransaction Implements DeKlaritPatientTracking.IvwPrivilegesDataAdapter.Transaction
+    Public Property Transaction() As System.Data.IDbTransaction
         Get
             Return daCurrentTransaction
         End Get
@@ -161,7 +161,7 @@ Public Class vwPrivilegesDataAdapter
     ''' The single parameter is created once and cached. Its Value stays unset until
     ''' SetFillParameters assigns it.
     ''' </summary>
-    Public Overridable Function GetFillParameters() As System.Data.IDataParameter() Implements System.Data.IDataAdapter.GetFillParameters, DeKlaritPatientTracking.IvwPrivilegesDataAdapter.GetFillParameters
+    Public Overridable Function GetFillParameters() As System.Data.IDataParameter() Implements System.Data.IDataAdapter.GetFillParameters
         If fillDataParameters Is Nothing Then
 
             Dim factory As DbProviderFactory = DbProviderFactories.GetFactory("System.Data.SqlClient")
@@ -304,7 +304,7 @@ Public Class vwPrivilegesDataAdapter
     ''' Needs a description stored by an earlier call. ArgumentException is thrown if no fill
     ''' parameters exist yet.
     ''' </summary>
-    Public Overridable Function Fill(ByVal dataSet As DeKlaritPatientTracking.vwPrivilegesDataSet) As Integer
+    Public Overridable Function Fill(ByVal dataSet As DeKlaritPatientTracking.vwPrivilegesDataSet) As Integer Implements IvwPrivilegesDataAdapter.Fill
         If Not (fillDataParameters Is Nothing) Then
             Fill(dataSet, fillDataParameters(0).Value.ToString())
         Else
@@ -313,7 +313,7 @@ Public Class vwPrivilegesDataAdapter
         Return 0
     End Function
 
-    Public Overridable Function FillPage(ByVal dataSet As DeKlaritPatientTracking.vwPrivilegesDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+    Public Overridable Function FillPage(ByVal dataSet As DeKlaritPatientTracking.vwPrivilegesDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwPrivilegesDataAdapter.FillPage
         If Not (fillDataParameters Is Nothing) Then
             FillPage(dataSet, fillDataParameters(0).Value.ToString(), startRow, maxRows)
         Else

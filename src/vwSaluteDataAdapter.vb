@@ -42,8 +42,8 @@ Public Class vwSaluteDataAdapter
     Private m_SalutationName As String
 
     Private dsDefault As DataStore
-    Private m_ResourceManager As ResourceManager
-    Private resourceManagerTables As ResourceManager
+    Private m_ResourceManager As System.Resources.ResourceManager
+    Private resourceManagerTables As System.Resources.ResourceManager
 
 
     Private connxSalutationSelect1 As ReadOnlyConnection
@@ -278,7 +278,7 @@ Public Class vwSaluteDataAdapter
 
     End Function
 
-    Public Overridable Function FillPage(ByVal dataSet As DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+    Public Overridable Function FillPage(ByVal dataSet As DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwSaluteDataAdapter.FillPage
         vwSaluteSet = TryCast(dataSet, vwSaluteDataSet)
         If Not (vwSaluteSet Is Nothing) Then
             Return FillPage(vwSaluteSet, startRow, maxRows)
@@ -293,7 +293,7 @@ Public Class vwSaluteDataAdapter
     ''' Reuses the search text stored in the first fill parameter. Throws ArgumentException
     ''' when no fill parameters have been created.
     ''' </summary>
-    Public Overridable Function Fill(ByVal dataSet As vwSaluteDataSet) As Integer
+    Public Overridable Function Fill(ByVal dataSet As vwSaluteDataSet) As Integer Implements IvwSaluteDataAdapter.Fill
         If Not (fillDataParameters Is Nothing) Then
             Fill(dataSet, fillDataParameters(0).Value.ToString())
         Else
@@ -302,7 +302,7 @@ Public Class vwSaluteDataAdapter
         Return 0
     End Function
 
-    Public Overridable Function FillPage(ByVal dataSet As vwSaluteDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+    Public Overridable Function FillPage(ByVal dataSet As vwSaluteDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwSaluteDataAdapter.FillPage
         If Not (fillDataParameters Is Nothing) Then
             FillPage(dataSet, fillDataParameters(0).Value.ToString(), startRow, maxRows)
         Else
@@ -419,7 +419,7 @@ Public Class vwSaluteDataAdapter
 
 #Region " Property Transaction"
 
-    Public Property Transaction() As IDbTransaction Implements IvwSaluteDataAdapter.Transaction
+    Public Property Transaction() As IDbTransaction
             Get
                 Return daCurrentTransaction
             End Get
@@ -487,7 +487,7 @@ Public Class vwSaluteDataAdapter
         End Property
 
 
-        Public Property Order() As ArrayList Implements IvwSaluteDataAdapter.Order
+        Public Property Order() As ArrayList
             Get
                 Return orderArray
             End Get
@@ -504,7 +504,7 @@ Public Class vwSaluteDataAdapter
         ''' </summary>
         Private Sub Initialize()
             m_ResourceManager = Deklarit.Utils.ResourceManager.Instance
-            resourceManagerTables = New ResourceManager("Tables", System.Reflection.Assembly.GetExecutingAssembly())
+            resourceManagerTables = New System.Resources.ResourceManager("Tables", System.Reflection.Assembly.GetExecutingAssembly())
             AV8strSalu = ""
             scmdbuf = ""
             m_WhereString = ""

@@ -159,7 +159,7 @@ Public Class vwSiteBySiteDescriptionDataAdapter
     ''' <returns>An array of strongly typed IDataParameter data fields.</returns>
     ''' <remarks>This method can be overloaded by the Entity Objects derived from thie class
     ''' to provide enumeration overloads for easier argument passing.</remarks>
-    Public Overridable Function GetFillParameters() As IDataParameter()
+    Public Overridable Function GetFillParameters() As IDataParameter() Implements IDataAdapter.GetFillParameters
         ' The parameter array is built once and then reused. Its name has no "@", unlike the
         ' command parameter.
         If fillDataParameters Is Nothing Then
@@ -206,7 +206,7 @@ Public Class vwSiteBySiteDescriptionDataAdapter
 		Return 0
 	End Function
 
-    Public Overridable Function FillPage(ByVal dataSet As vwSiteBySiteDescriptionDataSet, ByVal strSiteDescription As String, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+    Public Overridable Function FillPage(ByVal dataSet As vwSiteBySiteDescriptionDataSet, ByVal strSiteDescription As String, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwSiteBySiteDescriptionDataAdapter.FillPage
         Initialize()
         vwSiteBySiteDescriptionSet = dataSet
         SetFillParameters(strSiteDescription)
@@ -221,7 +221,7 @@ Public Class vwSiteBySiteDescriptionDataAdapter
         Return 0
     End Function
 
-    Public Overridable Function GetRecordCount(ByVal strSiteDescription As String) As Integer
+    Public Overridable Function GetRecordCount(ByVal strSiteDescription As String) As Integer Implements IvwSiteBySiteDescriptionDataAdapter.GetRecordCount
         Try
 			SetFillParameters(strSiteDescription)
 			Return GetInternalRecordCount(strSiteDescription)
@@ -274,7 +274,7 @@ Public Class vwSiteBySiteDescriptionDataAdapter
         End If
     End Function
 
-	Public Overridable Function FillPage(ByVal dataSet As DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+	Public Overridable Function FillPage(ByVal dataSet As DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwSiteBySiteDescriptionDataAdapter.FillPage
         vwSiteBySiteDescriptionSet = CType(dataSet, vwSiteBySiteDescriptionDataSet)
         If Not (vwSiteBySiteDescriptionSet Is Nothing) Then
             Return FillPage(vwSiteBySiteDescriptionSet, startRow, maxRows)
@@ -286,7 +286,7 @@ Public Class vwSiteBySiteDescriptionDataAdapter
         End If
     End Function
 
-    Public Overridable Function Fill(ByVal dataSet As vwSiteBySiteDescriptionDataSet) As Integer
+    Public Overridable Function Fill(ByVal dataSet As vwSiteBySiteDescriptionDataSet) As Integer Implements IvwSiteBySiteDescriptionDataAdapter.Fill
         ' Needs fillDataParameters to exist already, from GetFillParameters or an earlier call
         ' given a description. Otherwise ArgumentException is thrown.
         If Not (fillDataParameters Is Nothing) Then
@@ -297,7 +297,7 @@ Public Class vwSiteBySiteDescriptionDataAdapter
         Return 0
     End Function
 
-    Public Overridable Function FillPage(ByVal dataSet As vwSiteBySiteDescriptionDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+    Public Overridable Function FillPage(ByVal dataSet As vwSiteBySiteDescriptionDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwSiteBySiteDescriptionDataAdapter.FillPage
         If Not (fillDataParameters Is Nothing) Then
             FillPage(dataSet, fillDataParameters(0).Value.ToString(), startRow, maxRows)
         Else
@@ -387,7 +387,7 @@ Public Class vwSiteBySiteDescriptionDataAdapter
         rowptSite.AcceptChanges()
     End Sub
 
-    Public Property Filter() As String
+    Public Property Filter() As String Implements IvwSiteBySiteDescriptionDataAdapter.Filter
         Get
             Return (Me.filterCondition)
         End Get

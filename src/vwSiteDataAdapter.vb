@@ -22,7 +22,7 @@ Public Class vwSiteDataAdapter
         orderString = vwSiteDataAdapter.GetOrderString(Me.Order, True)
         reverseOrderString = vwSiteDataAdapter.GetOrderString(Me.Order, False)
     End Sub
-    Public Property Transaction() As IDbTransaction Implements IvwSiteDataAdapter.Transaction
+    Public Property Transaction() As IDbTransaction
         Get
             Return daCurrentTransaction
         End Get
@@ -99,7 +99,7 @@ Public Class vwSiteDataAdapter
         ' This adapter only reads; there is nothing to write back.
         Throw New InvalidOperationException
     End Function
-    Public Overridable Function GetFillParameters() As System.Data.IDataParameter() Implements IvwSiteDataAdapter.GetFillParameters
+    Public Overridable Function GetFillParameters() As System.Data.IDataParameter() Implements System.Data.IDataAdapter.GetFillParameters
         If fillDataParameters Is Nothing Then
             Dim dbFactory As DbProviderFactory = DbProviderFactories.GetFactory("System.Data.SqlClient")
             Dim strSiteDescriptionParam As DbParameter = dbFactory.CreateParameter
@@ -186,7 +186,7 @@ Public Class vwSiteDataAdapter
     ''' <summary>
     ''' Counts matching sites without filling a dataset. The store is disposed afterwards.
     ''' </summary>
-    Public Overridable Function GetRecordCount(ByVal strSiteDescription As String, ByVal boolIsActive As Boolean) As Integer
+    Public Overridable Function GetRecordCount(ByVal strSiteDescription As String, ByVal boolIsActive As Boolean) As Integer Implements IvwSiteDataAdapter.GetRecordCount
         Try
             SetFillParameters(strSiteDescription, boolIsActive)
             Return GetInternalRecordCount(strSiteDescription, boolIsActive)
@@ -248,7 +248,7 @@ Public Class vwSiteDataAdapter
     Private Function IvwSiteDataAdapter_Fill(ByVal dataSet As DataSet) As Integer Implements IvwSiteDataAdapter.Fill
         Return Me.Fill(dataSet)
     End Function
-    Public Overridable Function FillPage(ByVal dataSet As DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+    Public Overridable Function FillPage(ByVal dataSet As DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwSiteDataAdapter.FillPage
         vwSiteSet = dataSet
         If vwSiteSet IsNot Nothing Then
             Return FillPage(vwSiteSet, startRow, maxRows)
@@ -263,7 +263,7 @@ Public Class vwSiteDataAdapter
     ''' Repeats the last typed fill using the values held in fillDataParameters. It throws
     ''' ArgumentException if no parameters exist yet, and both values must have been set.
     ''' </summary>
-    Public Overridable Function Fill(ByVal dataSet As vwSiteDataSet) As Integer
+    Public Overridable Function Fill(ByVal dataSet As vwSiteDataSet) As Integer Implements IvwSiteDataAdapter.Fill
         If fillDataParameters IsNot Nothing Then
             Me.Fill(dataSet, fillDataParameters(0).Value.ToString, Boolean.Parse(fillDataParameters(1).Value.ToString))
         Else
@@ -274,7 +274,7 @@ Public Class vwSiteDataAdapter
     ''' <summary>
     ''' Same rule as Fill: the stored parameter values are reused and must already be set.
     ''' </summary>
-    Public Overridable Function FillPage(ByVal dataSet As vwSiteDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+    Public Overridable Function FillPage(ByVal dataSet As vwSiteDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwSiteDataAdapter.FillPage
         If fillDataParameters IsNot Nothing Then
             Me.FillPage(dataSet, fillDataParameters(0).Value.ToString, Boolean.Parse(fillDataParameters(1).Value.ToString), startRow, maxRows)
         Else
@@ -438,7 +438,7 @@ Public Class vwSiteDataAdapter
     Public Shared Function GetAttributeName(ByVal attribute As Attribute) As String
         Return attributeNames(CInt(attribute))
     End Function
-    Public Property Order() As ArrayList Implements IvwSiteDataAdapter.Order
+    Public Property Order() As ArrayList
         Get
             Return orderArray
         End Get

@@ -90,8 +90,7 @@ Public Class vwStageByStageDescriptionDataAdapter
 
     End Sub
 
-    Public Property Transaction() As IDbTransaction _
-    Implements IvwStageByStageDescriptionDataAdapter.Transaction
+    Public Property Transaction() As IDbTransaction
         Get
             Transaction = daCurrentTransaction
         End Get
@@ -100,8 +99,7 @@ Public Class vwStageByStageDescriptionDataAdapter
         End Set
     End Property
 
-    Public Property Order() As ArrayList _
-    Implements IvwStageByStageDescriptionDataAdapter.Order
+    Public Property Order() As ArrayList
         Get
             Order = orderArray
         End Get
@@ -219,7 +217,7 @@ Public Class vwStageByStageDescriptionDataAdapter
 
     ' * Select command property to support IDataAdapter
     ' -------------------------------------------------
-    Public Overridable Function GetFillParameters() As IDataParameter() Implements IDataAdapter.GetFillParameters, IvwStageByStageDescriptionDataAdapter.GetFillParameters
+    Public Overridable Function GetFillParameters() As IDataParameter() Implements IDataAdapter.GetFillParameters
 
         '******************************************************
         ' Note: this could be modified to accommodate different
@@ -291,7 +289,7 @@ Public Class vwStageByStageDescriptionDataAdapter
     '  (used by both Selects and Updates)
     '-------------------------------------------
     Public Overridable Function FillPage(ByVal dataSet As vwStageByStageDescriptionDataSet, ByVal strStageDescription As String, ByVal startRow As Integer, ByVal maxRows As Integer) _
-    As Integer
+    As Integer Implements IvwStageByStageDescriptionDataAdapter.FillPage
         Initialize()
 
         ' Re-direct output to a different Dataset/table:
@@ -376,7 +374,7 @@ Public Class vwStageByStageDescriptionDataAdapter
             Return 0
         End If
     End Function
-    Public Overridable Function FillPage(ByVal dataSet As DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+    Public Overridable Function FillPage(ByVal dataSet As DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwStageByStageDescriptionDataAdapter.FillPage
         vwStageByStageDescriptionSet = dataSet
         If (vwStageByStageDescriptionSet IsNot Nothing) Then
             Return FillPage(vwStageByStageDescriptionSet, startRow, maxRows)
@@ -387,7 +385,7 @@ Public Class vwStageByStageDescriptionDataAdapter
             Return 0
         End If
     End Function
-    Public Overridable Function Fill(ByVal dataSet As vwStageByStageDescriptionDataSet) As Integer
+    Public Overridable Function Fill(ByVal dataSet As vwStageByStageDescriptionDataSet) As Integer Implements IvwStageByStageDescriptionDataAdapter.Fill
         ' We're using the parameters in the Command object (rather than passed in):
         '--------------------------------------------------------------------------
         If (fillDataParameters IsNot Nothing) Then
@@ -402,7 +400,7 @@ Public Class vwStageByStageDescriptionDataAdapter
         End If
         Return 0
     End Function
-    Public Overridable Function FillPage(ByVal dataSet As vwStageByStageDescriptionDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+    Public Overridable Function FillPage(ByVal dataSet As vwStageByStageDescriptionDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwStageByStageDescriptionDataAdapter.FillPage
         ' We're using the parameters in the Command object (rather than passed in):
         '--------------------------------------------------------------------------
         If (fillDataParameters IsNot Nothing) Then

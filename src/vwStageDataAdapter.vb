@@ -82,7 +82,7 @@ Public Class vwStageDataAdapter
 		reverseOrderString = GetOrderString(Order, False)
     End Sub
 
-    Public Property Transaction() As IDbTransaction Implements IvwStageDataAdapter.Transaction
+    Public Property Transaction() As IDbTransaction
       Get
         Return daCurrentTransaction
       End Get
@@ -205,7 +205,7 @@ Public Class vwStageDataAdapter
 	''' Order strings are rebuilt on every call, so changes to Order after construction take effect
 	''' here. The return value is always 0, not the number of rows.
 	''' </summary>
-	Public Overloads Overridable Function Fill(ByVal dataSet As vwStageDataSet, ByVal strStageDescription as String, ByVal boolIsActive as Boolean) As Integer 
+	Public Overloads Overridable Function Fill(ByVal dataSet As vwStageDataSet, ByVal strStageDescription as String, ByVal boolIsActive as Boolean) As Integer  Implements IvwStageDataAdapter.Fill
 		Initialize()
 		vwStageSet = dataSet
 		SetFillParameters(strStageDescription, boolIsActive)
@@ -229,7 +229,7 @@ Public Class vwStageDataAdapter
 	''' startRow is the number of matching rows to skip and maxRows the page size; a negative
 	''' maxRows returns every row from the start.
 	''' </summary>
-	Public Overloads Overridable Function FillPage(ByVal dataSet As vwStageDataSet, ByVal strStageDescription as String, ByVal boolIsActive as Boolean, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+	Public Overloads Overridable Function FillPage(ByVal dataSet As vwStageDataSet, ByVal strStageDescription as String, ByVal boolIsActive as Boolean, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwStageDataAdapter.FillPage
 		Initialize()
 		vwStageSet = dataSet
 		SetFillParameters(strStageDescription, boolIsActive)
@@ -252,7 +252,7 @@ Public Class vwStageDataAdapter
     ''' <summary>
     ''' Returns how many stages match the description and active flag.
     ''' </summary>
-    Public Overridable Function GetRecordCount (ByVal strStageDescription as String, ByVal boolIsActive as Boolean) As Integer
+    Public Overridable Function GetRecordCount (ByVal strStageDescription as String, ByVal boolIsActive as Boolean) As Integer Implements IvwStageDataAdapter.GetRecordCount
         Try
             SetFillParameters(strStageDescription, boolIsActive)
             GetRecordCount = GetInternalRecordCount(strStageDescription, boolIsActive)
@@ -311,7 +311,7 @@ Public Class vwStageDataAdapter
 		End If
 	End Function
 
-	Public Overloads Overridable Function FillPage(ByVal dataSet As DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+	Public Overloads Overridable Function FillPage(ByVal dataSet As DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwStageDataAdapter.FillPage
 		vwStageSet = CType(dataSet, vwStageDataSet)
 
 		If Not (vwStageSet Is Nothing) Then
@@ -442,7 +442,7 @@ Public Class vwStageDataAdapter
   ''' Setting Filter also rebuilds the SQL fragment that each later fill splices into its WHERE
   ''' clause.
   ''' </summary>
-  Public Property Filter() As String
+  Public Property Filter() As String Implements IvwStageDataAdapter.Filter
     Get
       return filterCondition
     End Get

@@ -248,7 +248,7 @@ Public Class vwStatesDataAdapter
     Public Overridable Function Fill( _
    ByVal dataSet As vwStatesDataSet, _
    ByVal strName As String _
-   ) As Integer
+   ) As Integer Implements IvwStatesDataAdapter.Fill
 
         Initialize()
 
@@ -285,7 +285,7 @@ Public Class vwStatesDataAdapter
     ByVal strName As String, _
     ByVal startRow As Integer, _
     ByVal maxRows As Integer _
-    ) As Integer
+    ) As Integer Implements IvwStatesDataAdapter.FillPage
 
         Initialize()
 
@@ -317,7 +317,7 @@ Public Class vwStatesDataAdapter
 
     Public Overridable Function GetRecordCount( _
        ByVal strName As String _
-       ) As Integer
+       ) As Integer Implements IvwStatesDataAdapter.GetRecordCount
         Dim recordCount As Integer
         Try
 
@@ -387,7 +387,7 @@ Public Class vwStatesDataAdapter
 
     End Function   'Fill
 
-    Public Overridable Function FillPage(ByVal dataSet As DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+    Public Overridable Function FillPage(ByVal dataSet As DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwStatesDataAdapter.FillPage
 
         vwStatesSet = TryCast(dataSet, vwStatesDataSet)
         If Not (vwStatesSet Is Nothing) Then
@@ -404,7 +404,7 @@ Public Class vwStatesDataAdapter
     ''' Reuses the search text stored by an earlier fill or count. Throws ArgumentException if no
     ''' parameter array exists yet.
     ''' </summary>
-    Public Overridable Function Fill(ByVal dataSet As vwStatesDataSet) As Integer
+    Public Overridable Function Fill(ByVal dataSet As vwStatesDataSet) As Integer Implements IvwStatesDataAdapter.Fill
 
         If Not (fillDataParameters Is Nothing) Then
             Fill(dataSet, fillDataParameters(0).Value.ToString())
@@ -418,7 +418,7 @@ Public Class vwStatesDataAdapter
     ''' <summary>
     ''' Same rule as Fill: needs search text stored by an earlier call.
     ''' </summary>
-    Public Overridable Function FillPage(ByVal dataSet As vwStatesDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+    Public Overridable Function FillPage(ByVal dataSet As vwStatesDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwStatesDataAdapter.FillPage
 
         If Not (fillDataParameters Is Nothing) Then
             FillPage(dataSet, fillDataParameters(0).Value.ToString(), startRow, maxRows)
@@ -552,7 +552,7 @@ Public Class vwStatesDataAdapter
         rowxStates.AcceptChanges()
     End Sub   'AddRowXstates
 
-    Public Property Filter() As String
+    Public Property Filter() As String Implements IvwStatesDataAdapter.Filter
         Get
             Return filterCondition
         End Get

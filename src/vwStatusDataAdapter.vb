@@ -5,6 +5,7 @@ Imports System.Threading
 Imports Deklarit.Utils
 
 
+#If False Then ' IvwStatusDataAdapter.vb holds the interface that the adapter implements
 #If Config <> "Without_Condition" Then
 ''' <summary>
 ''' Lets callers load any DataSet through the untyped Fill.
@@ -18,6 +19,7 @@ Public Interface IvwStatusDataAdapter
 #End If
 #If Config <> "Without_Condition" Then
 End Interface
+#End If
 #End If
 
 
@@ -116,7 +118,7 @@ Private daCurrentTransaction As IDbTransaction
 
        #Region "Manipulation methods"
   '/-------------------------------------------------------------------/ 
-	Public Overridable Overloads Function Fill(ByVal dataSet As vwStatusDataSet, ByVal strStatus As String) As Integer
+	Public Overridable Overloads Function Fill(ByVal dataSet As vwStatusDataSet, ByVal strStatus As String) As Integer Implements IvwStatusDataAdapter.Fill
 
 		Initialize()
 
@@ -143,7 +145,7 @@ Private daCurrentTransaction As IDbTransaction
 
 
   '/-------------------------------------------------------------------/ 
-	Public Overridable Overloads Function FillPage(ByVal dataSet As vwStatusDataSet, ByVal strStatus As String, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+	Public Overridable Overloads Function FillPage(ByVal dataSet As vwStatusDataSet, ByVal strStatus As String, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwStatusDataAdapter.FillPage
 
 		Initialize()
 
@@ -166,7 +168,7 @@ Private daCurrentTransaction As IDbTransaction
 		Return 0
 	End Function 'Fill with startRow and maxRows
 
-	Public Overridable Function GetRecordCount(ByVal strStatus As String) As Integer
+	Public Overridable Function GetRecordCount(ByVal strStatus As String) As Integer Implements IvwStatusDataAdapter.GetRecordCount
 
 		Try
 			SetFillParameters(strStatus)
@@ -246,7 +248,7 @@ Private daCurrentTransaction As IDbTransaction
 	End Function
 
   '/-------------------------------------------------------------------/ 
-	Public Overridable Overloads Function FillPage(ByVal dataSet As DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+	Public Overridable Overloads Function FillPage(ByVal dataSet As DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwStatusDataAdapter.FillPage
 		' Execute the fill command using the current value of the variables
 		vwStatusSet = dataSet
 
@@ -264,7 +266,7 @@ Private daCurrentTransaction As IDbTransaction
 	End Function 'Fill with startRow and maxRows
 
      '/-------------------------------------------------------------------/ 
-	Public Overridable Overloads Function Fill(ByVal dataSet As vwStatusDataSet) As Integer
+	Public Overridable Overloads Function Fill(ByVal dataSet As vwStatusDataSet) As Integer Implements IvwStatusDataAdapter.Fill
 
 		If Not fillDataParameters Is Nothing Then
 			' Reuses the search text from the last typed Fill. Throws ArgumentException if no
@@ -278,7 +280,7 @@ Private daCurrentTransaction As IDbTransaction
 	End Function
 
   '/-------------------------------------------------------------------/ 
-	Public Overridable Overloads Function FillPage(ByVal dataSet As vwStatusDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+	Public Overridable Overloads Function FillPage(ByVal dataSet As vwStatusDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwStatusDataAdapter.FillPage
 
 		If Not fillDataParameters Is Nothing Then
 			Me.FillPage(dataSet, fillDataParameters(0).Value.ToString(), startRow, maxRows)
@@ -550,7 +552,7 @@ Private daCurrentTransaction As IDbTransaction
 
 '/-------------------------------------------------------------------/ 
 	Private filterCondition As String
-	Public Property Filter() As String
+	Public Property Filter() As String Implements IvwStatusDataAdapter.Filter
 		Get
 			Return filterCondition
 		End Get

@@ -43,7 +43,7 @@ Public Class vwSuburbsDataAdapter
         reverseOrderString = GetOrderString(Order, False)
     End Sub
 
-    Public Property Transaction() As IDbTransaction Implements IvwSuburbsDataAdapter.Transaction
+    Public Property Transaction() As IDbTransaction
         Get
             Return daCurrentTransaction
         End Get
@@ -52,7 +52,7 @@ Public Class vwSuburbsDataAdapter
         End Set
     End Property
 
-    Public Property Order() As ArrayList Implements IvwSuburbsDataAdapter.Order
+    Public Property Order() As ArrayList
         Get
             Return orderArray
         End Get
@@ -134,7 +134,7 @@ Public Class vwSuburbsDataAdapter
         End If
     End Sub
 
-    Public Overridable Function Fill(ByVal dataSet As vwSuburbsDataSet, ByVal strSuburb As String) As Integer
+    Public Overridable Function Fill(ByVal dataSet As vwSuburbsDataSet, ByVal strSuburb As String) As Integer Implements IvwSuburbsDataAdapter.Fill
         Me.Initialize()
         Me.vwSuburbsSet = dataSet
         Me.SetFillParameters(strSuburb)
@@ -151,7 +151,7 @@ Public Class vwSuburbsDataAdapter
         Return 0
     End Function
 
-    Public Overridable Function FillPage(ByVal dataSet As vwSuburbsDataSet, ByVal strSuburb As String, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+    Public Overridable Function FillPage(ByVal dataSet As vwSuburbsDataSet, ByVal strSuburb As String, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwSuburbsDataAdapter.FillPage
         Me.Initialize()
         Me.vwSuburbsSet = dataSet
         Me.SetFillParameters(strSuburb)
@@ -168,7 +168,7 @@ Public Class vwSuburbsDataAdapter
         Return 0
     End Function
 
-    Public Overridable Function GetRecordCount(ByVal strSuburb As String) As Integer
+    Public Overridable Function GetRecordCount(ByVal strSuburb As String) As Integer Implements IvwSuburbsDataAdapter.GetRecordCount
 
         Try
             Me.SetFillParameters(strSuburb)
@@ -218,7 +218,7 @@ Public Class vwSuburbsDataAdapter
         End If
     End Function
 
-    Public Overridable Function FillPage(ByVal dataSet As DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+    Public Overridable Function FillPage(ByVal dataSet As DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwSuburbsDataAdapter.FillPage
         Me.vwSuburbsSet = CType(dataSet, vwSuburbsDataSet)
         If (Me.vwSuburbsSet IsNot Nothing) Then
             Return Me.FillPage(Me.vwSuburbsSet, startRow, maxRows)
@@ -230,7 +230,7 @@ Public Class vwSuburbsDataAdapter
         End If
     End Function
 
-    Public Overridable Function Fill(ByVal dataSet As Global.DeKlaritPatientTracking.vwSuburbsDataSet) As Integer
+    Public Overridable Function Fill(ByVal dataSet As Global.DeKlaritPatientTracking.vwSuburbsDataSet) As Integer Implements IvwSuburbsDataAdapter.Fill
         If (Not (Me.fillDataParameters) Is Nothing) Then
             Fill(dataSet, fillDataParameters(0).Value.ToString)
         Else
@@ -239,7 +239,7 @@ Public Class vwSuburbsDataAdapter
         Return 0
     End Function
 
-    Public Overridable Function FillPage(ByVal dataSet As vwSuburbsDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+    Public Overridable Function FillPage(ByVal dataSet As vwSuburbsDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwSuburbsDataAdapter.FillPage
         If (Not (Me.fillDataParameters) Is Nothing) Then
             FillPage(dataSet, fillDataParameters(0).Value.ToString, startRow, maxRows)
         Else

@@ -74,7 +74,7 @@ Public Class vwUsersDataAdapter
 		End Set
 	End Property
 	' Get/set the Order
-	Public Property Order() As ArrayList Implements IvwUsersDataAdapter.Order
+	Public Property Order() As ArrayList
 		Get
 			Return orderArray
 		End Get
@@ -266,7 +266,7 @@ Public Class vwUsersDataAdapter
 		Return 0
 	End Function
 
-	Public Overridable Overloads Function FillPage(ByVal dataSet As vwUsersDataSet, ByVal strName As String, ByVal strDescription As String, ByVal blnIsActive As Boolean, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+	Public Overridable Overloads Function FillPage(ByVal dataSet As vwUsersDataSet, ByVal strName As String, ByVal strDescription As String, ByVal blnIsActive As Boolean, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwUsersDataAdapter.FillPage
 
 		Initialize()
 
@@ -294,7 +294,7 @@ Public Class vwUsersDataAdapter
 		Return 0
 	End Function
 
-	Public Overridable Function GetRecordCount(ByVal strName As String, ByVal strDescription As String, ByVal blnIsActive As Boolean) As Integer
+	Public Overridable Function GetRecordCount(ByVal strName As String, ByVal strDescription As String, ByVal blnIsActive As Boolean) As Integer Implements IvwUsersDataAdapter.GetRecordCount
 
 		Try
 			' Set the fill parameters to their appropriate values

@@ -203,7 +203,7 @@ Public Class vwcContactsDataAdapter
     ''' For each requested attribute, a column of the requested name is added.
     ''' Clients should not use fields added beyond those they have
     ''' specified themselves.</summary>
-    Public Overridable Function Fill(ByVal dataSet As vwcContactsDataSet, ByVal intCompanyID As Long) As Integer
+    Public Overridable Function Fill(ByVal dataSet As vwcContactsDataSet, ByVal intCompanyID As Long) As Integer Implements IvwcContactsDataAdapter.Fill
         ' Initialize
         Me.Initialize()
         vwcContactsSet = dataSet
@@ -230,7 +230,7 @@ Public Class vwcContactsDataAdapter
 
 
     ''' <summary>Fills a page of the dataset with values from the database.</summary>
-    Public Overridable Function FillPage(ByVal dataSet As vwcContactsDataSet, ByVal intCompanyID As Long, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+    Public Overridable Function FillPage(ByVal dataSet As vwcContactsDataSet, ByVal intCompanyID As Long, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwcContactsDataAdapter.FillPage
         ' Initialize
         Me.Initialize()
         vwcContactsSet = dataSet
@@ -251,7 +251,7 @@ Public Class vwcContactsDataAdapter
         Return 0
     End Function
 
-    Public Overridable Function GetRecordCount(ByVal intCompanyID As Long) As Integer
+    Public Overridable Function GetRecordCount(ByVal intCompanyID As Long) As Integer Implements IvwcContactsDataAdapter.GetRecordCount
         Try
             Me.SetFillParameters(intCompanyID)
             GetRecordCount = GetInternalRecordCount(intCompanyID)
@@ -316,7 +316,7 @@ Public Class vwcContactsDataAdapter
     End Function
 
     ''' <summary>Fills a page of the DataSet with values from the database.</summary>
-    Public Overridable Function FillPage(ByVal dataSet As System.Data.DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+    Public Overridable Function FillPage(ByVal dataSet As System.Data.DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwcContactsDataAdapter.FillPage
         vwcContactsSet = DirectCast(dataSet, vwcContactsDataSet)
         If (Not vwcContactsSet Is Nothing) Then
             Return FillPage(vwcContactsSet, startRow, maxRows)
@@ -329,7 +329,7 @@ Public Class vwcContactsDataAdapter
     End Function
 
     ' <summary>Fills the dataset using the request parameters.</summary>
-    Public Overridable Function Fill(ByVal dataSet As vwcContactsDataSet) As Integer
+    Public Overridable Function Fill(ByVal dataSet As vwcContactsDataSet) As Integer Implements IvwcContactsDataAdapter.Fill
         ' Uses the company id from an earlier call; with none set up, it throws ArgumentException.
         If Not fillDataParameters Is Nothing Then
             Fill(dataSet, Int64.Parse(fillDataParameters(0).Value.ToString))
@@ -340,7 +340,7 @@ Public Class vwcContactsDataAdapter
     End Function
 
     ' <summary>Fills a page using the request parameters.</summary>
-    Public Overridable Function FillPage(ByVal dataSet As vwcContactsDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+    Public Overridable Function FillPage(ByVal dataSet As vwcContactsDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwcContactsDataAdapter.FillPage
         If Not fillDataParameters Is Nothing Then
             FillPage(dataSet, Int64.Parse(fillDataParameters(0).Value.ToString), startRow, maxRows)
         Else
@@ -462,7 +462,7 @@ Public Class vwcContactsDataAdapter
     End Sub
 
     ''' Allows setting of the filter criteria when calling the fill method.
-    Public Property Filter() As String
+    Public Property Filter() As String Implements IvwcContactsDataAdapter.Filter
         Get
             Filter = filterCondition
         End Get

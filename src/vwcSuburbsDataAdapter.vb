@@ -162,7 +162,7 @@ Private resourceManagerTables As System.Resources.ResourceManager
 		End If
 	End Sub
 
-	Public Overridable Function Fill(ByVal dataSet As vwcSuburbsDataSet, ByVal strSuburb As String) As Integer
+	Public Overridable Function Fill(ByVal dataSet As vwcSuburbsDataSet, ByVal strSuburb As String) As Integer Implements IvwcSuburbsDataAdapter.Fill
 		' Initialize resets the per-call state and picks up a thread transaction. It has to run
 		' before the search text is stored in AV8strSubu, because it clears that field.
 		Initialize()
@@ -183,7 +183,7 @@ Private resourceManagerTables As System.Resources.ResourceManager
 
 		Return 0
 	End Function
-	Public Overridable Function FillPage(ByVal dataSet As vwcSuburbsDataSet, ByVal strSuburb As String, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+	Public Overridable Function FillPage(ByVal dataSet As vwcSuburbsDataSet, ByVal strSuburb As String, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwcSuburbsDataAdapter.FillPage
 		Initialize()
 		vwcSuburbsSet = dataSet
 		SetFillParameters(strSuburb)
@@ -198,7 +198,7 @@ Private resourceManagerTables As System.Resources.ResourceManager
 		End Try
 		Return 0
 	End Function
-	Public Overridable Function GetRecordCount(ByVal strSuburb As String) As Integer
+	Public Overridable Function GetRecordCount(ByVal strSuburb As String) As Integer Implements IvwcSuburbsDataAdapter.GetRecordCount
 		Try
 			SetFillParameters(strSuburb)
 			' Runs without Initialize, so the transaction and the current Filter are not applied
@@ -256,7 +256,7 @@ Private resourceManagerTables As System.Resources.ResourceManager
 		Return 0
 	End Function
 
-	Public Overridable Function FillPage(ByVal dataSet As System.Data.DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+	Public Overridable Function FillPage(ByVal dataSet As System.Data.DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwcSuburbsDataAdapter.FillPage
 		vwcSuburbsSet = dataSet
 		If Not vwcSuburbsSet Is Nothing Then
 			Return (FillPage(vwcSuburbsSet, startRow, maxRows))   ' Fill Page  Multiple Tables
@@ -267,7 +267,7 @@ Private resourceManagerTables As System.Resources.ResourceManager
 		Return 0
 	End Function
 
-	Public Overridable Function Fill(ByVal dataSet As vwcSuburbsDataSet) As Integer
+	Public Overridable Function Fill(ByVal dataSet As vwcSuburbsDataSet) As Integer Implements IvwcSuburbsDataAdapter.Fill
 		' Throws ArgumentException when no search text has been supplied through a Fill, FillPage
 		' or GetRecordCount call.
 		If Not fillDataParameters Is Nothing Then
@@ -278,7 +278,7 @@ Private resourceManagerTables As System.Resources.ResourceManager
 		Return 0
 	End Function
 
-	Public Overridable Function FillPage(ByVal dataSet As vwcSuburbsDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer
+	Public Overridable Function FillPage(ByVal dataSet As vwcSuburbsDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwcSuburbsDataAdapter.FillPage
 		If Not fillDataParameters Is Nothing Then
 			FillPage(dataSet, fillDataParameters(0).Value.ToString, startRow, maxRows)
 		Else
@@ -439,7 +439,7 @@ Private resourceManagerTables As System.Resources.ResourceManager
 		rowxSuburbs.AcceptChanges()
 	End Sub
 
-	Public Property Filter() As String
+	Public Property Filter() As String Implements IvwcSuburbsDataAdapter.Filter
 		Set(ByVal Value As String)
 			filterCondition = Value
 			' The processed filter text is concatenated into the SQL, not passed as a parameter.

@@ -39,6 +39,19 @@ Namespace Deklarit.Data
         NoRecordError = IgnoreMissing
         ForceNoCheckRowCount = IgnoreMissing
         NotFound = IgnoreMissing
+        DoesNotExistOk = IgnoreMissing
+        NoDataOkMask = IgnoreMissing
+        NoRecords = IgnoreMissing
+        NoRecord = IgnoreMissing
+        RecordNotFound = IgnoreMissing
+        NO_DATA_FOUND_ON_FETCH = IgnoreMissing
+        IgnoreNotFound = IgnoreMissing
+        NoRowFound = IgnoreMissing
+        NorowFetched = IgnoreMissing
+        NO_RECORD = IgnoreMissing
+        NotFoundWarning = IgnoreMissing
+        SqlNotFound = IgnoreMissing
+        NoRecordsOK = IgnoreMissing
         NotFoundIgnore = IgnoreMissing
         NotFoundOnDelete = IgnoreMissing
         ''' <summary>A foreign key that stops a statement is told by ForeignKeyError.</summary>
@@ -72,6 +85,30 @@ Namespace Deklarit.Data
         HasReadback = ReadsIdentity
         ''' <summary>A null parameter is an error; carried, not acted on.</summary>
         ErrorOnNullParameters = 8
+        ''' <summary>Other options of the searches' read statements; carried, not acted on.</summary>
+        ReadOptions = 32
+        allowPartialKey = ReadOptions
+        Command = ReadOptions
+        DataAccess = ReadOptions
+        DatabaseNotFound = ReadOptions
+        EOFExpected = ReadOptions
+        Ignore232 = ReadOptions
+        IgnoreConstraints = ReadOptions
+        IgnoreError_TooManyRows = ReadOptions
+        IgnoreNoRowsChanged = ReadOptions
+        IgnoreNullKey = ReadOptions
+        IgnoreTypeCoercionErrors = ReadOptions
+        Lock = ReadOptions
+        MaskReadonlyErrors = ReadOptions
+        NoDataModified = ReadOptions
+        NoError = ReadOptions
+        ReturnNullIfError = ReadOptions
+        ReturnWarnings = ReadOptions
+        SqlError = ReadOptions
+        SqlReturnCode = ReadOptions
+        SuppressException = ReadOptions
+        [Throw] = ReadOptions
+        ThrowException = ReadOptions
     End Enum
 
     Public Interface IDbmsHandler
@@ -205,6 +242,9 @@ Namespace Deklarit.Data
     Public Class DataStore
         Implements IDisposable
 
+        ''' <summary>The mask of a read that may find no rows.</summary>
+        Public Const ErrorMaskNoFetchRows As ErrorMask = ErrorMask.IgnoreMissing
+
         Private ReadOnly m_Handler As IDbmsHandler
         Private ReadOnly m_ProviderName As String
         Private ReadOnly m_ConnectionString As String
@@ -294,7 +334,13 @@ Namespace Deklarit.Data
     ''' <summary>
     ''' A connection handed out by a DataStore, with the transaction its commands run in.
     ''' </summary>
+    Public MustInherit Class Connection
+        Public MustOverride Sub Close()
+    End Class
+
     Public Class ReadOnlyConnection
+        Inherits Deklarit.Data.Connection
+
         Private ReadOnly m_Connection As IDbConnection
         Protected m_Transaction As IDbTransaction
         Protected ReadOnly m_Owned As Boolean
@@ -334,7 +380,7 @@ Namespace Deklarit.Data
         ''' <summary>
         ''' Closes the connection only when it was opened for this one.
         ''' </summary>
-        Public Sub Close()
+        Public Overrides Sub Close()
             If m_Owned Then m_Connection.Close()
         End Sub
     End Class

@@ -8,7 +8,7 @@ Namespace Deklarit.Utils
     Public Class ResourceManager
         Inherits System.Resources.ResourceManager
 
-        Public Shared ReadOnly Instance As New ResourceManager()
+        Public Shared ReadOnly Property Instance As New ResourceManager()
 
         Private ReadOnly m_Messages As New Dictionary(Of String, String) From {
             {"inex", "The {0} record does not exist."},
@@ -102,6 +102,10 @@ Namespace Deklarit.Utils
         ''' <summary>
         ''' The date part of a date value; a value that is no date is returned as it is.
         ''' </summary>
+        Public Shared Function ResetTime(ByVal value As Date) As Date
+            Return value.Date
+        End Function
+
         Public Shared Function ResetTimeObject(ByVal value As Object) As Object
             If TypeOf value Is DateTime Then Return CDate(value).Date
             Return value

@@ -1,0 +1,114 @@
+Imports System.Collections
+
+''' <summary>
+''' Typed DataSet of the vwSite search over the ptSite table, in the form of the generated ones (vwCompaniesDataSet.vb).
+''' </summary>
+<Serializable()> _
+Public Class vwSiteDataSet
+	Inherits DataSet
+
+	Private tableptSite As ptSiteDataTable
+
+	Public Sub New()
+		MyBase.New
+		DataSetName = "vwSiteDataSet"
+		tableptSite = New ptSiteDataTable()
+		Tables.Add(tableptSite)
+	End Sub
+
+	Public ReadOnly Property ptSite() As ptSiteDataTable
+		Get
+			Return tableptSite
+		End Get
+	End Property
+
+	<Serializable()> _
+	Public Class ptSiteDataTable
+		Inherits DataTable
+		Implements IEnumerable
+
+		Public Sub New()
+			MyBase.New("ptSite")
+			Dim column As DataColumn
+			column = New DataColumn("SiteID", GetType(System.Int64), "", MappingType.Element)
+			column.Caption = "Site ID"
+			Columns.Add(column)
+			column = New DataColumn("SiteDescription", GetType(System.String), "", MappingType.Element)
+			column.Caption = "Site Description"
+			column.MaxLength = 150
+			Columns.Add(column)
+			column = New DataColumn("SiteIsActive", GetType(System.Boolean), "", MappingType.Element)
+			column.Caption = "Site Is Active"
+			Columns.Add(column)
+		End Sub
+
+		<System.ComponentModel.Browsable(False)> _
+		Public ReadOnly Property Count() As Integer
+			Get
+				Return Rows.Count
+			End Get
+		End Property
+
+		Public Default ReadOnly Property Item(ByVal index As Integer) As ptSiteRow
+			Get
+				Return DirectCast(Rows(index), ptSiteRow)
+			End Get
+		End Property
+
+		Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+			Return Rows.GetEnumerator
+		End Function
+
+		Public Sub AddptSiteRow(ByVal row As ptSiteRow)
+			Rows.Add(row)
+		End Sub
+
+		Public Function NewptSiteRow() As ptSiteRow
+			Return DirectCast(NewRow, ptSiteRow)
+		End Function
+
+		Protected Overrides Function NewRowFromBuilder(ByVal builder As DataRowBuilder) As DataRow
+			Return New ptSiteRow(builder)
+		End Function
+
+		Protected Overrides Function GetRowType() As System.Type
+			Return GetType(ptSiteRow)
+		End Function
+	End Class
+
+	Public Class ptSiteRow
+		Inherits DataRow
+
+		Friend Sub New(ByVal rb As DataRowBuilder)
+			MyBase.New(rb)
+		End Sub
+
+		Public Property SiteID() As Long
+			Get
+				Return DirectCast(Me("SiteID"), Long)
+			End Get
+			Set(ByVal value As Long)
+				Me("SiteID") = value
+			End Set
+		End Property
+
+		Public Property SiteDescription() As String
+			Get
+				Return DirectCast(Me("SiteDescription"), String)
+			End Get
+			Set(ByVal value As String)
+				Me("SiteDescription") = value
+			End Set
+		End Property
+
+		Public Property SiteIsActive() As Boolean
+			Get
+				Return DirectCast(Me("SiteIsActive"), Boolean)
+			End Get
+			Set(ByVal value As Boolean)
+				Me("SiteIsActive") = value
+			End Set
+		End Property
+	End Class
+
+End Class
