@@ -3,8 +3,8 @@ Imports Deklarit.Utils
 
 ''' <summary>
 ''' Read-only adapter of the vwPatientStage search: patient stages joined to their outcome, stage,
-''' patient and site, filtered by first name, last name, site and active flag and ordered by
-''' PatientStageID, with the statement of vwPatientStageDataReader.
+''' patient and site, filtered by first name, last name, site and active flag, latest PatientStageID first, with
+''' the statement and order of vwPatientStageDataReader.
 ''' </summary>
 Public Class vwPatientStageDataAdapter
     Implements IvwPatientStageDataAdapter
@@ -21,7 +21,7 @@ Public Class vwPatientStageDataAdapter
         "ON T4.[PatientID] = TM1.[PatientID]) INNER JOIN [ptSite] T5 " & _
         "ON T5.[SiteID] = T4.[SiteID])"
     Private Const Conditions As String = "  (T4.[PatientFirstName] like '%' + @strFirstName + '%') AND (T4.[PatientLastName] like '%' + @strLastName + '%') AND (T5.[SiteDescription] like '%' + @strSite + '%') AND (T4.[PatientIsActive] = @blnPatientIsActive)"
-    Private Const OrderString As String = " ORDER BY  TM1.[PatientStageID]"
+    Private Const OrderString As String = " ORDER BY  TM1.[PatientStageID] DESC"
 
     Private filterCondition As String
     Private filterString As String
