@@ -40,12 +40,6 @@ Public Class sAttachmentDataSet
 			column = New DataColumn("AttachmentTypeDescription", GetType(System.String), "", MappingType.Element)
 			column.Caption = "Attachment Type Description"
 			Columns.Add(column)
-			column = New DataColumn("AttachmentTypeID", GetType(System.Int64), "", MappingType.Element)
-			column.Caption = "Attachment Type ID"
-			Columns.Add(column)
-			column = New DataColumn("ForeignID", GetType(System.Int16), "", MappingType.Element)
-			column.Caption = "Foreign ID"
-			Columns.Add(column)
 		End Sub
 
 		<System.ComponentModel.Browsable(False)> _
@@ -113,24 +107,6 @@ Public Class sAttachmentDataSet
 			End Get
 			Set(ByVal value As String)
 				Me("AttachmentTypeDescription") = value
-			End Set
-		End Property
-
-		Public Property AttachmentTypeID() As Long
-			Get
-				Return DirectCast(Me("AttachmentTypeID"), Long)
-			End Get
-			Set(ByVal value As Long)
-				Me("AttachmentTypeID") = value
-			End Set
-		End Property
-
-		Public Property ForeignID() As Short
-			Get
-				Return DirectCast(Me("ForeignID"), Short)
-			End Get
-			Set(ByVal value As Short)
-				Me("ForeignID") = value
 			End Set
 		End Property
 	End Class

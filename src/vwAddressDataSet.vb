@@ -63,21 +63,6 @@ Public Class vwAddressDataSet
 			column = New DataColumn("AddressTypeID", GetType(System.Int64), "", MappingType.Element)
 			column.Caption = "Address Type ID"
 			Columns.Add(column)
-			column = New DataColumn("SuburbID", GetType(System.Int64), "", MappingType.Element)
-			column.Caption = "Suburb ID"
-			Columns.Add(column)
-			column = New DataColumn("StateID", GetType(System.Int64), "", MappingType.Element)
-			column.Caption = "State ID"
-			Columns.Add(column)
-			column = New DataColumn("PostcodeID", GetType(System.Int64), "", MappingType.Element)
-			column.Caption = "Postcode ID"
-			Columns.Add(column)
-			column = New DataColumn("CountryID", GetType(System.Int64), "", MappingType.Element)
-			column.Caption = "Country ID"
-			Columns.Add(column)
-			column = New DataColumn("CompanyID", GetType(System.Int64), "", MappingType.Element)
-			column.Caption = "Company ID"
-			Columns.Add(column)
 		End Sub
 
 		<System.ComponentModel.Browsable(False)> _
@@ -199,51 +184,6 @@ Public Class vwAddressDataSet
 			End Get
 			Set(ByVal value As Long)
 				Me("AddressTypeID") = value
-			End Set
-		End Property
-
-		Public Property SuburbID() As Long
-			Get
-				Return DirectCast(Me("SuburbID"), Long)
-			End Get
-			Set(ByVal value As Long)
-				Me("SuburbID") = value
-			End Set
-		End Property
-
-		Public Property StateID() As Long
-			Get
-				Return DirectCast(Me("StateID"), Long)
-			End Get
-			Set(ByVal value As Long)
-				Me("StateID") = value
-			End Set
-		End Property
-
-		Public Property PostcodeID() As Long
-			Get
-				Return DirectCast(Me("PostcodeID"), Long)
-			End Get
-			Set(ByVal value As Long)
-				Me("PostcodeID") = value
-			End Set
-		End Property
-
-		Public Property CountryID() As Long
-			Get
-				Return DirectCast(Me("CountryID"), Long)
-			End Get
-			Set(ByVal value As Long)
-				Me("CountryID") = value
-			End Set
-		End Property
-
-		Public Property CompanyID() As Long
-			Get
-				Return DirectCast(Me("CompanyID"), Long)
-			End Get
-			Set(ByVal value As Long)
-				Me("CompanyID") = value
 			End Set
 		End Property
 	End Class

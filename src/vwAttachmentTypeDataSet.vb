@@ -36,9 +36,6 @@ Public Class vwAttachmentTypeDataSet
 			column = New DataColumn("AttachmentTypeDescription", GetType(System.String), "", MappingType.Element)
 			column.Caption = "Attachment Type Description"
 			Columns.Add(column)
-			column = New DataColumn("AttachmentTypeIsActive", GetType(System.Boolean), "", MappingType.Element)
-			column.Caption = "Attachment Type Is Active"
-			Columns.Add(column)
 		End Sub
 
 		<System.ComponentModel.Browsable(False)> _
@@ -97,15 +94,6 @@ Public Class vwAttachmentTypeDataSet
 			End Get
 			Set(ByVal value As String)
 				Me("AttachmentTypeDescription") = value
-			End Set
-		End Property
-
-		Public Property AttachmentTypeIsActive() As Boolean
-			Get
-				Return DirectCast(Me("AttachmentTypeIsActive"), Boolean)
-			End Get
-			Set(ByVal value As Boolean)
-				Me("AttachmentTypeIsActive") = value
 			End Set
 		End Property
 	End Class

@@ -80,12 +80,6 @@ Public Class vwCompanyInfoContactsDataSet
 			column = New DataColumn("ContactIsActive", GetType(System.Boolean), "", MappingType.Element)
 			column.Caption = "Contact Is Active"
 			Columns.Add(column)
-			column = New DataColumn("SalutationID", GetType(System.Int64), "", MappingType.Element)
-			column.Caption = "Salutation ID"
-			Columns.Add(column)
-			column = New DataColumn("CompanyID", GetType(System.Int64), "", MappingType.Element)
-			column.Caption = "Company ID"
-			Columns.Add(column)
 		End Sub
 
 		<System.ComponentModel.Browsable(False)> _
@@ -243,24 +237,6 @@ Public Class vwCompanyInfoContactsDataSet
 			End Get
 			Set(ByVal value As Boolean)
 				Me("ContactIsActive") = value
-			End Set
-		End Property
-
-		Public Property SalutationID() As Long
-			Get
-				Return DirectCast(Me("SalutationID"), Long)
-			End Get
-			Set(ByVal value As Long)
-				Me("SalutationID") = value
-			End Set
-		End Property
-
-		Public Property CompanyID() As Long
-			Get
-				Return DirectCast(Me("CompanyID"), Long)
-			End Get
-			Set(ByVal value As Long)
-				Me("CompanyID") = value
 			End Set
 		End Property
 	End Class

@@ -90,9 +90,6 @@ Public Class vwContactsDataSet
 			column = New DataColumn("DepartmentID", GetType(System.Int64), "", MappingType.Element)
 			column.Caption = "Department ID"
 			Columns.Add(column)
-			column = New DataColumn("SalutationID", GetType(System.Int64), "", MappingType.Element)
-			column.Caption = "Salutation ID"
-			Columns.Add(column)
 		End Sub
 
 		<System.ComponentModel.Browsable(False)> _
@@ -277,15 +274,6 @@ Public Class vwContactsDataSet
 			End Get
 			Set(ByVal value As Long)
 				Me("DepartmentID") = value
-			End Set
-		End Property
-
-		Public Property SalutationID() As Long
-			Get
-				Return DirectCast(Me("SalutationID"), Long)
-			End Get
-			Set(ByVal value As Long)
-				Me("SalutationID") = value
 			End Set
 		End Property
 	End Class

@@ -33,13 +33,6 @@ Public Class vwHumidifierByHumidifierNameDataSet
 			column = New DataColumn("HumidifierID", GetType(System.Int64), "", MappingType.Element)
 			column.Caption = "Humidifier ID"
 			Columns.Add(column)
-			column = New DataColumn("HumidifierName", GetType(System.String), "", MappingType.Element)
-			column.Caption = "Humidifier Name"
-			column.MaxLength = 50
-			Columns.Add(column)
-			column = New DataColumn("HumidifierActive", GetType(System.Boolean), "", MappingType.Element)
-			column.Caption = "Humidifier Active"
-			Columns.Add(column)
 		End Sub
 
 		<System.ComponentModel.Browsable(False)> _
@@ -89,24 +82,6 @@ Public Class vwHumidifierByHumidifierNameDataSet
 			End Get
 			Set(ByVal value As Long)
 				Me("HumidifierID") = value
-			End Set
-		End Property
-
-		Public Property HumidifierName() As String
-			Get
-				Return DirectCast(Me("HumidifierName"), String)
-			End Get
-			Set(ByVal value As String)
-				Me("HumidifierName") = value
-			End Set
-		End Property
-
-		Public Property HumidifierActive() As Boolean
-			Get
-				Return DirectCast(Me("HumidifierActive"), Boolean)
-			End Get
-			Set(ByVal value As Boolean)
-				Me("HumidifierActive") = value
 			End Set
 		End Property
 	End Class

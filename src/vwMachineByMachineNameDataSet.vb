@@ -33,13 +33,6 @@ Public Class vwMachineByMachineNameDataSet
 			column = New DataColumn("MachineID", GetType(System.Int64), "", MappingType.Element)
 			column.Caption = "Machine ID"
 			Columns.Add(column)
-			column = New DataColumn("MachineName", GetType(System.String), "", MappingType.Element)
-			column.Caption = "Machine Name"
-			column.MaxLength = 50
-			Columns.Add(column)
-			column = New DataColumn("MachineActive", GetType(System.Boolean), "", MappingType.Element)
-			column.Caption = "Machine Active"
-			Columns.Add(column)
 		End Sub
 
 		<System.ComponentModel.Browsable(False)> _
@@ -89,24 +82,6 @@ Public Class vwMachineByMachineNameDataSet
 			End Get
 			Set(ByVal value As Long)
 				Me("MachineID") = value
-			End Set
-		End Property
-
-		Public Property MachineName() As String
-			Get
-				Return DirectCast(Me("MachineName"), String)
-			End Get
-			Set(ByVal value As String)
-				Me("MachineName") = value
-			End Set
-		End Property
-
-		Public Property MachineActive() As Boolean
-			Get
-				Return DirectCast(Me("MachineActive"), Boolean)
-			End Get
-			Set(ByVal value As Boolean)
-				Me("MachineActive") = value
 			End Set
 		End Property
 	End Class

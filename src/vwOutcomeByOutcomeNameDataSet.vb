@@ -33,13 +33,6 @@ Public Class vwOutcomeByOutcomeNameDataSet
 			column = New DataColumn("OutcomeID", GetType(System.Int64), "", MappingType.Element)
 			column.Caption = "Outcome ID"
 			Columns.Add(column)
-			column = New DataColumn("OutcomeDescription", GetType(System.String), "", MappingType.Element)
-			column.Caption = "Outcome Description"
-			column.MaxLength = 250
-			Columns.Add(column)
-			column = New DataColumn("OutcomeIsActive", GetType(System.Boolean), "", MappingType.Element)
-			column.Caption = "Outcome Is Active"
-			Columns.Add(column)
 		End Sub
 
 		<System.ComponentModel.Browsable(False)> _
@@ -89,24 +82,6 @@ Public Class vwOutcomeByOutcomeNameDataSet
 			End Get
 			Set(ByVal value As Long)
 				Me("OutcomeID") = value
-			End Set
-		End Property
-
-		Public Property OutcomeDescription() As String
-			Get
-				Return DirectCast(Me("OutcomeDescription"), String)
-			End Get
-			Set(ByVal value As String)
-				Me("OutcomeDescription") = value
-			End Set
-		End Property
-
-		Public Property OutcomeIsActive() As Boolean
-			Get
-				Return DirectCast(Me("OutcomeIsActive"), Boolean)
-			End Get
-			Set(ByVal value As Boolean)
-				Me("OutcomeIsActive") = value
 			End Set
 		End Property
 	End Class

@@ -97,9 +97,6 @@ Public Class vwPatientDataSet
 			column.Caption = "Patient Therapy Info Machine Serial"
 			column.MaxLength = 50
 			Columns.Add(column)
-			column = New DataColumn("SiteID", GetType(System.Int64), "", MappingType.Element)
-			column.Caption = "Site ID"
-			Columns.Add(column)
 		End Sub
 
 		<System.ComponentModel.Browsable(False)> _
@@ -311,15 +308,6 @@ Public Class vwPatientDataSet
 			End Get
 			Set(ByVal value As String)
 				Me("PatientTherapyInfoMachineSerial") = value
-			End Set
-		End Property
-
-		Public Property SiteID() As Long
-			Get
-				Return DirectCast(Me("SiteID"), Long)
-			End Get
-			Set(ByVal value As Long)
-				Me("SiteID") = value
 			End Set
 		End Property
 	End Class

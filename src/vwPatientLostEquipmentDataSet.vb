@@ -59,12 +59,6 @@ Public Class vwPatientLostEquipmentDataSet
 			column = New DataColumn("PatientTherapyInfoDate", GetType(System.DateTime), "", MappingType.Element)
 			column.Caption = "Patient Therapy Info Date"
 			Columns.Add(column)
-			column = New DataColumn("MachineID", GetType(System.Int64), "", MappingType.Element)
-			column.Caption = "Machine ID"
-			Columns.Add(column)
-			column = New DataColumn("PatientTherapyEquipmentDueDate", GetType(System.DateTime), "", MappingType.Element)
-			column.Caption = "Patient Therapy Equipment Due Date"
-			Columns.Add(column)
 		End Sub
 
 		<System.ComponentModel.Browsable(False)> _
@@ -177,24 +171,6 @@ Public Class vwPatientLostEquipmentDataSet
 			End Get
 			Set(ByVal value As Date)
 				Me("PatientTherapyInfoDate") = value
-			End Set
-		End Property
-
-		Public Property MachineID() As Long
-			Get
-				Return DirectCast(Me("MachineID"), Long)
-			End Get
-			Set(ByVal value As Long)
-				Me("MachineID") = value
-			End Set
-		End Property
-
-		Public Property PatientTherapyEquipmentDueDate() As Date
-			Get
-				Return DirectCast(Me("PatientTherapyEquipmentDueDate"), Date)
-			End Get
-			Set(ByVal value As Date)
-				Me("PatientTherapyEquipmentDueDate") = value
 			End Set
 		End Property
 	End Class

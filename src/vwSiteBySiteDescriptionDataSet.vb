@@ -33,13 +33,6 @@ Public Class vwSiteBySiteDescriptionDataSet
 			column = New DataColumn("SiteID", GetType(System.Int64), "", MappingType.Element)
 			column.Caption = "Site ID"
 			Columns.Add(column)
-			column = New DataColumn("SiteIsActive", GetType(System.Boolean), "", MappingType.Element)
-			column.Caption = "Site Is Active"
-			Columns.Add(column)
-			column = New DataColumn("SiteDescription", GetType(System.String), "", MappingType.Element)
-			column.Caption = "Site Description"
-			column.MaxLength = 150
-			Columns.Add(column)
 		End Sub
 
 		<System.ComponentModel.Browsable(False)> _
@@ -89,24 +82,6 @@ Public Class vwSiteBySiteDescriptionDataSet
 			End Get
 			Set(ByVal value As Long)
 				Me("SiteID") = value
-			End Set
-		End Property
-
-		Public Property SiteIsActive() As Boolean
-			Get
-				Return DirectCast(Me("SiteIsActive"), Boolean)
-			End Get
-			Set(ByVal value As Boolean)
-				Me("SiteIsActive") = value
-			End Set
-		End Property
-
-		Public Property SiteDescription() As String
-			Get
-				Return DirectCast(Me("SiteDescription"), String)
-			End Get
-			Set(ByVal value As String)
-				Me("SiteDescription") = value
 			End Set
 		End Property
 	End Class

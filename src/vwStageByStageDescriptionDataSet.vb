@@ -33,13 +33,6 @@ Public Class vwStageByStageDescriptionDataSet
 			column = New DataColumn("StageID", GetType(System.Int64), "", MappingType.Element)
 			column.Caption = "Stage ID"
 			Columns.Add(column)
-			column = New DataColumn("StageIsActive", GetType(System.Boolean), "", MappingType.Element)
-			column.Caption = "Stage Is Active"
-			Columns.Add(column)
-			column = New DataColumn("StageDescription", GetType(System.String), "", MappingType.Element)
-			column.Caption = "Stage Description"
-			column.MaxLength = 250
-			Columns.Add(column)
 		End Sub
 
 		<System.ComponentModel.Browsable(False)> _
@@ -89,24 +82,6 @@ Public Class vwStageByStageDescriptionDataSet
 			End Get
 			Set(ByVal value As Long)
 				Me("StageID") = value
-			End Set
-		End Property
-
-		Public Property StageIsActive() As Boolean
-			Get
-				Return DirectCast(Me("StageIsActive"), Boolean)
-			End Get
-			Set(ByVal value As Boolean)
-				Me("StageIsActive") = value
-			End Set
-		End Property
-
-		Public Property StageDescription() As String
-			Get
-				Return DirectCast(Me("StageDescription"), String)
-			End Get
-			Set(ByVal value As String)
-				Me("StageDescription") = value
 			End Set
 		End Property
 	End Class

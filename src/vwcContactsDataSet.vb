@@ -41,9 +41,6 @@ Public Class vwcContactsDataSet
 			column.Caption = "Contact Last Name"
 			column.MaxLength = 50
 			Columns.Add(column)
-			column = New DataColumn("CompanyID", GetType(System.Int64), "", MappingType.Element)
-			column.Caption = "Company ID"
-			Columns.Add(column)
 		End Sub
 
 		<System.ComponentModel.Browsable(False)> _
@@ -111,15 +108,6 @@ Public Class vwcContactsDataSet
 			End Get
 			Set(ByVal value As String)
 				Me("ContactLastName") = value
-			End Set
-		End Property
-
-		Public Property CompanyID() As Long
-			Get
-				Return DirectCast(Me("CompanyID"), Long)
-			End Get
-			Set(ByVal value As Long)
-				Me("CompanyID") = value
 			End Set
 		End Property
 	End Class

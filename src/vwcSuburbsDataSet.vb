@@ -33,10 +33,6 @@ Public Class vwcSuburbsDataSet
 			column = New DataColumn("SuburbID", GetType(System.Int64), "", MappingType.Element)
 			column.Caption = "Suburb ID"
 			Columns.Add(column)
-			column = New DataColumn("SuburbName", GetType(System.String), "", MappingType.Element)
-			column.Caption = "Suburb Name"
-			column.MaxLength = 50
-			Columns.Add(column)
 		End Sub
 
 		<System.ComponentModel.Browsable(False)> _
@@ -86,15 +82,6 @@ Public Class vwcSuburbsDataSet
 			End Get
 			Set(ByVal value As Long)
 				Me("SuburbID") = value
-			End Set
-		End Property
-
-		Public Property SuburbName() As String
-			Get
-				Return DirectCast(Me("SuburbName"), String)
-			End Get
-			Set(ByVal value As String)
-				Me("SuburbName") = value
 			End Set
 		End Property
 	End Class
