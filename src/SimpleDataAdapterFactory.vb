@@ -313,13 +313,13 @@ Public Class SimpleDataAdapterFactory
     ''' </summary>
     Public Property IDeklaritConfiguration() As Deklarit.Configuration.IDeklaritConfiguration Implements Deklarit.Configuration.IEnterpriseLibraryObjectConfiguration.IDeklaritConfiguration
         Get
-            Return Deklarit.Configuration.Configuration.Instance
+            Return DeKlaritPatientTracking.Configuration.Instance
         End Get
         Set(ByVal value As Deklarit.Configuration.IDeklaritConfiguration)
             ' This replaces the process-wide Configuration.Instance singleton, not state held by
             ' this factory. Other factory instances and any other code reading
             ' Configuration.Instance see the new value from this point on.
-            Deklarit.Configuration.Configuration.Instance = value
+            DeKlaritPatientTracking.Configuration.Instance = value
         End Set
     End Property
 #End Region 'IDeklaritConfiguration implementation
