@@ -332,12 +332,15 @@ Namespace Deklarit.Data
     End Class
 
     ''' <summary>
-    ''' A connection handed out by a DataStore, with the transaction its commands run in.
+    ''' The base of the connections a DataStore hands out; a reader closes its connection through it.
     ''' </summary>
     Public MustInherit Class Connection
         Public MustOverride Sub Close()
     End Class
 
+    ''' <summary>
+    ''' A connection handed out by a DataStore, with the transaction its commands run in.
+    ''' </summary>
     Public Class ReadOnlyConnection
         Inherits Deklarit.Data.Connection
 
