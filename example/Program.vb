@@ -5,9 +5,9 @@ Imports SqlServerOnSqlite
 
 ''' <summary>
 ''' A calling program's part: registers the SQL Server stand-in, makes a new database from the
-''' schema, points the library at it, saves a company with an address and a contact, a site and a
-''' patient with a stage in one transaction through the factory's adapters, and prints what the
-''' searches and a reader give back.
+''' schema, points the library at it, saves a company with an address and a contact and the rows
+''' they name, a site and a patient with a stage in one transaction through the factory's
+''' adapters, and prints what the searches give back.
 ''' </summary>
 Module Program
 
@@ -46,19 +46,65 @@ Module Program
         companies.xCompanies.AddxCompaniesRow(company)
         DataAdapterFactory.GetxCompaniesDataAdapter().Update(companies)
 
+        Dim addressTypes As New xAddressTypesDataSet()
+        Dim addressType As xAddressTypesDataSet.xAddressTypesRow = addressTypes.xAddressTypes.NewxAddressTypesRow()
+        addressType.AddressTypeName = "Work"
+        addressType.AddressTypeShow = True
+        addressTypes.xAddressTypes.AddxAddressTypesRow(addressType)
+        DataAdapterFactory.GetxAddressTypesDataAdapter().Update(addressTypes)
+        Dim suburbs As New xSuburbsDataSet()
+        Dim suburb As xSuburbsDataSet.xSuburbsRow = suburbs.xSuburbs.NewxSuburbsRow()
+        suburb.SuburbName = "Carlton"
+        suburbs.xSuburbs.AddxSuburbsRow(suburb)
+        DataAdapterFactory.GetxSuburbsDataAdapter().Update(suburbs)
+        Dim states As New xStatesDataSet()
+        Dim state As xStatesDataSet.xStatesRow = states.xStates.AddxStatesRow("VIC")
+        DataAdapterFactory.GetxStatesDataAdapter().Update(states)
+        Dim postcodes As New xPostcodesDataSet()
+        Dim postcode As xPostcodesDataSet.xPostcodesRow = postcodes.xPostcodes.NewxPostcodesRow()
+        postcode.PostcodeNumber = "3053"
+        postcodes.xPostcodes.AddxPostcodesRow(postcode)
+        DataAdapterFactory.GetxPostcodesDataAdapter().Update(postcodes)
+        Dim countries As New xCountriesDataSet()
+        Dim country As xCountriesDataSet.xCountriesRow = countries.xCountries.NewxCountriesRow()
+        country.CountryCode = "AU"
+        country.CountryName = "Australia"
+        countries.xCountries.AddxCountriesRow(country)
+        DataAdapterFactory.GetxCountriesDataAdapter().Update(countries)
+
         Dim addresses As New xAddressesDataSet()
         Dim address As xAddressesDataSet.xAddressesRow = addresses.xAddresses.NewxAddressesRow()
         address.AddressLine1 = "1 Main Street"
+        address.AddressTypeID = addressType.AddressTypeID
+        address.SuburbID = suburb.SuburbID
+        address.StateID = state.StateID
+        address.PostcodeID = postcode.PostcodeID
+        address.CountryID = country.CountryID
         address.CompanyID = company.CompanyID
         addresses.xAddresses.AddxAddressesRow(address)
         DataAdapterFactory.GetxAddressesDataAdapter().Update(addresses)
+
+        Dim salutations As New xSalutationDataSet()
+        Dim salutation As xSalutationDataSet.xSalutationRow = salutations.xSalutation.NewxSalutationRow()
+        salutation.SalutationName = "Dr"
+        salutations.xSalutation.AddxSalutationRow(salutation)
+        DataAdapterFactory.GetxSalutationDataAdapter().Update(salutations)
+        Dim departments As New xDepartmentDataSet()
+        Dim department As xDepartmentDataSet.xDepartmentRow = departments.xDepartment.NewxDepartmentRow()
+        department.DepartmentCode = "SL"
+        department.DepartmentName = "Sleep"
+        department.DepartmentIsActive = True
+        departments.xDepartment.AddxDepartmentRow(department)
+        DataAdapterFactory.GetxDepartmentDataAdapter().Update(departments)
 
         Dim contacts As New xContactsDataSet()
         Dim contact As xContactsDataSet.xContactsRow = contacts.xContacts.NewxContactsRow()
         contact.ContactFirstName = "Ann"
         contact.ContactLastName = "Lee"
         contact.ContactIsActive = True
+        contact.SalutationID = salutation.SalutationID
         contact.CompanyID = company.CompanyID
+        contact.DepartmentID = department.DepartmentID
         contacts.xContacts.AddxContactsRow(contact)
         DataAdapterFactory.GetxContactsDataAdapter().Update(contacts)
 
@@ -111,16 +157,15 @@ Module Program
         For Each found As vwCompaniesDataSet.xCompaniesRow In foundCompanies.xCompanies
             Console.WriteLine("Company {0}: {1} ({2})", found.CompanyCode, found.CompanyName, found.CompanyTypeName)
         Next
-        Dim reader As New xAddressesDataReader()
-        Dim companyAddresses As IDataReader = reader.OpenByCompanyID(company.CompanyID)
-        While companyAddresses.Read()
-            Console.WriteLine("  Address: {0}", companyAddresses("AddressLine1"))
-        End While
-        reader.Close()
-        Dim companyContacts As New vwcContactsDataSet()
-        DataAdapterFactory.GetvwcContactsDataAdapter().Fill(companyContacts, company.CompanyID)
-        For Each found As vwcContactsDataSet.xContactsRow In companyContacts.xContacts
-            Console.WriteLine("  Contact: {0} {1}", found.ContactFirstName, found.ContactLastName)
+        Dim companyAddresses As New vwAddressDataSet()
+        DataAdapterFactory.GetvwAddressDataAdapter().Fill(companyAddresses, CInt(company.CompanyID))
+        For Each found As vwAddressDataSet.xAddressesRow In companyAddresses.xAddresses
+            Console.WriteLine("  Address ({0}): {1}, {2} {3} {4}, {5}", found.AddressTypeName, found.AddressLine1, found.SuburbName, found.StateName, found.PostcodeNumber, found.CountryName)
+        Next
+        Dim companyContacts As New vwCompanyInfoContactsDataSet()
+        DataAdapterFactory.GetvwCompanyInfoContactsDataAdapter().Fill(companyContacts, CInt(company.CompanyID), True)
+        For Each found As vwCompanyInfoContactsDataSet.xContactsRow In companyContacts.xContacts
+            Console.WriteLine("  Contact: {0} {1} {2}", found.SalutationName, found.ContactFirstName, found.ContactLastName)
         Next
         Dim foundSites As New vwSiteDataSet()
         DataAdapterFactory.GetvwSiteDataAdapter().Fill(foundSites, "", True)

@@ -195,12 +195,12 @@ CREATE TABLE [xAddresses] (
     [AddressID] BIGINT IDENTITY(1,1) NOT NULL PRIMARY KEY,
     [AddressLine1] VARCHAR(50) NULL,
     [AddressLine2] VARCHAR(50) NULL,
-    [SuburbID] BIGINT NULL REFERENCES [xSuburbs] ([SuburbID]),
-    [StateID] BIGINT NULL REFERENCES [xStates] ([StateID]),
-    [AddressTypeID] BIGINT NULL REFERENCES [xAddressTypes] ([AddressTypeID]),
-    [PostcodeID] BIGINT NULL REFERENCES [xPostcodes] ([PostcodeID]),
-    [CountryID] BIGINT NULL REFERENCES [xCountries] ([CountryID]),
-    [CompanyID] BIGINT NULL REFERENCES [xCompanies] ([CompanyID])
+    [SuburbID] BIGINT NOT NULL REFERENCES [xSuburbs] ([SuburbID]),
+    [StateID] BIGINT NOT NULL REFERENCES [xStates] ([StateID]),
+    [AddressTypeID] BIGINT NOT NULL REFERENCES [xAddressTypes] ([AddressTypeID]),
+    [PostcodeID] BIGINT NOT NULL REFERENCES [xPostcodes] ([PostcodeID]),
+    [CountryID] BIGINT NOT NULL REFERENCES [xCountries] ([CountryID]),
+    [CompanyID] BIGINT NOT NULL REFERENCES [xCompanies] ([CompanyID])
 );
 
 CREATE TABLE [xSalutation] (
@@ -228,11 +228,11 @@ CREATE TABLE [xContacts] (
     [ContactFax] VARCHAR(50) NULL,
     [ContactEmail] VARCHAR(50) NULL,
     [ContactNote] VARCHAR(50) NULL,
-    [ContactIsActive] BIT NULL,
+    [ContactIsActive] BIT NOT NULL,
     [ContactPicture] IMAGE NULL,
-    [SalutationID] BIGINT NULL REFERENCES [xSalutation] ([SalutationID]),
-    [CompanyID] BIGINT NULL REFERENCES [xCompanies] ([CompanyID]),
-    [DepartmentID] BIGINT NULL REFERENCES [xDepartment] ([DepartmentID])
+    [SalutationID] BIGINT NOT NULL REFERENCES [xSalutation] ([SalutationID]),
+    [CompanyID] BIGINT NOT NULL REFERENCES [xCompanies] ([CompanyID]),
+    [DepartmentID] BIGINT NOT NULL REFERENCES [xDepartment] ([DepartmentID])
 );
 
 CREATE TABLE [xErrorLogging] (

@@ -48,21 +48,27 @@ Public Class xAddressesDataSet
 			Columns.Add(column)
 			column = New DataColumn("SuburbID", GetType(System.Int64), "", MappingType.Element)
 			column.Caption = "Suburb ID"
+			column.AllowDBNull = False
 			Columns.Add(column)
 			column = New DataColumn("StateID", GetType(System.Int64), "", MappingType.Element)
 			column.Caption = "State ID"
+			column.AllowDBNull = False
 			Columns.Add(column)
 			column = New DataColumn("AddressTypeID", GetType(System.Int64), "", MappingType.Element)
 			column.Caption = "Address Type ID"
+			column.AllowDBNull = False
 			Columns.Add(column)
 			column = New DataColumn("PostcodeID", GetType(System.Int64), "", MappingType.Element)
 			column.Caption = "Postcode ID"
+			column.AllowDBNull = False
 			Columns.Add(column)
 			column = New DataColumn("CountryID", GetType(System.Int64), "", MappingType.Element)
 			column.Caption = "Country ID"
+			column.AllowDBNull = False
 			Columns.Add(column)
 			column = New DataColumn("CompanyID", GetType(System.Int64), "", MappingType.Element)
 			column.Caption = "Company ID"
+			column.AllowDBNull = False
 			Columns.Add(column)
 			PrimaryKey = New DataColumn() {Columns("AddressID")}
 		End Sub

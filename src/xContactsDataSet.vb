@@ -84,15 +84,19 @@ Public Class xContactsDataSet
 			Columns.Add(column)
 			column = New DataColumn("ContactIsActive", GetType(System.Boolean), "", MappingType.Element)
 			column.Caption = "Contact Is Active"
+			column.AllowDBNull = False
 			Columns.Add(column)
 			column = New DataColumn("SalutationID", GetType(System.Int64), "", MappingType.Element)
 			column.Caption = "Salutation ID"
+			column.AllowDBNull = False
 			Columns.Add(column)
 			column = New DataColumn("CompanyID", GetType(System.Int64), "", MappingType.Element)
 			column.Caption = "Company ID"
+			column.AllowDBNull = False
 			Columns.Add(column)
 			column = New DataColumn("DepartmentID", GetType(System.Int64), "", MappingType.Element)
 			column.Caption = "Department ID"
+			column.AllowDBNull = False
 			Columns.Add(column)
 			column = New DataColumn("ContactPicture", GetType(Byte()), "", MappingType.Element)
 			column.Caption = "Contact Picture"

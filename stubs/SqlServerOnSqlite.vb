@@ -35,14 +35,15 @@ Namespace SqlServerOnSqlite
     Public Module TSql
         Private ReadOnly TableHint As New Regex("\s+WITH\s*\(\s*(NOLOCK|UPDLOCK)\s*\)", RegexOptions.IgnoreCase)
         Private ReadOnly SelectTop As New Regex("\bSELECT\s+TOP\s+(\d+)\s+", RegexOptions.IgnoreCase)
-        Private ReadOnly Identity As New Regex("\b\w+\s+IDENTITY\s*\(\s*\d+\s*,\s*\d+\s*\)", RegexOptions.IgnoreCase)
+        Private ReadOnly Identity As New Regex("\b\w+\s+IDENTITY\s*\(\s*\d+\s*,\s*\d+\s*\)(\s+NOT\s+NULL)?\s+PRIMARY\s+KEY", RegexOptions.IgnoreCase)
         Private ReadOnly PlusBeforeString As New Regex("\+(?=\s*')")
         Private ReadOnly PlusAfterString As New Regex("(?<='\s*)\+")
 
         Public Function ToSqlite(ByVal sql As String) As String
             sql = TableHint.Replace(sql, "")
             sql = sql.Replace("SCOPE_IDENTITY()", "last_insert_rowid()")
-            sql = Identity.Replace(sql, "INTEGER")
+            ' AUTOINCREMENT: as with IDENTITY, a key once handed out is never handed out again.
+            sql = Identity.Replace(sql, "INTEGER PRIMARY KEY AUTOINCREMENT")
             sql = PlusBeforeString.Replace(sql, "||")
             sql = PlusAfterString.Replace(sql, "||")
             Dim top As Match = SelectTop.Match(sql)

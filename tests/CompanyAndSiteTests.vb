@@ -59,7 +59,7 @@ Public Class CompanyAndSiteTests
             Values("CompanyCode", "C4", "CompanyName", "Dyne", "CompanyIsActive", True, "CompanyTypeID", 1L))
         ByIndex(adapter, newSet, newReader, "xCompanies", "CompanyTypeID", 2L, "CompanyName", "Bolt", "Core")
         RefusesDeletingANamedRow(adapter, New xCompaniesDataSet(), "xCompanies", keys(1),
-            "INSERT INTO [xContacts] ([ContactFirstName], [CompanyID]) VALUES ('Ann', " & keys(1) & ")",
+            TestDatabase.ContactNaming("CompanyID", keys(1)),
             GetType(xCompaniesDataAdapter.xContactsInvalidDeleteException))
     End Sub
 
@@ -84,6 +84,7 @@ Public Class CompanyAndSiteTests
         row.SalutationID = 1
         row.CompanyID = 1
         row.DepartmentID = 99
+        row.ContactIsActive = True
         orphan.xContacts.AddxContactsRow(row)
         Assert.Throws(Of xContactsDataAdapter.xDepartmentForeignKeyNotFoundException)(Sub() adapter.Update(orphan))
     End Sub

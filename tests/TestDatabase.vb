@@ -45,6 +45,42 @@ Public Module TestDatabase
     End Sub
 
     ''' <summary>
+    ''' A new row of each table that an address or a contact names, key 1 in a new database.
+    ''' </summary>
+    Private ReadOnly References As New Dictionary(Of String, String) From {
+        {"SuburbID", "INSERT INTO [xSuburbs] ([SuburbName]) VALUES ('Kew')"},
+        {"StateID", "INSERT INTO [xStates] ([StateName]) VALUES ('VIC')"},
+        {"AddressTypeID", "INSERT INTO [xAddressTypes] ([AddressTypeName], [AddressTypeShow]) VALUES ('Home', 1)"},
+        {"PostcodeID", "INSERT INTO [xPostcodes] ([PostcodeNumber]) VALUES ('3101')"},
+        {"CountryID", "INSERT INTO [xCountries] ([CountryCode], [CountryName]) VALUES ('AU', 'Australia')"},
+        {"CompanyID", "INSERT INTO [xCompanyTypes] ([CompanyTypeName], [CompanyTypeShow]) VALUES ('Clinic', 1);" &
+                      "INSERT INTO [xCompanies] ([CompanyCode], [CompanyName], [CompanyIsActive], [CompanyTypeID]) VALUES ('C1', 'Acme', 1, 1)"},
+        {"SalutationID", "INSERT INTO [xSalutation] ([SalutationName]) VALUES ('Dr')"},
+        {"DepartmentID", "INSERT INTO [xDepartment] ([DepartmentCode], [DepartmentName], [DepartmentIsActive]) VALUES ('SL', 'Sleep', 1)"}}
+
+    ''' <summary>
+    ''' A statement that saves an address (or a contact) naming the row with this key in the given
+    ''' column, and a new row of each other table that it names.
+    ''' </summary>
+    Public Function AddressNaming(ByVal column As String, ByVal key As Object) As String
+        Return Naming("xAddresses", "[AddressLine1]", "'1 Main St'", {"SuburbID", "StateID", "AddressTypeID", "PostcodeID", "CountryID", "CompanyID"}, column, key)
+    End Function
+
+    Public Function ContactNaming(ByVal column As String, ByVal key As Object) As String
+        Return Naming("xContacts", "[ContactFirstName], [ContactIsActive]", "'Ann', 1", {"SalutationID", "CompanyID", "DepartmentID"}, column, key)
+    End Function
+
+    Private Function Naming(ByVal table As String, ByVal fields As String, ByVal values As String, ByVal named As String(),
+                            ByVal column As String, ByVal key As Object) As String
+        Dim sql As String = ""
+        For Each reference As String In named
+            If reference <> column Then sql &= References(reference) & ";"
+        Next
+        Return sql & "INSERT INTO [" & table & "] (" & fields & ", [" & String.Join("], [", named) & "]) VALUES (" & values & ", " &
+            String.Join(", ", named.Select(Function(reference) If(reference = column, key.ToString(), "1"))) & ")"
+    End Function
+
+    ''' <summary>
     ''' Every value of the given column that a reader returns, in its order.
     ''' </summary>
     Public Function ReadColumn(ByVal reader As IDataReader, ByVal column As String) As List(Of Object)

@@ -13,7 +13,7 @@ Public Class WrittenDataSetTests
             GetType(xAddressTypesDataAdapter.xAddressTypesNotFoundException),
             Values("AddressTypeName", "Home", "AddressTypeShow", True), Values("AddressTypeName", "Work", "AddressTypeShow", True), Values("AddressTypeName", "Post", "AddressTypeShow", False))
         RefusesDeletingANamedRow(adapter, New xAddressTypesDataSet(), "xAddressTypes", keys(1),
-            "INSERT INTO [xAddresses] ([AddressLine1], [AddressTypeID]) VALUES ('1 Main St', " & keys(1) & ")",
+            TestDatabase.AddressNaming("AddressTypeID", keys(1)),
             GetType(xAddressTypesDataAdapter.xAddressesInvalidDeleteException))
     End Sub
 
@@ -51,7 +51,7 @@ Public Class WrittenDataSetTests
             GetType(xCountriesDataAdapter.xCountriesNotFoundException),
             Values("CountryCode", "AU", "CountryName", "Australia"), Values("CountryCode", "NZ", "CountryName", "New Zealand"), Values("CountryCode", "FJ", "CountryName", "Fiji"))
         RefusesDeletingANamedRow(adapter, New xCountriesDataSet(), "xCountries", keys(1),
-            "INSERT INTO [xAddresses] ([AddressLine1], [CountryID]) VALUES ('1 Main St', " & keys(1) & ")",
+            TestDatabase.AddressNaming("CountryID", keys(1)),
             GetType(xCountriesDataAdapter.xAddressesInvalidDeleteException))
     End Sub
 
@@ -71,7 +71,7 @@ Public Class WrittenDataSetTests
             GetType(xDepartmentDataAdapter.xDepartmentNotFoundException),
             Values("DepartmentCode", "SL", "DepartmentName", "Sleep", "DepartmentIsActive", True), Values("DepartmentCode", "RE", "DepartmentName", "Respiratory", "DepartmentIsActive", True), Values("DepartmentCode", "AD", "DepartmentName", "Admin", "DepartmentIsActive", False))
         RefusesDeletingANamedRow(adapter, New xDepartmentDataSet(), "xDepartment", keys(1),
-            "INSERT INTO [xContacts] ([ContactFirstName], [DepartmentID]) VALUES ('Ann', " & keys(1) & ")",
+            TestDatabase.ContactNaming("DepartmentID", keys(1)),
             GetType(xDepartmentDataAdapter.xContactsInvalidDeleteException))
     End Sub
 
@@ -142,7 +142,7 @@ Public Class WrittenDataSetTests
             GetType(xPostcodesDataAdapter.xPostcodesNotFoundException),
             Values("PostcodeNumber", "3000"), Values("PostcodeNumber", "4000"), Values("PostcodeNumber", "7000"))
         RefusesDeletingANamedRow(adapter, New xPostcodesDataSet(), "xPostcodes", keys(1),
-            "INSERT INTO [xAddresses] ([AddressLine1], [PostcodeID]) VALUES ('1 Main St', " & keys(1) & ")",
+            TestDatabase.AddressNaming("PostcodeID", keys(1)),
             GetType(xPostcodesDataAdapter.xAddressesInvalidDeleteException))
     End Sub
 
@@ -154,7 +154,7 @@ Public Class WrittenDataSetTests
             GetType(xSalutationDataAdapter.xSalutationNotFoundException),
             Values("SalutationName", "Mr"), Values("SalutationName", "Ms"), Values("SalutationName", "Dr"))
         RefusesDeletingANamedRow(adapter, New xSalutationDataSet(), "xSalutation", keys(1),
-            "INSERT INTO [xContacts] ([ContactFirstName], [SalutationID]) VALUES ('Ann', " & keys(1) & ")",
+            TestDatabase.ContactNaming("SalutationID", keys(1)),
             GetType(xSalutationDataAdapter.xContactsInvalidDeleteException))
     End Sub
 
@@ -174,7 +174,7 @@ Public Class WrittenDataSetTests
             GetType(xSuburbsDataAdapter.xSuburbsNotFoundException),
             Values("SuburbName", "Carlton"), Values("SuburbName", "Fitzroy"), Values("SuburbName", "Kew"))
         RefusesDeletingANamedRow(adapter, New xSuburbsDataSet(), "xSuburbs", keys(1),
-            "INSERT INTO [xAddresses] ([AddressLine1], [SuburbID]) VALUES ('1 Main St', " & keys(1) & ")",
+            TestDatabase.AddressNaming("SuburbID", keys(1)),
             GetType(xSuburbsDataAdapter.xAddressesInvalidDeleteException))
     End Sub
 
