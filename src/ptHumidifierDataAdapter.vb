@@ -140,8 +140,8 @@ Public Class ptHumidifierDataAdapter
                                           ) As DataTable() _
                                            Implements System.Data.IDataAdapter.FillSchema
 
-        Dim dsArray(dataSet.Tables.Count) As DataTable
-        dataSet.Tables.CopyTo(dsArray, dataSet.Tables.Count)
+        Dim dsArray(dataSet.Tables.Count - 1) As DataTable
+        dataSet.Tables.CopyTo(dsArray, 0)
         Return dsArray
     End Function
 
