@@ -82,7 +82,7 @@ Public Class ptHumidifierDataReader
 				' The connection is closed and the data store disposed even if closing the reader
 				' throws.
 				Try
-					connDefault.Close()
+					If connDefault Is Nothing = False Then connDefault.Close()
 				Finally
 					Cleanup()
 				End Try
@@ -95,7 +95,7 @@ Public Class ptHumidifierDataReader
 	End Sub
 
 	Protected Sub Cleanup()
-		dsDefault.Dispose()
+		If dsDefault Is Nothing = False Then dsDefault.Dispose()
 	End Sub
 #End Region
 
