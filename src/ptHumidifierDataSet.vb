@@ -137,7 +137,6 @@ Public Class ptHumidifierDataSet
         Else
             ' Without an embedded schema, the typed table built in the constructor is kept and
             ' only the data is read into it.
-            ExtendedProperties.Clear()
             ReadXml(reader)
             InitVars()
         End If
@@ -530,7 +529,7 @@ Public Class ptHumidifierDataSet
             type.Attributes.Add(attribute1)
             Dim attribute2 As XmlSchemaAttribute = New XmlSchemaAttribute()
             attribute2.Name = "tableTypeName"
-            attribute2.FixedValue = "InvoiceDataTable"
+            attribute2.FixedValue = "ptHumidifierDataTable"
             type.Attributes.Add(attribute2)
             type.Particle = sequence
             Return type
