@@ -65,7 +65,7 @@ Public Class ptMachineDataReader
 				' The connection closes even if closing the reader throws, and the data store is
 				' disposed even if closing the connection throws.
 				Try
-					connDefault.Close()
+					If Not connDefault Is Nothing Then connDefault.Close()
 				Finally
 					Cleanup()
 				End Try
@@ -78,7 +78,7 @@ Public Class ptMachineDataReader
 	End Sub
 
 	Protected Sub Cleanup()
-		dsDefault.Dispose()
+		If Not dsDefault Is Nothing Then dsDefault.Dispose()
 	End Sub
 
 	Private Sub Initialize()
