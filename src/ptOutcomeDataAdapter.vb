@@ -108,8 +108,8 @@ Public Class ptOutcomeDataAdapter : Implements System.Data.IDataAdapter, IptOutc
 
 
     Public Overridable Function [FillSchema](ByVal dataSet As System.Data.DataSet, ByVal schemaType As System.Data.SchemaType) As System.Data.DataTable() Implements System.Data.IDataAdapter.FillSchema
-        Dim returnTable(dataSet.Tables.Count) As DataTable
-        dataSet.Tables.CopyTo(returnTable, dataSet.Tables.Count)
+        Dim returnTable(dataSet.Tables.Count - 1) As DataTable
+        dataSet.Tables.CopyTo(returnTable, 0)
         Return returnTable
     End Function
 
@@ -316,6 +316,7 @@ Public Class ptOutcomeDataAdapter : Implements System.Data.IDataAdapter, IptOutc
                 Me.Cleanup()
             End Try
         Else
+            Me.Cleanup()
             Throw New ArgumentException(resourceManager.GetString("nulldset"))
         End If
 
