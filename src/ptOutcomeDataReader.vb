@@ -12,6 +12,11 @@ Public Class ptOutcomeDataReader
 	End Sub
 
 	Private Sub init_reader()
+		If Not (dsDefault Is Nothing) AndAlso Not m_Disposed Then
+			Dispose()
+		End If
+		connDefault = Nothing
+		ptOutcomeSelect5 = Nothing
 
 		Initialize()
            dsDefault = New DataStore(New SqlServerHandler(), "System.Data.SqlClient", DeKlaritPatientTracking.Configuration.ConnectionString, DeklaritTransaction.TransactionSlotName)
@@ -75,7 +80,9 @@ Public Class ptOutcomeDataReader
 				End If
 			Finally
 				Try
-					connDefault.Close()
+					If Not (connDefault Is Nothing) Then
+						connDefault.Close()
+					End If
 				Finally
 					Cleanup()
 				End Try
@@ -89,7 +96,9 @@ Public Class ptOutcomeDataReader
 	#End Region
 	#Region "Cleanup"
 	Protected Sub Cleanup()
-		dsDefault.Dispose()
+		If Not (dsDefault Is Nothing) Then
+			dsDefault.Dispose()
+		End If
 	End Sub
 	#End Region
 	#Region "Initialize"
