@@ -469,9 +469,9 @@ Public Class ptPatientAHIDataAdapter
     End Function
 
     Public Overridable Overloads Function Fill(ByVal dataSet As DataSet) As Integer Implements IDataAdapter.Fill, IptPatientAHIDataAdapter.Fill
-        ' The implicit conversion requires a ptPatientAHIDataSet. Any other DataSet type
-        ' raises InvalidCastException here.
-        ptPatientAHISet = dataSet
+        ' A ptPatientAHIDataSet is filled directly. Any other DataSet type gets the rows
+        ' through a merge.
+        ptPatientAHISet = TryCast(dataSet, ptPatientAHIDataSet)
         If (ptPatientAHISet IsNot Nothing) Then
             Return (Fill(ptPatientAHISet))
         End If
@@ -558,7 +558,7 @@ Public Class ptPatientAHIDataAdapter
         Dim row As ptPatientAHIDataSet.ptPatientAHIRow
 
         InitializeMembers()
-        Me.ptPatientAHISet = dataSet
+        Me.ptPatientAHISet = TryCast(dataSet, ptPatientAHIDataSet)
         ' The transaction from the Transaction property or from the thread slot is passed to
         ' the connection.
         connDefault = dsDefault.GetReadWriteConnection(daCurrentTransaction)
@@ -598,10 +598,10 @@ Public Class ptPatientAHIDataAdapter
 
                 Next
 
-                ' This runs only after every row has succeeded. On failure it is skipped, and
-                ' the DataSet keeps its row states.
-                dataSet.AcceptChanges()
+                ' This runs only after every row and the commit have succeeded. On failure it
+                ' is skipped, and the DataSet keeps its row states.
                 connDefault.Commit()
+                dataSet.AcceptChanges()
             Catch ex As Exception
                 ' The transaction is rolled back first, then the exception is rethrown to the
                 ' caller.
@@ -612,6 +612,7 @@ Public Class ptPatientAHIDataAdapter
             End Try
 
         Else
+            Cleanup()
             Throw New ArgumentException(m_resourceManager.GetString("nulldset"))
         End If
 
