@@ -143,7 +143,7 @@ Public Class ptPatientAHIDataReader
                 End If
             Finally
                 Try
-                    connDefault.Close()
+                    If Not connDefault Is Nothing Then connDefault.Close()
                 Finally
                     Cleanup()
                 End Try
@@ -156,7 +156,7 @@ Public Class ptPatientAHIDataReader
     End Sub
 
     Protected Sub Cleanup()
-        dsDefault.Dispose()
+        If Not dsDefault Is Nothing Then dsDefault.Dispose()
     End Sub
 #End Region 'IDisposable Support
 
@@ -166,9 +166,9 @@ Public Class ptPatientAHIDataReader
         m_Closed = False
         scmdbuf = ""
 
-        ' A transaction set through the Transaction property wins; only when none is set is the
-        ' one stored in the thread's named data slot used.
-        If Transaction Is Nothing Then
+        ' A transaction set through the Transaction property wins; only when none is set, or the
+        ' set one has completed, is the one stored in the thread's named data slot used.
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             Transaction = System.Threading.Thread. _
                 GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName))
         End If
