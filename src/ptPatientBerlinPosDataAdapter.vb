@@ -246,9 +246,9 @@ Public Class ptPatientBerlinPosDataAdapter
 	End Property
 
 	Public Overridable Function FillSchema(ByVal dataSet As DataSet, ByVal schemaType As SchemaType) As DataTable() Implements IDataAdapter.FillSchema
-		Dim alTables(dataSet.Tables.Count) As DataTable
+		Dim alTables(dataSet.Tables.Count - 1) As DataTable
 
-		dataSet.Tables.CopyTo(alTables, dataSet.Tables.Count)
+		dataSet.Tables.CopyTo(alTables, 0)
 		Return alTables
 	End Function
 
@@ -731,6 +731,11 @@ Public Class ptPatientBerlinPosDataAdapter
 			rowptPatientBerlinPos.PatientBerlinPosID = Convert.ToInt64(r1.GetDecimal(0))
 
 			r1.Close()
+		End If
+
+		If (c7.DupKey) Then
+			r1.Close()
+			Throw New Deklarit.DuplicateKeyException(resourceManager.GetString("noupdate"))
 		End If
 
 		If (c7.ForeignKeyError) Then
