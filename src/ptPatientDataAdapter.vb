@@ -158,8 +158,8 @@ Public Class ptPatientDataAdapter
     ''' <returns>An array holding the tables of the dataset.</returns>
     ''' <seealso cref="IDataAdapter.FillSchema"/>
     Public Overridable Function FillSchema(ByVal dataSet As DataSet, ByVal schemaType As SchemaType) As DataTable() Implements IDataAdapter.FillSchema
-        Dim tables(dataSet.Tables.Count) As DataTable
-        dataSet.Tables.CopyTo(tables, dataSet.Tables.Count)
+        Dim tables(dataSet.Tables.Count - 1) As DataTable
+        dataSet.Tables.CopyTo(tables, 0)
         Return tables
     End Function
 
@@ -496,8 +496,8 @@ Public Class ptPatientDataAdapter
                 ' AcceptChanges runs only after every row has been written. If a row fails, the
                 ' dataset keeps its Added, Modified and Deleted states, and the same dataset can
                 ' be saved again after the rollback.
-                dataSet.AcceptChanges()
                 connDefault.Commit()
+                dataSet.AcceptChanges()
 
             Catch ex As Exception
                 Me.connDefault.Rollback()
@@ -821,6 +821,10 @@ Public Class ptPatientDataAdapter
             ' dataset and the Updated event see the new PatientID.
             Me.rowptPatient.PatientID = CLng(ptPatientInsert.GetDecimal(0))
             ptPatientInsert.Close()
+        End If
+        If cmInsert.DupKey Then
+            If ptPatientInsert IsNot Nothing Then ptPatientInsert.Close()
+            Throw New Deklarit.DuplicateKeyException(resourceManager.GetString("noupdate"))
         End If
 
         ' A foreign-key error on insert means SiteID or another reference did not match.
