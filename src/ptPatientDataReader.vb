@@ -121,7 +121,7 @@ Public Class ptPatientDataReader
                 ' The nested Finally blocks still close the connection and dispose the store when
                 ' closing the reader throws.
                 Try
-                    connDefault.Close()
+                    If connDefault IsNot Nothing Then connDefault.Close()
                 Finally
                     Cleanup()
                 End Try
@@ -135,7 +135,7 @@ Public Class ptPatientDataReader
     End Sub
 
     Protected Sub Cleanup()
-        dsDefault.Dispose()
+        If dsDefault IsNot Nothing Then dsDefault.Dispose()
     End Sub
 
     Private Sub Initialize()
