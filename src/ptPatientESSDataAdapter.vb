@@ -108,8 +108,8 @@ Public Class ptPatientESSDataAdapter
     End Property
 
     Public Overridable Function FillSchema(ByVal dataSet As System.Data.DataSet, ByVal schemaType As SchemaType) As DataTable() Implements IDataAdapter.FillSchema
-        Dim oData As DataTable() = New DataTable(dataSet.Tables.Count) {}
-        dataSet.Tables.CopyTo(oData, dataSet.Tables.Count)
+        Dim oData As DataTable() = New DataTable(dataSet.Tables.Count - 1) {}
+        dataSet.Tables.CopyTo(oData, 0)
         Return oData
     End Function
     Public Overridable Function Fill(ByVal dataSet As ptPatientESSDataSet, ByVal dataRecord As IDataRecord) As Integer
@@ -576,6 +576,11 @@ Public Class ptPatientESSDataAdapter
 		'Foreign Key Check
 		If cmd.ForeignKeyError Then
 			CheckIntegrityErrorsPtpatientess()
+		End If
+
+		If cmd.DupKey Then
+			reader.Close()
+			Throw New Deklarit.DuplicateKeyException(resourceManager.GetString("noupdate"))
 		End If
 
 		' Raised after the write. In Update, an exception from a handler still rolls back the
