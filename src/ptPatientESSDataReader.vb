@@ -150,7 +150,7 @@ Public Sub Dispose() Implements IDisposable.Dispose
 
         Finally
             Try
-                connDefault.Close()
+                If Not (connDefault Is Nothing) Then connDefault.Close()
             Finally
                 Cleanup()
             End Try
@@ -169,7 +169,7 @@ End Sub
 
     ' Performs any specific cleanup
 Protected Sub Cleanup()
-    dsDefault.Dispose()
+    If Not (dsDefault Is Nothing) Then dsDefault.Dispose()
 End Sub
 
 
