@@ -56,8 +56,8 @@ Public Class ptPatientStageDataAdapter
 
    ' Methods
    Public Overloads Overridable Function FillSchema(ByVal dataSet As DataSet, ByVal schemaType As SchemaType) As DataTable() Implements IDataAdapter.FillSchema
-      Dim o_t(dataSet.Tables.Count) As DataTable
-      dataSet.Tables.CopyTo(o_t, dataSet.Tables.Count)
+      Dim o_t(dataSet.Tables.Count - 1) As DataTable
+      dataSet.Tables.CopyTo(o_t, 0)
       Return o_t
    End Function
 
@@ -642,6 +642,11 @@ Public Class ptPatientStageDataAdapter
       If Not cmdInsert.ForeignKeyError AndAlso Not cmdInsert.DupKey Then
          Me.rowptPatientStage.PatientStageID =  Convert.ToInt64(readerKeys.GetDecimal(0))
          readerKeys.Close()
+      End If
+
+      If cmdInsert.DupKey Then
+         readerKeys.Close()
+         Throw New Deklarit.DuplicateKeyException(resourceManager.GetString("noupdate"))
       End If
 
       ' CheckIntegrityErrorsPtpatientstage always throws. A foreign-key error therefore ends the
