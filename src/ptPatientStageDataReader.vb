@@ -53,6 +53,12 @@ Public Class ptPatientStageDataReader
     End Sub
 
     Private Sub init_reader()
+        '- Release what an earlier Open or Delete call left behind
+        If Not dsDefault Is Nothing Then
+            Dispose()
+            connDefault = Nothing
+        End If
+
         '- Initialize reader
         Initialize()
 
@@ -267,7 +273,7 @@ Public Class ptPatientStageDataReader
                 ' The nested Finally blocks close the connection and dispose the data store even
                 ' if closing the reader throws.
                 Try
-                    connDefault.Close()
+                    If Not connDefault Is Nothing Then connDefault.Close()
                 Finally
                     Cleanup()
                 End Try
@@ -287,7 +293,7 @@ Public Class ptPatientStageDataReader
     '                   Data Store
     '-------------------------------------------
     Protected Sub Cleanup()
-        dsDefault.Dispose()
+        If Not dsDefault Is Nothing Then dsDefault.Dispose()
     End Sub
     '- Cleanup
 
