@@ -138,8 +138,7 @@ Public Class ptPatientStageDataSet
             Me.InitVars
         Else
             ' With the schema excluded, the existing typed schema is kept and only data is read
-            ' into it. The extended properties are cleared first.
-            Me.ExtendedProperties.Clear
+            ' into it. The extended properties are kept as well.
             Me.ReadXml(reader)
             ' Re-binds the fields in case reading the XML changed the tables.
             Me.InitVars
@@ -421,7 +420,7 @@ Public Class ptPatientStageDataSet
             type.Attributes.Add(attribute1)
             Dim attribute2 As System.Xml.Schema.XmlSchemaAttribute = New System.Xml.Schema.XmlSchemaAttribute()
             attribute2.Name = "tableTypeName"
-            attribute2.FixedValue = "InvoiceDataTable"
+            attribute2.FixedValue = "ptPatientStageDataTable"
             type.Attributes.Add(attribute2)
             type.Particle = sequence
             Return type
