@@ -1115,6 +1115,9 @@ Public Class ptPatientTherapyInfoDataAdapter
 			lastInsertedKeys.Close()
 		End If
 
+		If cmptPatientTherapyInfoInsert.DupKey Then
+			Throw New Deklarit.DuplicateKeyException(resourceManager.GetString("noupdate"))
+		End If
 		' CheckIntegrityErrorsPtpatienttherapyinfo always throws, so a failed insert never
 		' raises the Updated event.
 		If cmptPatientTherapyInfoInsert.ForeignKeyError Then
