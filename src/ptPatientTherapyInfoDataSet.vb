@@ -1315,7 +1315,7 @@ Public Class ptPatientTherapyInfoDataSet
             type.Attributes.Add(attribute1)
             Dim attribute2 As System.Xml.Schema.XmlSchemaAttribute = New System.Xml.Schema.XmlSchemaAttribute()
             attribute2.Name = "tableTypeName"
-            attribute2.FixedValue = "InvoiceDataTable"
+            attribute2.FixedValue = "ptPatientTherapyInfoDataTable"
             type.Attributes.Add(attribute2)
             type.Particle = sequence
             Return type
