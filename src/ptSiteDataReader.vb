@@ -21,6 +21,9 @@ Public Class ptSiteDataReader
 #End Region
 
     Private Sub init_reader()
+        If Not dsDefault Is Nothing Then
+            Dispose()
+        End If
         Initialize()
         dsDefault = New DataStore(New SqlServerHandler, "System.Data.SqlClient", Configuration.ConnectionString, DeklaritTransaction.TransactionSlotName)
         m_Disposed = False
@@ -100,7 +103,9 @@ Public Class ptSiteDataReader
                 ' Nested Finally blocks make sure the connection is closed and the store
                 ' disposed even if closing the reader throws.
                 Try
-                    connDefault.Close()
+                    If Not connDefault Is Nothing Then
+                        connDefault.Close()
+                    End If
                 Finally
                     Cleanup()
                 End Try
@@ -112,7 +117,9 @@ Public Class ptSiteDataReader
     End Sub
 
     Protected Sub Cleanup()
-        dsDefault.Dispose()
+        If Not dsDefault Is Nothing Then
+            dsDefault.Dispose()
+        End If
     End Sub
 
 
