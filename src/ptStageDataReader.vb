@@ -5,6 +5,7 @@ Public Class ptStageDataReader
     Implements IDisposable
 
 	Private daCurrentTransaction As IDbTransaction
+	Private m_TransactionFromSlot As Boolean
 
     Dim scmdbuf As String
     Dim m_Disposed, m_Closed As Boolean
@@ -36,6 +37,7 @@ Public Class ptStageDataReader
         End Get
         Set(ByVal Value As System.Data.IDbTransaction)
             daCurrentTransaction = Value
+            m_TransactionFromSlot = False
         End Set
     End Property
 
@@ -118,7 +120,9 @@ Public Class ptStageDataReader
                 ' closing the reader throws.
                 Try
                     'Close the connection to the datastore
-                    connDefault.Close()
+                    If Not (connDefault Is Nothing) Then
+                        connDefault.Close()
+                    End If
                 Finally
                     'Release the datastore
                     Cleanup()
@@ -134,7 +138,9 @@ Public Class ptStageDataReader
 
     Protected Sub Cleanup()
         'Release the datastore resource
-        dsDefault.Dispose()
+        If Not (dsDefault Is Nothing) Then
+            dsDefault.Dispose()
+        End If
     End Sub
 
     Private Sub Initialize()
@@ -143,12 +149,13 @@ Public Class ptStageDataReader
 
 		scmdbuf = ""
 
-		' An explicitly set Transaction wins; only when none is set is the transaction stored in
-		' the thread's named slot joined, so a caller already inside a transaction on this thread
+		' An explicitly set Transaction wins; only when none is set explicitly is the transaction stored in
+		' the thread's named slot joined, read again on each open, so a caller already inside a transaction on this thread
 		' reads through it.
-		If Me.Transaction Is Nothing Then
+		If Me.Transaction Is Nothing OrElse m_TransactionFromSlot Then
 			Me.Transaction = CType(System.Threading.Thread.GetData( _
 				Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
+			m_TransactionFromSlot = Not (Me.Transaction Is Nothing)
 		End If
 	End Sub
 
