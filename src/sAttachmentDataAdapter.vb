@@ -158,8 +158,8 @@ Public Class sAttachmentDataAdapter
 
 
     Public Overridable Function FillSchema(ByVal dataSet As DataSet, ByVal schemaType As SchemaType) As DataTable() Implements IDataAdapter.FillSchema
-        Dim dataTables(dataSet.Tables.Count) As DataTable
-        dataSet.Tables.CopyTo(dataTables, dataSet.Tables.Count)
+        Dim dataTables(dataSet.Tables.Count - 1) As DataTable
+        dataSet.Tables.CopyTo(dataTables, 0)
         Return dataTables
     End Function
 
@@ -307,7 +307,7 @@ Public Class sAttachmentDataAdapter
     ''' </summary>
     Public Overridable Function Fill(ByVal dataSet As System.Data.DataSet) As Integer Implements IDataAdapter.Fill, IsAttachmentDataAdapter.Fill
 
-        sAttachmentSet = dataSet
+        sAttachmentSet = TryCast(dataSet, sAttachmentDataSet)
 
         If sAttachmentSet Is Nothing Then
             sAttachmentSet = New sAttachmentDataSet()
@@ -323,7 +323,7 @@ Public Class sAttachmentDataAdapter
 
     Public Overridable Function FillPage(ByVal dataSet As DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IsAttachmentDataAdapter.FillPage
 
-        sAttachmentSet = dataSet
+        sAttachmentSet = TryCast(dataSet, sAttachmentDataSet)
         If Not sAttachmentSet Is Nothing Then
             Return FillPage(sAttachmentSet, startRow, maxRows)
         End If
