@@ -42,6 +42,7 @@ Public Class sAttachmentDataReader
 
 
     Private Sub init_reader()
+        Dispose()
         Initialize()
         orderString = GetOrderString(Order, True)
         reverseOrderString = GetOrderString(Order, False)
@@ -107,10 +108,10 @@ Public Class sAttachmentDataReader
         If Not m_Disposed Then
             m_Disposed = True
             Try
-                xAttachmentSelect3.Close()
+                If xAttachmentSelect3 IsNot Nothing Then xAttachmentSelect3.Close()
             Finally
                 Try
-                    connDefault.Close()
+                    If connDefault IsNot Nothing Then connDefault.Close()
                 Finally
                     Cleanup()
                 End Try
@@ -221,7 +222,7 @@ Public Class sAttachmentDataReader
 
     Protected Sub Cleanup()
 
-        dsDefault.Dispose()
+        If dsDefault IsNot Nothing Then dsDefault.Dispose()
 
     End Sub
 
