@@ -149,8 +149,8 @@ Public Class sCompaniesDataAdapter
     ' FillSchema
     Public Overridable Function FillSchema(ByVal dataSet As DataSet, ByVal schemaType As SchemaType) As DataTable() Implements IDataAdapter.FillSchema
         Dim tables As DataTable()
-        ReDim tables(dataSet.Tables.Count)
-        dataSet.Tables.CopyTo(tables, dataSet.Tables.Count)
+        ReDim tables(dataSet.Tables.Count - 1)
+        dataSet.Tables.CopyTo(tables, 0)
         Return tables
     End Function
 
@@ -180,9 +180,9 @@ Public Class sCompaniesDataAdapter
     Private Sub SetFillParameters(ByVal strCode As String, ByVal strName As String)
         If (fillDataParameters Is Nothing) Then
             GetFillParameters()
-            fillDataParameters(0).Value = strCode
-            fillDataParameters(1).Value = strName
         End If
+        fillDataParameters(0).Value = strCode
+        fillDataParameters(1).Value = strName
     End Sub
 
 	' Fill
@@ -253,8 +253,8 @@ Public Class sCompaniesDataAdapter
         connxCompaniesSelect1 = dsDefault.GetReadOnlyConnection()
 
         ' Build command string
-        Dim where As String = " WHERE ([CompanyCode] = @strCode) AND ([CompanyName] = @strName)"
-        scmdbuf = "SELECT COUNT(*) FROM [xCompanies]" & where & "  "
+        Dim where As String = " WHERE " & filterString & "  (TM1.[CompanyCode] = @strCode) AND (TM1.[CompanyName] = @strName)"
+        scmdbuf = "SELECT COUNT(*) FROM [xCompanies] TM1" & where & "  "
 
         ' Get Parameterised Command
         cmxCompaniesSelect1 = connxCompaniesSelect1.GetCommand(scmdbuf, False)
@@ -295,7 +295,7 @@ Public Class sCompaniesDataAdapter
 	' Fill 1
     Public Overridable Function Fill(ByVal dataSet As DataSet) As Integer Implements IDataAdapter.Fill, IsCompaniesDataAdapter.Fill
 
-        sCompaniesSet = CType(dataSet, sCompaniesDataSet)
+        sCompaniesSet = TryCast(dataSet, sCompaniesDataSet)
         If Not sCompaniesSet Is Nothing Then
             Return Fill(sCompaniesSet)
         Else
@@ -314,7 +314,7 @@ Public Class sCompaniesDataAdapter
     ' Fill 2
     Public Overridable Function FillPage(ByVal dataSet As DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IsCompaniesDataAdapter.FillPage
 
-        sCompaniesSet = CType(dataSet, sCompaniesDataSet)
+        sCompaniesSet = TryCast(dataSet, sCompaniesDataSet)
         If Not sCompaniesSet Is Nothing Then
             Return FillPage(sCompaniesSet, startRow, maxRows)
         Else
