@@ -78,6 +78,9 @@ Public Class sCompaniesDataReader
 	' Open
     Public Function Open(ByVal strCode As String, ByVal strName As String) As IDataReader
 
+        If dsDefault IsNot Nothing Then
+            Me.Dispose()
+        End If
         init_reader()
         m_Closed = False
         ' Initialization for Default Connection
@@ -122,12 +125,16 @@ Public Class sCompaniesDataReader
 
             ' Close the reader
             Try
-                xCompaniesSelect3.Close()
+                If xCompaniesSelect3 IsNot Nothing Then
+                    xCompaniesSelect3.Close()
+                End If
             Finally
 
                 ' Close the connection
                 Try
-                    connDefault.Close()
+                    If connDefault IsNot Nothing Then
+                        connDefault.Close()
+                    End If
                 Finally
 
                     ' Clean up
@@ -208,7 +215,9 @@ Public Class sCompaniesDataReader
 
 	' Cleanup
     Protected Sub Cleanup()
-        dsDefault.Dispose()
+        If dsDefault IsNot Nothing Then
+            dsDefault.Dispose()
+        End If
     End Sub
 
 	' Initialize
