@@ -429,7 +429,7 @@ Public Class sCompaniesDataSet
 
             Dim attribute2 As System.Xml.Schema.XmlSchemaAttribute = New System.Xml.Schema.XmlSchemaAttribute()
             attribute2.Name = "tableTypeName"
-            attribute2.FixedValue = "InvoiceDataTable"
+            attribute2.FixedValue = "xCompaniesDataTable"
             type.Attributes.Add(attribute2)
 
             type.Particle = sequence
