@@ -140,8 +140,8 @@ End Function
  End Property
 
  Public Overridable Function FillSchema(ByVal dataSet As System.Data.DataSet, ByVal schemaType As System.Data.SchemaType) As System.Data.DataTable() Implements System.Data.IDataAdapter.FillSchema
-   Dim daDataTable(dataSet.Tables.Count) As DataTable
-   dataSet.Tables.CopyTo(daDataTable, dataSet.Tables.Count)
+   Dim daDataTable(dataSet.Tables.Count - 1) As DataTable
+   dataSet.Tables.CopyTo(daDataTable, 0)
    Return daDataTable
  End Function
 #End Region
@@ -177,10 +177,10 @@ End Function
  Private Sub SetFillParameters(ByVal strName As String, ByVal strPassword As String, ByVal blnIsActive As Boolean)
    If fillDataParameters Is Nothing Then
      GetFillParameters()
+   End If
 	fillDataParameters(0).Value = strName
 	fillDataParameters(1).Value = strPassword
 	fillDataParameters(2).Value = blnIsActive
-End If
  End Sub
 
  Public Overridable Function Fill(ByVal dataSet As sLogonDataSet, ByVal strName As String, ByVal strPassword As String, ByVal blnIsActive As Boolean) As Integer Implements IsLogonDataAdapter.Fill
