@@ -62,6 +62,9 @@ Public Class sLogonDataReader
   ByVal strPassword As String, _
   ByVal blnIsActive As Boolean _
   ) As IDataReader
+      Dispose()
+      xUsersSelect3 = Nothing
+      connDefault = Nothing
       init_reader()
       m_Closed = False
       connDefault = dsDefault.GetReadWriteConnection(daCurrentTransaction)
@@ -90,10 +93,10 @@ Public Class sLogonDataReader
       If Not m_Disposed Then
           m_Disposed = True
           Try
-              xUsersSelect3.Close()
+              If xUsersSelect3 IsNot Nothing Then xUsersSelect3.Close()
           Finally
               Try
-                  connDefault.Close()
+                  If connDefault IsNot Nothing Then connDefault.Close()
               Finally
                   Cleanup()
               End Try
@@ -161,7 +164,7 @@ Public Class sLogonDataReader
 
 #Region "Cleanup"
   Protected Sub Cleanup()
-      dsDefault.Dispose()
+      If dsDefault IsNot Nothing Then dsDefault.Dispose()
   End Sub
 #End Region
   Private Sub Initialize()
