@@ -142,8 +142,7 @@ Public Class sLogonDataSet
         Else
 
             ' Without an embedded schema the existing tables are kept and ReadXml only fills them.
-            ' The extended properties are cleared first, so the XML's own properties replace them.
-            Me.ExtendedProperties.Clear()
+            ' The extended properties are kept, since schema-less XML carries none to replace them.
             Me.ReadXml(reader)
             Me.InitVars()
         End If
@@ -411,7 +410,7 @@ Public Class sLogonDataSet
             type.Attributes.Add(attribute1)
             Dim attribute2 As System.Xml.Schema.XmlSchemaAttribute = New System.Xml.Schema.XmlSchemaAttribute()
             attribute2.Name = "tableTypeName"
-            attribute2.FixedValue = "InvoiceDataTable"
+            attribute2.FixedValue = "xUsersDataTable"
             type.Attributes.Add(attribute2)
             type.Particle = sequence
             Return type
