@@ -98,8 +98,8 @@ Public Class vwAddressDataAdapter
 
    Public Overridable Function FillSchema(ByVal dataSet As DataSet, ByVal schemaType As SchemaType) As DataTable() Implements IDataAdapter.FillSchema
        Dim result As DataTable()
-       ReDim result(dataSet.Tables.Count)
-       dataSet.Tables.CopyTo(result, dataSet.Tables.Count)
+       ReDim result(dataSet.Tables.Count - 1)
+       dataSet.Tables.CopyTo(result, 0)
        Return result
    End Function
 
@@ -126,8 +126,8 @@ Public Class vwAddressDataAdapter
 
        If fillDataParameters Is Nothing Then
            GetFillParameters()
-           fillDataParameters(0).Value = intCompanyID
        End If
+       fillDataParameters(0).Value = intCompanyID
 
 
    End Sub
