@@ -125,12 +125,12 @@ Partial Public Class vwAddressDataReader
         ' The nested Finally blocks make sure the connection is closed and the data store disposed
         ' even when closing the reader fails.
         Try
-            xAddressesSelect3.Close()
+            If xAddressesSelect3 IsNot Nothing Then xAddressesSelect3.Close()
         Finally
             Try
-                connDefault.Close()
+                If connDefault IsNot Nothing Then connDefault.Close()
             Finally
-                Cleanup()
+                If dsDefault IsNot Nothing Then Cleanup()
             End Try
         End Try
 
