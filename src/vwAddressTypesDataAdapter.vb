@@ -144,8 +144,8 @@ Public Class vwAddressTypesDataAdapter
 
 
 	Public Overridable Function FillSchema(ByVal dataSet As System.Data.DataSet, ByVal schemaType As System.Data.SchemaType) As System.Data.DataTable() Implements System.Data.IDataAdapter.FillSchema
-		Dim dataTables(dataSet.Tables.Count) As System.Data.DataTable
-		dataSet.Tables.CopyTo(dataTables, dataSet.Tables.Count)
+		Dim dataTables(dataSet.Tables.Count - 1) As System.Data.DataTable
+		dataSet.Tables.CopyTo(dataTables, 0)
 		Return dataTables
 	End Function
 
@@ -180,16 +180,16 @@ Public Class vwAddressTypesDataAdapter
 	End Function
 
 	''' <summary>
-	''' Values are stored only when the array is first created here. Once it exists, later
-	''' arguments leave the stored values as they were. Fill(dataSet) and FillPage(dataSet, ...)
+	''' The array is created here on first use, and every call stores its arguments.
+	''' Fill(dataSet) and FillPage(dataSet, ...)
 	''' read these stored values.
 	''' </summary>
 	Private Sub SetFillParameters(ByVal strAddressType As String, ByVal blnIsActive As Boolean)
 		If fillDataParameters Is Nothing Then
 			GetFillParameters()
-			fillDataParameters(0).Value = strAddressType
-			fillDataParameters(1).Value = blnIsActive
 		End If
+		fillDataParameters(0).Value = strAddressType
+		fillDataParameters(1).Value = blnIsActive
 	End Sub
 
 	''' <summary>
@@ -322,10 +322,10 @@ Public Class vwAddressTypesDataAdapter
 	End Function
 
 	''' <summary>
-	''' A DataSet of any other type makes CType throw InvalidCastException.
+	''' A DataSet of any other type is filled through a new typed set that is merged into it.
 	''' </summary>
 	Public Overridable Function Fill(ByVal dataSet As System.Data.DataSet) As Integer Implements System.Data.IDataAdapter.Fill, IvwAddressTypesDataAdapter.Fill
-		vwAddressTypesSet = CType(dataSet, vwAddressTypesDataSet)
+		vwAddressTypesSet = TryCast(dataSet, vwAddressTypesDataSet)
 		If Not (vwAddressTypesSet Is Nothing) Then
 			Return Fill(vwAddressTypesSet)
 		Else
