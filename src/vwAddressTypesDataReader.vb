@@ -121,13 +121,13 @@ Public Class vwAddressTypesDataReader
 		m_Disposed = True
 
 		Try
-			xAddressTypesSelect3.Close()
+			If xAddressTypesSelect3 IsNot Nothing Then xAddressTypesSelect3.Close()
 
 		Finally
 
 			Try
 
-				connDefault.Close()
+				If connDefault IsNot Nothing Then connDefault.Close()
 
 			Finally
 
@@ -248,7 +248,7 @@ Public Class vwAddressTypesDataReader
 
 	Protected Sub Cleanup()
 
-		dsDefault.Dispose()
+		If dsDefault IsNot Nothing Then dsDefault.Dispose()
 	End Sub
 
 	Private scmdbuf As String
