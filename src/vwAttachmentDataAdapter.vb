@@ -115,8 +115,8 @@ Public Class vwAttachmentDataAdapter
 
     ' IDataAdapter
     Public Overridable Function FillSchema(ByVal dataSet As System.Data.DataSet, ByVal schemaType As SchemaType) As DataTable() Implements IDataAdapter.FillSchema
-        Dim list() As DataTable = New DataTable((dataSet.Tables.Count + 1) - 1) {}
-        dataSet.Tables.CopyTo(list, dataSet.Tables.Count)
+        Dim list() As DataTable = New DataTable(dataSet.Tables.Count - 1) {}
+        dataSet.Tables.CopyTo(list, 0)
         Return list
     End Function
 
