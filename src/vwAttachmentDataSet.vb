@@ -148,9 +148,8 @@ Public Class vwAttachmentDataSet
             Me.Merge(ds, False, System.Data.MissingSchemaAction.Add)
             Me.InitVars()
         Else
-            ' With the schema excluded, rows are read into the existing schema. Old extended
-            ' properties are dropped first so the incoming ones can be added.
-            Me.ExtendedProperties.Clear()
+            ' With the schema excluded, rows are read into the existing schema. Existing extended
+            ' properties are kept, since the XML carries none.
             Me.ReadXml(reader)
             Me.InitVars()
         End If
@@ -441,7 +440,7 @@ Public Class vwAttachmentDataSet
             type.Attributes.Add(attribute1)
             Dim attribute2 As XmlSchemaAttribute = New XmlSchemaAttribute()
             attribute2.Name = "tableTypeName"
-            attribute2.FixedValue = "InvoiceDataTable"
+            attribute2.FixedValue = "xAttachmentDataTable"
             type.Attributes.Add(attribute2)
             type.Particle = sequence
             Return type
