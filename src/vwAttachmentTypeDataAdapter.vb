@@ -207,9 +207,9 @@ Public Class vwAttachmentTypeDataAdapter
     Private Sub SetFillParameters(ByVal strAttachmentTypeDescription As String, ByVal blnIsActive As Boolean)
         If fillDataParameters Is Nothing Then
             GetFillParameters()
-            fillDataParameters(0).Value = strAttachmentTypeDescription
-            fillDataParameters(1).Value = blnIsActive
         End If
+        fillDataParameters(0).Value = strAttachmentTypeDescription
+        fillDataParameters(1).Value = blnIsActive
     End Sub
 
     ''' <summary>
