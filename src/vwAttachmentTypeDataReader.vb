@@ -117,10 +117,10 @@ Public Class vwAttachmentTypeDataReader
         If Not Me.m_Disposed Then
             Me.m_Disposed = True
             Try
-                Me.xAttachmentTypeSelect3.Close()
+                If Not Me.xAttachmentTypeSelect3 Is Nothing Then Me.xAttachmentTypeSelect3.Close()
             Finally
                 Try
-                    Me.connDefault.Close()
+                    If Not Me.connDefault Is Nothing Then Me.connDefault.Close()
                 Finally
                     Cleanup()
                 End Try
@@ -211,7 +211,7 @@ Public Class vwAttachmentTypeDataReader
 
 	''REGION Cleanup
 	Protected Sub Cleanup()
-		Me.dsDefault.Dispose()
+		If Not Me.dsDefault Is Nothing Then Me.dsDefault.Dispose()
     End Sub
 	''ENDREGION Cleanup
 
