@@ -114,10 +114,10 @@ Public Class vwCompaniesDataReader
         If Not m_Disposed Then
             m_Disposed = True
             Try
-                xCompaniesSelect3.Close()
+                If Not xCompaniesSelect3 Is Nothing Then xCompaniesSelect3.Close()
             Finally
                 Try
-                    connDefault.Close()
+                    If Not connDefault Is Nothing Then connDefault.Close()
                 Finally
                     Cleanup()
                 End Try
@@ -218,7 +218,7 @@ Public Class vwCompaniesDataReader
     End Function
 
     Protected Sub Cleanup()
-        dsDefault.Dispose()
+        If Not dsDefault Is Nothing Then dsDefault.Dispose()
     End Sub
 
     Private Sub Initialize()
