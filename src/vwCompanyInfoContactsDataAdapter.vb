@@ -54,11 +54,11 @@ Public Class vwCompanyInfoContactsDataAdapter
         End Set
     End Property
     ''' <summary>
-    ''' Turns the order list into an ORDER BY clause. An empty list gives "". AscendingOrder
-    ''' False flips every item's direction. Example: [CompanyID asc, ContactLastName desc] gives
-    ''' " ORDER BY  TM1.[CompanyID],  TM1.[ContactLastName] DESC" with True, and " ORDER BY
-    ''' TM1.[CompanyID] DESC,  TM1.[ContactLastName]" with False. ListOrder must not be Nothing,
-    ''' and every item must be an OrderAttribute.
+    ''' Turns the order list into an ORDER BY clause that ends with the contact key, so no two
+    ''' rows tie. AscendingOrder False flips every item's direction. Example: [CompanyID asc,
+    ''' ContactLastName desc] gives " ORDER BY  TM1.[CompanyID],  TM1.[ContactLastName] DESC,
+    ''' TM1.[ContactID]" with True. ListOrder must not be Nothing, and every item must be an
+    ''' OrderAttribute.
     ''' </summary>
     Public Shared Function GetOrderString(ByVal ListOrder As ArrayList, ByVal AscendingOrder As Boolean) As String
         Dim orderstr, commandstr As String
@@ -77,6 +77,7 @@ Public Class vwCompanyInfoContactsDataAdapter
             End If
             commandstr = ", "
         Next
+        If Not orderstr.Contains("TM1.[ContactID]") Then orderstr = orderstr & If(orderstr = "", " ORDER BY ", ", ") & "TM1.[ContactID]"
         Return orderstr
     End Function
 
