@@ -119,6 +119,7 @@ Public Class vwCompanyInfoContactsDataReader
 	Public Function Open(ByVal intCompanyID As Int32, ByVal blnActive As Boolean) As System.Data.IDataReader
 		' Each Open rebuilds the order strings from the current Order and creates a new data
 		' store, so Order changes made after construction take effect here.
+		If Not dsDefault Is Nothing Then Dispose()
 		init_reader()
 		m_Closed = False
 		connDefault = dsDefault.GetReadWriteConnection(daCurrentTransaction)
@@ -150,10 +151,10 @@ Public Class vwCompanyInfoContactsDataReader
 			' store if the reader's Close throws.
 			m_Disposed = True ' don't process again
 			Try
-				xContactsSelect3.Close()
+				If Not xContactsSelect3 Is Nothing Then xContactsSelect3.Close()
 			Finally
 				Try
-					connDefault.Close()
+					If Not connDefault Is Nothing Then connDefault.Close()
 				Finally
 					Cleanup()
 				End Try
@@ -219,7 +220,7 @@ Public Class vwCompanyInfoContactsDataReader
 	End Function
 
 	Protected Sub Cleanup()
-		dsDefault.Dispose()
+		If Not dsDefault Is Nothing Then dsDefault.Dispose()
 	End Sub
 
 	Private Sub Initialize()
