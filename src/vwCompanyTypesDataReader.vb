@@ -21,6 +21,11 @@ Public Class vwCompanyTypesDataReader
     Private daCurrentTransaction As IDbTransaction
 
     '''<summary>
+    '''True when the current transaction was taken from the thread's named slot
+    '''</summary>
+    Private daTransactionFromSlot As Boolean
+
+    '''<summary>
     ''' Variable to store a filter condition
     '''</summary>
     Private filterCondition As String
@@ -166,6 +171,7 @@ Public Class vwCompanyTypesDataReader
         End Get
         Set(ByVal Value As IDbTransaction)
             daCurrentTransaction = Value
+            daTransactionFromSlot = False
         End Set
     End Property
 
@@ -362,10 +368,11 @@ Public Class vwCompanyTypesDataReader
         lV8strComp = ""
 
         ' An explicitly set Transaction takes precedence. Otherwise the thread's named slot
-        ' supplies one, and it stays set for later Opens.
-        If Transaction Is Nothing Then
-            Transaction = CType(System.Threading.Thread.GetData( _
+        ' supplies one, and it is read again on each Open.
+        If Transaction Is Nothing OrElse daTransactionFromSlot Then
+            daCurrentTransaction = CType(System.Threading.Thread.GetData( _
                 System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
+            daTransactionFromSlot = True
         End If
 
     End Sub
