@@ -72,6 +72,7 @@ Public Class vwConfigurationsDataReader
     ''' </summary>
     Private Sub init_reader()
         ' Initialize variables 
+        If Not dsDefault Is Nothing Then Dispose()
         Initialize()
 
         ' rescan order strings
@@ -147,11 +148,11 @@ Public Class vwConfigurationsDataReader
             m_Disposed = True
             Try
                 ' Close the dataReader
-                xConfigurationsSelect3.Close()
+                If Not xConfigurationsSelect3 Is Nothing Then xConfigurationsSelect3.Close()
             Finally
                 Try
                     ' close the database
-                    connDefault.Close()
+                    If Not connDefault Is Nothing Then connDefault.Close()
                 Finally
                     Cleanup()
                 End Try
@@ -212,7 +213,7 @@ Public Class vwConfigurationsDataReader
     End Function
 
     Protected Sub Cleanup()
-        dsDefault.Dispose()
+        If Not dsDefault Is Nothing Then dsDefault.Dispose()
     End Sub
 
     ''' <summary>
