@@ -75,10 +75,10 @@ Partial Public Class vwContactsDataAdapter
     Private Sub SetFillParameters(ByVal strCode As String, ByVal strFirstName As String, ByVal strLastName As String)
         If fillDataParameters Is Nothing Then
             GetFillParameters()
-            fillDataParameters(0).Value = strCode
-            fillDataParameters(1).Value = strFirstName
-            fillDataParameters(2).Value = strLastName
         End If
+        fillDataParameters(0).Value = strCode
+        fillDataParameters(1).Value = strFirstName
+        fillDataParameters(2).Value = strLastName
     End Sub
 
     Public Overridable Function Fill(ByVal dataSet As vwContactsDataSet, ByVal strCode As String, ByVal strFirstName As String, ByVal strLastName As String) As Integer Implements IvwContactsDataAdapter.Fill
