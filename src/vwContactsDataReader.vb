@@ -16,6 +16,7 @@ Public Class vwContactsDataReader
     Private m_WhereString As String
     Private m_Disposed As Boolean
     Private m_Closed As Boolean
+    Private m_TransactionFromSlot As Boolean
 
     Private lV8strCode As String
     Private lV9strFirs As String
@@ -32,6 +33,7 @@ Public Class vwContactsDataReader
     End Sub
 
     Private Sub init_reader()
+        If dsDefault IsNot Nothing Then Dispose()
         Initialize()
 
         ' Order strings are rebuilt on every Open, so changes to Order after construction take
@@ -50,6 +52,7 @@ Public Class vwContactsDataReader
         End Get
         Set(ByVal Value As IDbTransaction)
             daCurrentTransaction = Value
+            m_TransactionFromSlot = False
         End Set
     End Property
 
@@ -99,10 +102,10 @@ Public Class vwContactsDataReader
         If Not m_Disposed Then
             m_Disposed = True
             Try
-                xContactsSelect3.Close()
+                If xContactsSelect3 IsNot Nothing Then xContactsSelect3.Close()
             Finally
                 Try
-                    connDefault.Close()
+                    If connDefault IsNot Nothing Then connDefault.Close()
                 Finally
                     Cleanup()
                 End Try
@@ -224,7 +227,7 @@ Public Class vwContactsDataReader
     End Class
 
     Protected Sub Cleanup()
-        dsDefault.Dispose()
+        If dsDefault IsNot Nothing Then dsDefault.Dispose()
     End Sub
 
     Private Sub Initialize()
@@ -239,8 +242,9 @@ Public Class vwContactsDataReader
 
         ' When no transaction was assigned, the one stored in the thread's named slot is
         ' picked up. This is the same slot name the DataStore is given.
-        If Transaction Is Nothing Then
+        If Transaction Is Nothing OrElse m_TransactionFromSlot Then
             Transaction = Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName))
+            m_TransactionFromSlot = True
         End If
     End Sub
 
