@@ -182,9 +182,9 @@ Public Class vwCountriesDataAdapter
     ' IDataAdapter.FillSchema() implementation (na)
     '
     Public Overridable Function FillSchema(ByVal dataSet As DataSet, ByVal schemaType As SchemaType) As DataTable() Implements IDataAdapter.FillSchema
-        Dim aDataTable(dataSet.Tables.Count) As DataTable
+        Dim aDataTable(dataSet.Tables.Count - 1) As DataTable
         ' The entire dataset comes through
-        dataSet.Tables.CopyTo(aDataTable, dataSet.Tables.Count)
+        dataSet.Tables.CopyTo(aDataTable, 0)
         Return aDataTable
     End Function
     '
@@ -222,10 +222,9 @@ Public Class vwCountriesDataAdapter
     Private Sub SetFillParameters(ByVal strCode As String, ByVal strName As String)
         If (fillDataParameters Is Nothing) Then
             GetFillParameters()
-            fillDataParameters(0).Value = strCode
-            fillDataParameters(1).Value = strName
-            
         End If
+        fillDataParameters(0).Value = strCode
+        fillDataParameters(1).Value = strName
     End Sub
 
     '
@@ -281,15 +280,19 @@ Public Class vwCountriesDataAdapter
     Public Overridable Function GetRecordCount(ByVal strCode AS String ,  ByVal strName AS String ) As Integer Implements IvwCountriesDataAdapter.GetRecordCount
         Try
             SetFillParameters(strCode, strName)
-            ' The count applies only the code and name conditions, not Filter. It runs on its own
-            ' read-only connection rather than the transaction's.
+            ' The count applies only the code and name conditions, not Filter. Inside a
+            ' transaction it runs on the transaction's connection.
             Return GetInternalRecordCount(strCode, strName)
         Finally
             Cleanup()
         End Try
     End Function
     Private Function GetInternalRecordCount(ByVal strCode as String, ByVal strName as String) As Integer
-        connxCountriesSelect1 = dsDefault.GetReadOnlyConnection()
+        If Not daCurrentTransaction Is Nothing Then
+            connxCountriesSelect1 = dsDefault.GetReadOnlyExternalConnection(daCurrentTransaction.Connection, daCurrentTransaction)
+        Else
+            connxCountriesSelect1 = dsDefault.GetReadOnlyConnection()
+        End If
         Dim xWhere as String = " WHERE ([CountryCode] like '%' + @strCode + '%') AND ([CountryName] like '%' + @strName + '%')"
         scmdbuf = "SELECT COUNT(*) FROM [xCountries]" + xWhere + "  "
         cmxCountriesSelect1 = connxCountriesSelect1.GetCommand(scmdbuf, False)
@@ -518,9 +521,9 @@ Public Class vwCountriesDataAdapter
         m__CountryNameIsNull = False
         m_CountryName = ""
 
-        ' An explicitly set Transaction takes precedence. Otherwise the thread's named slot
-        ' supplies it, or Nothing if that slot is empty.
-        If Me.Transaction Is Nothing Then
+        ' An explicitly set Transaction that is still open takes precedence. Otherwise the
+        ' thread's named slot supplies it, or Nothing if that slot is empty.
+        If Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing Then
             ' Tries to get the transaction from the thread
             Dim TransactionContainerSlot As System.LocalDataStoreSlot = Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)
             Dim TransactionContainer As IDbTransaction = Thread.GetData(TransactionContainerSlot)
