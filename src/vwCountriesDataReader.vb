@@ -15,6 +15,7 @@ Public Class vwCountriesDataReader
     ' members
     ' transactions
     Private daCurrentTransaction As IDbTransaction
+    Private m_TransactionFromThread As Boolean
     '
     Private filterCondition As String
     Private filterString As String
@@ -55,6 +56,7 @@ Public Class vwCountriesDataReader
     End Sub
 
     Private Sub init_reader()
+        Dispose()
         Initialize()
         ' Orders
         orderString = GetOrderString(Order, True)
@@ -73,6 +75,7 @@ Public Class vwCountriesDataReader
         End Get
         Set(ByVal Value As IDbTransaction)
             daCurrentTransaction = Value
+            m_TransactionFromThread = False
         End Set
     End Property
 
@@ -122,10 +125,10 @@ Public Class vwCountriesDataReader
             ' The nested Finally blocks make the connection close and Cleanup run even when
             ' closing the reader throws.
             Try
-                xCountriesSelect3.Close()
+                If Not xCountriesSelect3 Is Nothing Then xCountriesSelect3.Close()
             Finally
                 Try
-                    connDefault.Close()
+                    If Not connDefault Is Nothing Then connDefault.Close()
                 Finally
                     Cleanup()
                 End Try
@@ -227,7 +230,7 @@ Public Class vwCountriesDataReader
     End Function
 
     Protected Sub Cleanup()
-        dsDefault.Dispose()
+        If Not dsDefault Is Nothing Then dsDefault.Dispose()
     End Sub
 
 
@@ -242,11 +245,12 @@ Public Class vwCountriesDataReader
         
         ' An explicitly set Transaction takes precedence. Otherwise the one stored in the thread's
         ' named slot is used, or Nothing if the slot is empty.
-        If Me.Transaction Is Nothing Then
+        If Me.Transaction Is Nothing OrElse m_TransactionFromThread Then
             ' Tries to get the transaction from the thread
             Dim TransactionContainerSlot As System.LocalDataStoreSlot = Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)
             Dim TransactionContainer As IDbTransaction = Thread.GetData(TransactionContainerSlot)
             Me.Transaction = TransactionContainer
+            m_TransactionFromThread = True
         End If
 
     End Sub
