@@ -223,8 +223,8 @@ Public Class vwDefaultsDataAdapter
   )
     If fillDataParameters Is Nothing Then
       GetFillParameters()
-      fillDataParameters(0).Value = strKey
     End If
+    fillDataParameters(0).Value = strKey
   End Sub
 
   ''' <summary>
