@@ -119,6 +119,7 @@ Public Class vwDefaultsDataReader
     ByVal strKey as string _
   ) As IDataReader
 
+    If Not m_Disposed AndAlso dsDefault IsNot Nothing Then Dispose()
     init_reader()
     m_Closed = false
 
@@ -165,10 +166,10 @@ Public Class vwDefaultsDataReader
       m_Disposed = True
 
       Try
-        xDefaultsSelect3.Close()
+        If xDefaultsSelect3 IsNot Nothing Then xDefaultsSelect3.Close()
       Finally
         Try
-          connDefault.Close()
+          If connDefault IsNot Nothing Then connDefault.Close()
         Finally
           Cleanup() ' added on 09/23/2008 for tracker #<54936> 
         End Try
@@ -318,7 +319,7 @@ Public Class vwDefaultsDataReader
 
 #Region " protected Cleanup"
   Protected Sub Cleanup() 
-      dsDefault.Dispose() 
+      If dsDefault IsNot Nothing Then dsDefault.Dispose() 
   End Sub
 #End Region
 
