@@ -96,8 +96,8 @@ Public Class vwDepartmentDataAdapter
     End Property
 
     Public Overridable Function FillSchema(ByVal dataSet As DataSet, ByVal schemaType As SchemaType) As DataTable() Implements IDataAdapter.FillSchema
-        Dim tbls As DataTable() = New DataTable(dataSet.Tables.Count) {}
-        dataSet.Tables.CopyTo(tbls, dataSet.Tables.Count)
+        Dim tbls As DataTable() = New DataTable(dataSet.Tables.Count - 1) {}
+        dataSet.Tables.CopyTo(tbls, 0)
         Return tbls
     End Function
 
@@ -199,12 +199,16 @@ Public Class vwDepartmentDataAdapter
         'GetRecordCount PARAMETER(S) : output, parm 
         'GetRecordCount WHERE : RecordCount 
         'GetRecordCount CURSOR : Select1: TABLE Xdepartment  RecordCount
-        connxDepartmentSelect1 = Me.dsDefault.GetReadOnlyConnection()
+        If daCurrentTransaction IsNot Nothing Then
+            connxDepartmentSelect1 = dsDefault.GetReadOnlyExternalConnection(daCurrentTransaction.Connection, daCurrentTransaction)
+        Else
+            connxDepartmentSelect1 = Me.dsDefault.GetReadOnlyConnection()
+        End If
         Dim srWhere As String
         ' These must stay the same conditions as the data query in executePrivate, or the page
         ' arithmetic counts a different set of rows.
-        srWhere = " WHERE ([DepartmentCode] like '%' + @strCode + '%') AND ([DepartmentName] like '%' + @strName + '%') AND ([DepartmentIsActive] = @blnIsActive)"
-        scmdbuf = "SELECT COUNT(*) FROM [xDepartment]" & srWhere & "  "
+        srWhere = " WHERE " & filterString & "  (TM1.[DepartmentCode] like '%' + @strCode + '%') AND (TM1.[DepartmentName] like '%' + @strName + '%') AND (TM1.[DepartmentIsActive] = @blnIsActive)"
+        scmdbuf = "SELECT COUNT(*) FROM [xDepartment] TM1" & srWhere & "  "
         cmxDepartmentSelect1 = connxDepartmentSelect1.GetCommand(scmdbuf, False)
         ' Parameters are added only when the command has none, so a command returned with
         ' parameters already in place does not get duplicates. SetParameter relies on the
@@ -540,7 +544,7 @@ Public Class vwDepartmentDataAdapter
         m_DepartmentIsActive = False
         ' A transaction set by the caller is kept. Otherwise the one stored in the thread's named
         ' slot is taken, which may be Nothing.
-        If Transaction Is Nothing Then
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If
     End Sub
