@@ -59,6 +59,7 @@ Public Class vwDepartmentDataReader
             ByVal strName As String, _
             ByVal blnIsActive As Boolean) _
         As System.Data.IDataReader
+        Dispose()
         init_reader()
         m_Closed = False
         connDefault = dsDefault.GetReadWriteConnection(daCurrentTransaction)
@@ -105,12 +106,12 @@ Public Class vwDepartmentDataReader
         If Not (m_Disposed) Then
             m_Disposed = True
             Try
-                xDepartmentSelect3.Close()
+                If xDepartmentSelect3 IsNot Nothing Then xDepartmentSelect3.Close()
             Finally
                 ' The nested Finally blocks make sure the connection and DataStore are still
                 ' released when closing the reader throws.
                 Try
-                    connDefault.Close()
+                    If connDefault IsNot Nothing Then connDefault.Close()
                 Finally
                     Cleanup()
                 End Try
@@ -210,7 +211,7 @@ Public Class vwDepartmentDataReader
 #Region "Data Command Members"
 
     Protected Sub Cleanup()
-        dsDefault.Dispose()
+        If dsDefault IsNot Nothing Then dsDefault.Dispose()
     End Sub
 
 #End Region
