@@ -130,8 +130,8 @@ Public Class vwHumidifierDataAdapter
     End Property
 
     Public Overridable Function FillSchema(dataSet As DataSet, schemaType As SchemaType) As DataTable() Implements IDataAdapter.FillSchema
-        Dim dataTables(dataSet.Tables.Count) As DataTable
-        dataSet.Tables.CopyTo(dataTables, dataSet.Tables.Count)
+        Dim dataTables(dataSet.Tables.Count - 1) As DataTable
+        dataSet.Tables.CopyTo(dataTables, 0)
         Return dataTables
     End Function
 
@@ -690,12 +690,12 @@ blnActive As Boolean) As IDataReader
             Try
                 ' The nested Finally blocks still close the connection and dispose the store
                 ' if closing the reader throws.
-                ptHumidifierSelect3.Close()
+                If ptHumidifierSelect3 IsNot Nothing Then ptHumidifierSelect3.Close()
             Finally
                 Try
-                    connDefault.Close()
+                    If connDefault IsNot Nothing Then connDefault.Close()
                 Finally
-                    Cleanup()
+                    If dsDefault IsNot Nothing Then Cleanup()
                 End Try
             End Try
         End If
