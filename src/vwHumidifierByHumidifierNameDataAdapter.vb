@@ -142,8 +142,8 @@ Public Class vwHumidifierByHumidifierNameDataAdapter
     End Property
 
     Public Overridable Function FillSchema(ByVal dataSet As System.Data.DataSet, ByVal schemaType As System.Data.SchemaType) As System.Data.DataTable() Implements System.Data.IDataAdapter.FillSchema
-        Dim result(dataSet.Tables.Count) As DataTable
-        dataSet.Tables.CopyTo(result, dataSet.Tables.Count)
+        Dim result(dataSet.Tables.Count - 1) As DataTable
+        dataSet.Tables.CopyTo(result, 0)
         Return result
     End Function
 
@@ -166,14 +166,12 @@ Public Class vwHumidifierByHumidifierNameDataAdapter
     End Function
 
     ''' <summary>
-    ''' The name is stored only when the cached parameter array is first created. Later calls leave
-    ''' the earlier value in place.
+    ''' The name is stored on every call. The cached parameter array is created first when it does
+    ''' not exist yet.
     ''' </summary>
     Private Sub SetFillParameters(ByVal strHumidifierName As String)
-        If (fillDataParameters Is Nothing) Then
-            GetFillParameters()
-            fillDataParameters(0).Value = strHumidifierName
-        End If
+        GetFillParameters()
+        fillDataParameters(0).Value = strHumidifierName
     End Sub
 
     ''' <summary>
@@ -257,7 +255,7 @@ Public Class vwHumidifierByHumidifierNameDataAdapter
     End Function
 
     Public Overridable Function Fill(ByVal dataSet As System.Data.DataSet) As Integer Implements System.Data.IDataAdapter.Fill, IvwHumidifierByHumidifierNameDataAdapter.Fill
-        vwHumidifierByHumidifierNameSet = dataSet
+        vwHumidifierByHumidifierNameSet = TryCast(dataSet, vwHumidifierByHumidifierNameDataSet)
         If (Not vwHumidifierByHumidifierNameSet Is Nothing) Then
             Return (Fill(vwHumidifierByHumidifierNameSet))
         End If
@@ -268,7 +266,7 @@ Public Class vwHumidifierByHumidifierNameDataAdapter
     End Function
 
     Public Overridable Function FillPage(ByVal dataSet As System.Data.DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwHumidifierByHumidifierNameDataAdapter.FillPage
-        vwHumidifierByHumidifierNameSet = dataSet
+        vwHumidifierByHumidifierNameSet = TryCast(dataSet, vwHumidifierByHumidifierNameDataSet)
         If (Not vwHumidifierByHumidifierNameSet Is Nothing) Then
             Return (FillPage(vwHumidifierByHumidifierNameSet, startRow, maxRows))
         End If
