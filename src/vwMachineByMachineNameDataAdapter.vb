@@ -131,8 +131,8 @@ End Property
 
 ' -----------------------------------------------------------------
 Public Overridable Function FillSchema(ByVal dataSet As DataSet, ByVal schemaType As SchemaType) As DataTable() Implements IDataAdapter.FillSchema
-Dim ret As DataTable() = New DataTable(dataSet.Tables.Count) {}
-dataSet.Tables.CopyTo(ret, dataSet.Tables.Count)
+Dim ret As DataTable() = New DataTable(dataSet.Tables.Count - 1) {}
+dataSet.Tables.CopyTo(ret, 0)
 Return ret
 End Function
 
@@ -162,8 +162,8 @@ End Function
 Private Sub SetFillParameters(ByVal strMachineName As String)
 If (fillDataParameters Is Nothing) Then
 GetFillParameters()
-fillDataParameters(0).Value = strMachineName
 End If
+fillDataParameters(0).Value = strMachineName
 End Sub
 
 ' -----------------------------------------------------------------
@@ -269,7 +269,7 @@ Private m_TopRowCount As Int32
 
     ' -----------------------------------------------------------------
     Public Overridable Function Fill(ByVal dataSet As System.Data.DataSet) As Integer Implements IDataAdapter.Fill, IvwMachineByMachineNameDataAdapter.Fill
-        vwMachineByMachineNameSet = CType(dataSet, vwMachineByMachineNameDataSet)
+        vwMachineByMachineNameSet = TryCast(dataSet, vwMachineByMachineNameDataSet)
         If (Not (vwMachineByMachineNameSet) Is Nothing) Then
             Return Fill(vwMachineByMachineNameSet)
         End If
@@ -282,7 +282,7 @@ Private m_TopRowCount As Int32
 
     ' -----------------------------------------------------------------
     Public Overridable Function FillPage(ByVal dataSet As System.Data.DataSet, ByVal startRow As Int32, ByVal maxRows As Int32) As Integer Implements IvwMachineByMachineNameDataAdapter.FillPage
-        vwMachineByMachineNameSet = CType(dataSet, vwMachineByMachineNameDataSet)
+        vwMachineByMachineNameSet = TryCast(dataSet, vwMachineByMachineNameDataSet)
         If (Not (vwMachineByMachineNameSet) Is Nothing) Then
             Return FillPage(vwMachineByMachineNameSet, startRow, maxRows)
         End If
