@@ -197,10 +197,10 @@ Private m_Disposed As Boolean
             ' lead to a second attempt.
             m_Disposed = True
             Try
-                ptMachineSelect3.Close()
+                If Not ptMachineSelect3 Is Nothing Then ptMachineSelect3.Close()
             Finally
                 Try
-                    connDefault.Close()
+                    If Not connDefault Is Nothing Then connDefault.Close()
                 Finally
                     Cleanup()
                 End Try
@@ -240,7 +240,7 @@ Public Shared Function GetAttributeName(ByVal attribute As Attribute) As String
     ' -----------------------------------------------------------------
     Protected Sub Cleanup()
 
-        dsDefault.Dispose()
+        If Not dsDefault Is Nothing Then dsDefault.Dispose()
 
     End Sub
 
