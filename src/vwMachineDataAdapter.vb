@@ -173,8 +173,8 @@ Public Class vwMachineDataAdapter
 	End Property
 
 	Public Overridable Function FillSchema(ByVal dataSet As DataSet, ByVal schemaType As SchemaType) As DataTable() Implements IDataAdapter.FillSchema
-		Dim additionalTables As DataTable() = New DataTable(dataSet.Tables.Count) {}
-		dataSet.Tables.CopyTo(additionalTables, dataSet.Tables.Count)
+		Dim additionalTables As DataTable() = New DataTable(dataSet.Tables.Count - 1) {}
+		dataSet.Tables.CopyTo(additionalTables, 0)
 		Return additionalTables
 	End Function
 
@@ -202,8 +202,8 @@ Public Class vwMachineDataAdapter
 	Private Sub SetFillParameters(ByVal active As Boolean)
 		If fillDataParameters Is Nothing Then
 			GetFillParameters()
-			fillDataParameters(0).Value = active
 		End If
+		fillDataParameters(0).Value = active
 	End Sub
 #End Region
 
@@ -259,8 +259,8 @@ Public Class vwMachineDataAdapter
 
 	Private Function GetInternalRecordCount(ByVal active As Boolean) As Integer
 		connptMachineSelect1 = dsDefault.GetReadOnlyConnection()
-		Dim wbuf As String = " WHERE [MachineActive] = @Active"
-		scmdbuf = "SELECT COUNT(*) FROM [ptMachine]" & wbuf & "  "
+		Dim wbuf As String = " WHERE " & filterString & "  TM1.[MachineActive] = @Active"
+		scmdbuf = "SELECT COUNT(*) FROM [ptMachine] TM1" & wbuf & "  "
 		cmptMachineSelect1 = connptMachineSelect1.GetCommand(scmdbuf, False)
 
 		If cmptMachineSelect1.IDbCommand.Parameters.Count = 0 Then
