@@ -80,6 +80,7 @@ Public Class vwMachineDataReader
 
 #Region "Open, Dispose, Close"
 	Public Function Open(ByVal active As Boolean) As IDataReader
+		If dsDefault IsNot Nothing Then Dispose()
 		init_reader()
 		m_Closed = False
 		connDefault = dsDefault.GetReadWriteConnection(daCurrentTransaction)
@@ -105,10 +106,10 @@ Public Class vwMachineDataReader
 		If Not m_Disposed Then
 			m_Disposed = True
 			Try
-				ptMachineSelect3.Close()
+				If ptMachineSelect3 IsNot Nothing Then ptMachineSelect3.Close()
 			Finally
 				Try
-					connDefault.Close()
+					If connDefault IsNot Nothing Then connDefault.Close()
 				Finally
 					Cleanup()
 				End Try
@@ -186,7 +187,7 @@ Public Class vwMachineDataReader
 #Region "Cleanup"
 
 	Protected Sub Cleanup()
-		dsDefault.Dispose()
+		If dsDefault IsNot Nothing Then dsDefault.Dispose()
 	End Sub
 
 #End Region
