@@ -121,8 +121,8 @@ Public ReadOnly Property TableMappings() As System.Data.ITableMappingCollection 
 End Property
 
 Public Overridable Function FillSchema(ByVal dataSet As System.Data.DataSet, ByVal schemaType As SchemaType) As System.Data.DataTable() Implements System.Data.IDataAdapter.FillSchema
-	Dim retvalue(dataSet.Tables.Count()) As DataTable
-	dataSet.Tables.CopyTo(retvalue, dataSet.Tables.Count())
+	Dim retvalue(dataSet.Tables.Count() - 1) As DataTable
+	dataSet.Tables.CopyTo(retvalue, 0)
 	return retvalue
 End Function
 
@@ -151,8 +151,8 @@ End Function
 Private Sub SetFillParameters(ByVal strOutcomeName as String)
 	If fillDataParameters Is Nothing Then
 		GetFillParameters()
-		fillDataParameters(0).Value = strOutcomeName
 	End If
+	fillDataParameters(0).Value = strOutcomeName
 End Sub
 
 ''' <summary>
