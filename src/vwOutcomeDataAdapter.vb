@@ -168,8 +168,8 @@ Public Class vwOutcomeDataAdapter
 		End Property
 		
 		Public Overridable Function FillSchema(ByVal dataSet As System.Data.DataSet, ByVal schemaType As System.Data.SchemaType) As System.Data.DataTable() Implements System.Data.IDataAdapter.FillSchema
-			Dim dataTables(dataSet.Tables.Count) As DataTable
-			dataSet.Tables.CopyTo(dataTables, dataSet.Tables.Count)
+			Dim dataTables(dataSet.Tables.Count - 1) As DataTable
+			dataSet.Tables.CopyTo(dataTables, 0)
 			Return dataTables
 		End Function
 	               
@@ -203,14 +203,14 @@ Public Class vwOutcomeDataAdapter
 		End Function
 
 		''' <summary>
-		''' The flag is stored only on the call that creates the parameter array. Once the array
-		''' exists, later flags leave the stored value unchanged.
+		''' The parameter array is created on first use, and every call stores the latest flag in
+		''' it.
 		''' </summary>
 		Private Sub SetFillParameters(ByVal boolIsActive As Boolean)
 			If fillDataParameters Is Nothing Then
 				Me.GetFillParameters()
-				fillDataParameters(0).Value = boolIsActive
 			End If
+			fillDataParameters(0).Value = boolIsActive
 		End Sub
 
 		''' <summary>
@@ -333,7 +333,7 @@ Public Class vwOutcomeDataAdapter
 	    	Dim returnValue As Integer
 	        ' Reuses the flag stored by an earlier fill or count. Without one it throws
 	        ' ArgumentException.
-	        If Not (fillDataParameters Is Nothing) Then
+	        If Not (fillDataParameters Is Nothing) AndAlso Not (fillDataParameters(0).Value Is Nothing) Then
 				Fill(dataSet, Boolean.Parse(fillDataParameters(0).Value.ToString()))
 			Else 
 				Throw New ArgumentException()
@@ -343,7 +343,7 @@ Public Class vwOutcomeDataAdapter
 
 		Public Overridable Function FillPage(ByVal dataSet As vwOutcomeDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwOutcomeDataAdapter.FillPage
 	    	Dim returnValue As Integer
-	        If Not (fillDataParameters Is Nothing) Then
+	        If Not (fillDataParameters Is Nothing) AndAlso Not (fillDataParameters(0).Value Is Nothing) Then
 				FillPage(dataSet, Boolean.Parse(fillDataParameters(0).Value.ToString()), startRow, maxRows)
 			Else 
 				Throw New ArgumentException()
