@@ -14,6 +14,7 @@ Public Class vwOutcomeDataReader
 	Implements IDisposable
 	
 	Private daCurrentTransaction As IDbTransaction
+	Private m_SlotTransaction As Boolean
 	Private filterCondition As String
 	Private filterString As String
 	Private filterStringCond As String	
@@ -100,6 +101,7 @@ Public Class vwOutcomeDataReader
 			End Get
 			Set
 				daCurrentTransaction = Value
+				m_SlotTransaction = False
 			End Set
 		End Property
  
@@ -212,8 +214,12 @@ Public Class vwOutcomeDataReader
 		scmdbuf = ""
 		m_WhereString = ""
 	
+		If m_SlotTransaction Then
+			daCurrentTransaction = Nothing
+		End If
 		If Transaction Is Nothing Then
 			Transaction = Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName))
+			m_SlotTransaction = Not Transaction Is Nothing
 		End If
 	End Sub
 
