@@ -195,8 +195,8 @@ End Function
 
     Public Overridable Function FillSchema(ByVal dataSet As DataSet, ByVal schemaType As SchemaType) As DataTable() Implements IDataAdapter.FillSchema
         ' Not handled by this component
-        Dim dtblSchema(dataSet.Tables.Count) As DataTable
-        dataSet.Tables.CopyTo(dtblSchema, dataSet.Tables.Count)
+        Dim dtblSchema(dataSet.Tables.Count - 1) As DataTable
+        dataSet.Tables.CopyTo(dtblSchema, 0)
         Return dtblSchema
     End Function
 
@@ -227,8 +227,8 @@ End Function
 ByVal longPatientID As Long)
         If fillDataParameters Is Nothing Then
             GetFillParameters()
-            fillDataParameters(0).Value = longPatientID
             End If
+            fillDataParameters(0).Value = longPatientID
     End Sub
 
 #End Region
@@ -353,7 +353,7 @@ Initialize()
     ''' GetFillParameters and set its Value before this call.
     ''' </summary>
     Public Overridable Overloads Function Fill(ByVal dataSet As DataSet) As Integer Implements IDataAdapter.Fill, IvwPatientAHIDataAdapter.Fill
-        Me.vwPatientAHISet = CType(dataSet, vwPatientAHIDataSet)
+        Me.vwPatientAHISet = TryCast(dataSet, vwPatientAHIDataSet)
         If Not Me.vwPatientAHISet Is Nothing Then
             Return Fill(vwPatientAHISet)
         Else
@@ -366,7 +366,7 @@ Initialize()
     End Function
 
     Public Overridable Overloads Function FillPage(ByVal dataSet As DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwPatientAHIDataAdapter.FillPage
-        Me.vwPatientAHISet = CType(dataSet, vwPatientAHIDataSet)
+        Me.vwPatientAHISet = TryCast(dataSet, vwPatientAHIDataSet)
         If Not Me.vwPatientAHISet Is Nothing Then
             Return FillPage(vwPatientAHISet, startRow, maxRows)
         Else
