@@ -53,6 +53,7 @@ Public Class vwPatientAHIDataReader
     End Sub
 
     Private Sub init_reader()
+        If Not m_Disposed Then Dispose()
         Initialize()
 
         orderString = GetOrderString(Order, True)
@@ -122,10 +123,10 @@ Public Class vwPatientAHIDataReader
         If (Not m_Disposed) Then
             m_Disposed = True
             Try
-                ptPatientAHISelect3.Close()
+                If Not ptPatientAHISelect3 Is Nothing Then ptPatientAHISelect3.Close()
             Finally
                 Try
-                    connDefault.Close()
+                    If Not connDefault Is Nothing Then connDefault.Close()
                 Finally
                     Cleanup()
                 End Try
@@ -201,7 +202,7 @@ Public Class vwPatientAHIDataReader
     Private Shared attributeNames() As String = {"TM1.[PatientAHIID]", "TM1.[PatientID]", "TM1.[AHI]", "TM1.[PatientAHIDate]"}
 
     Protected Sub Cleanup()
-        dsDefault.Dispose()
+        If Not dsDefault Is Nothing Then dsDefault.Dispose()
     End Sub
 
     ''' <summary>
