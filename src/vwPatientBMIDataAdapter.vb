@@ -194,8 +194,8 @@ Public Class vwPatientBMIDataAdapter
     ''' Fill schema of simple datatype
     '''</summary>
     Public Overridable Function FillSchema(ByVal dataSet As DataSet, ByVal schemaType As SchemaType) As DataTable() Implements IDataAdapter.FillSchema
-        Dim tables(dataSet.Tables.Count) As DataTable
-        dataSet.Tables.CopyTo(tables, dataSet.Tables.Count)
+        Dim tables(dataSet.Tables.Count - 1) As DataTable
+        dataSet.Tables.CopyTo(tables, 0)
         Return tables
     End Function
 
@@ -226,8 +226,8 @@ Public Class vwPatientBMIDataAdapter
     Private Sub SetFillParameters(ByVal longPatientID As Long)
         If fillDataParameters Is Nothing Then
             GetFillParameters()
-            fillDataParameters(0).Value = longPatientID
         End If
+        fillDataParameters(0).Value = longPatientID
     End Sub
 
     '''<summary>
