@@ -81,6 +81,7 @@ Public Class vwPatientBMIDataReader
     ''' released.
     ''' </summary>
     Public Function Open(ByVal longPatientID As Long) As System.Data.IDataReader
+        If ptPatientBMISelect3 IsNot Nothing AndAlso Not m_Disposed Then Dispose()
         init_reader()
         m_Closed = False
         connDefault = dsDefault.GetReadWriteConnection(daCurrentTransaction)
