@@ -124,8 +124,8 @@ Public Class vwPatientBerlinPosDataAdapter
     ' FillSchema not implemented
     Public Overridable Function FillSchema(ByVal dataSet As System.Data.DataSet, ByVal schemaType As System.Data.SchemaType) As System.Data.DataTable() Implements System.Data.IDataAdapter.FillSchema
         Dim dataTableArray As DataTable()
-        ReDim dataTableArray(dataSet.Tables.Count)
-        dataSet.Tables.CopyTo(dataTableArray, dataSet.Tables.Count)
+        ReDim dataTableArray(dataSet.Tables.Count - 1)
+        dataSet.Tables.CopyTo(dataTableArray, 0)
         Return dataTableArray
     End Function
 
@@ -151,8 +151,8 @@ Public Class vwPatientBerlinPosDataAdapter
     Private Sub SetFillParameters(ByVal longPatientID As Int64)
         If (Me.fillDataParameters Is Nothing) Then
             GetFillParameters()
-            Me.fillDataParameters(0).Value = longPatientID
         End If
+        Me.fillDataParameters(0).Value = longPatientID
     End Sub
 
     ' Fill Method of the DataAdapter, calls the select statement of the handled tables, 
