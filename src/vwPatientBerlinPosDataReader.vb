@@ -62,6 +62,7 @@ Public Class vwPatientBerlinPosDataReader
 
     Public Function Open(ByVal longPatientID As Int64) As IDataReader
 
+        If dsDefault IsNot Nothing AndAlso Not m_Disposed Then Dispose()
         init_reader()
 
         m_Closed = False
@@ -93,10 +94,10 @@ Public Class vwPatientBerlinPosDataReader
         If Not m_Disposed Then
             m_Disposed = True
             Try
-                ptPatientBerlinPosSelect3.Close()
+                If ptPatientBerlinPosSelect3 IsNot Nothing Then ptPatientBerlinPosSelect3.Close()
             Finally
                 Try
-                    CType(Me.connDefault, Connection).Close()
+                    If Me.connDefault IsNot Nothing Then CType(Me.connDefault, Connection).Close()
                 Finally
                     Cleanup()
                 End Try
@@ -156,7 +157,7 @@ Public Class vwPatientBerlinPosDataReader
     End Function
 
     Protected Sub Cleanup()
-        dsDefault.Dispose()
+        If dsDefault IsNot Nothing Then dsDefault.Dispose()
     End Sub
 
 #End Region
