@@ -268,12 +268,12 @@ Public Class vwPatientDataAdapter
         ' LIKE never matches NULL. Even a blank search term leaves out rows whose first name, last
         ' name, stage, outcome or site description is NULL. PatientIsActive is always compared
         ' exactly.
-        strWhere = " WHERE (T1.[PatientFirstName] like '%' + @strFirstName + '%') " + _
-        "AND (T1.[PatientLastName] like '%' + @strLastName + '%') AND (T1.[PatientCurrentStage] like '%' + @strStage + '%') " + _
-        "AND (T1.[PatientCurrentStageOutcome] like '%' + @strOutcome + '%') AND (T2.[SiteDescription] like '%' + " + _
-        "@strSite + '%') AND (T1.[PatientIsActive] = @blnPatientIsActive)"
+        strWhere = " WHERE " + filterString + "  (TM1.[PatientFirstName] like '%' + @strFirstName + '%') " + _
+        "AND (TM1.[PatientLastName] like '%' + @strLastName + '%') AND (TM1.[PatientCurrentStage] like '%' + @strStage + '%') " + _
+        "AND (TM1.[PatientCurrentStageOutcome] like '%' + @strOutcome + '%') AND (T2.[SiteDescription] like '%' + " + _
+        "@strSite + '%') AND (TM1.[PatientIsActive] = @blnPatientIsActive)"
 
-        scmdbuf = "SELECT COUNT(*) FROM ([ptPatient] T1 INNER JOIN [ptSite] T2 ON T2.[SiteID] = T1.[SiteID])" + strWhere + "  "
+        scmdbuf = "SELECT COUNT(*) FROM ([ptPatient] TM1 INNER JOIN [ptSite] T2 ON T2.[SiteID] = TM1.[SiteID])" + strWhere + "  "
         Me.cmptPatientSelect1 = Me.connptPatientSelect1.GetCommand(scmdbuf, False)
 
         ' Parameters are attached only to a command that has none. SetParameter below addresses
