@@ -34,6 +34,7 @@ Public Class vwPatientDataReader
        End Sub
 
        Private Sub init_reader()
+           If Not m_Disposed AndAlso dsDefault IsNot Nothing Then Me.Dispose()
            Me.Initialize()
 
            ' The sort strings are rebuilt on every Open, so changes made to Order after
@@ -137,10 +138,10 @@ Public Class vwPatientDataReader
            ' The nested Finally blocks close the connection and dispose the DataStore even when
            ' an earlier step throws.
            Try
-               ptPatientSelect3.Close()
+               If ptPatientSelect3 IsNot Nothing Then ptPatientSelect3.Close()
            Finally
                Try
-                   connDefault.Close()
+                   If connDefault IsNot Nothing Then connDefault.Close()
                Finally
                    Me.Cleanup()
                End Try
@@ -290,7 +291,7 @@ Public Class vwPatientDataReader
        ' Dispose ADO objects, should never throw exception
        ' 
        Protected Sub Cleanup()
-           dsDefault.Dispose()
+           If dsDefault IsNot Nothing Then dsDefault.Dispose()
        End Sub
 
        ' 
