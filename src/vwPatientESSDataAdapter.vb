@@ -239,8 +239,8 @@ Private Sub SetFillParameters(ByVal longPatientID As Long)
 ' setup Fill parameters
 If fillDataParameters Is Nothing Then
 GetFillParameters()
-fillDataParameters(0).Value = longPatientID
 End If
+fillDataParameters(0).Value = longPatientID
 End Sub
 
 #End Region 'IDataAdapter properties
@@ -338,10 +338,10 @@ End Function
 #Region " IDataAdapter fill methods "
 
     Overridable Overloads Function Fill(ByVal dataSet As System.Data.DataSet) As Integer Implements System.Data.IDataAdapter.Fill, IvwPatientESSDataAdapter.Fill
-vwPatientESSSet = dataSet
+vwPatientESSSet = TryCast(dataSet, vwPatientESSDataSet)
 If Not vwPatientESSSet Is Nothing Then
 ' The field is typed vwPatientESSDataSet, so this call goes to the typed overload.
-' The assignment narrows the DataSet to that type.
+' TryCast narrows the DataSet to that type, or gives Nothing for a plain DataSet.
 Return Fill(vwPatientESSSet)
 Else
 vwPatientESSSet = New DeKlaritPatientTracking.vwPatientESSDataSet
@@ -352,7 +352,7 @@ End If
 End Function 
 
 Overridable Overloads Function FillPage(ByVal dataSet As System.Data.DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwPatientESSDataAdapter.FillPage
-vwPatientESSSet = dataSet
+vwPatientESSSet = TryCast(dataSet, vwPatientESSDataSet)
 If Not vwPatientESSSet Is Nothing Then
 Return FillPage(vwPatientESSSet, startRow, maxRows)
 Else
