@@ -96,6 +96,7 @@ Public Class vwPatientESSDataReader
    	''' to release the reader, the connection and the data store.
    	''' </summary>
    	Public Function Open(ByVal longPatientID As Long) As System.Data.IDataReader
+		If dsDefault IsNot Nothing Then Me.Dispose()
 		init_reader()
 		Me.m_Closed = False
 		connDefault = dsDefault.GetReadWriteConnection(daCurrentTransaction)
@@ -132,10 +133,10 @@ Public Class vwPatientESSDataReader
 			Me.m_Disposed = True
 
 			Try 
-				ptPatientESSSelect3.Close()
+				If ptPatientESSSelect3 IsNot Nothing Then ptPatientESSSelect3.Close()
 			Finally
 				Try 
-					connDefault.Close()
+					If connDefault IsNot Nothing Then connDefault.Close()
 				Finally
 					Me.Cleanup()
 				End Try
@@ -229,7 +230,7 @@ Public Class vwPatientESSDataReader
 	#End Region 'Public properties for filter, sort order and attribute access
 
 	Protected Sub Cleanup()
-		dsDefault.Dispose()
+		If dsDefault IsNot Nothing Then dsDefault.Dispose()
 	End Sub
 
 
