@@ -58,6 +58,9 @@ Public Class vwPatientLostEquipmentDataReader
     End Property
 
     Public Function Open(ByVal dCurrentDate As Date) As IDataReader
+        If dsDefault IsNot Nothing Then
+            Dispose()
+        End If
         init_reader()
         m_Closed = False
 
@@ -88,10 +91,10 @@ Public Class vwPatientLostEquipmentDataReader
         If Not m_Disposed Then
             m_Disposed = True
             Try
-                ptPatientTherapyInfoSelect3.Close()
+                If ptPatientTherapyInfoSelect3 IsNot Nothing Then ptPatientTherapyInfoSelect3.Close()
             Finally
                 Try
-                    connDefault.Close()
+                    If connDefault IsNot Nothing Then connDefault.Close()
                 Finally
                     Cleanup()
                 End Try
@@ -159,7 +162,7 @@ Public Class vwPatientLostEquipmentDataReader
     End Function
 
     Protected Sub Cleanup()
-        dsDefault.Dispose()
+        If dsDefault IsNot Nothing Then dsDefault.Dispose()
     End Sub
 
     Private Sub Initialize()
