@@ -250,13 +250,14 @@ Public Class vwPatientStageByPatientIDDataAdapter
         '****************************************************
         ' Call to the procedure event
         '****************************************************
+        Dim rowsBefore As Integer = dataSet.ptPatientStage.Rows.Count
         Try
             executePrivate(0, -1)
         Finally
             Cleanup()
         End Try
 
-        Return 0
+        Return dataSet.ptPatientStage.Rows.Count - rowsBefore
 
     End Function
 
@@ -354,9 +355,9 @@ Public Class vwPatientStageByPatientIDDataAdapter
 
             ' Untyped
             Me.vwPatientStageByPatientIDSet = New vwPatientStageByPatientIDDataSet
-            Fill(Me.vwPatientStageByPatientIDSet)
+            Dim rowsAdded As Integer = Fill(Me.vwPatientStageByPatientIDSet)
             dataSet.Merge(Me.vwPatientStageByPatientIDSet)
-            Return 0
+            Return rowsAdded
 
         End If
         
@@ -401,7 +402,7 @@ Public Class vwPatientStageByPatientIDDataAdapter
     Public Overridable Function Fill(ByVal dataSet As vwPatientStageByPatientIDDataSet) As Integer Implements IvwPatientStageByPatientIDDataAdapter.Fill
 
         If Not fillDataParameters Is Nothing Then
-            Fill(dataSet, Int32.Parse(fillDataParameters(0).Value.ToString()))
+            Return Fill(dataSet, Int32.Parse(fillDataParameters(0).Value.ToString()))
         Else
             Throw New ArgumentException()
         End If
