@@ -15,6 +15,11 @@ Public Class vwPatientStageByPatientIDDataReader : Implements System.IDisposable
     ''' next Open.
     ''' </summary>
     Private Sub init_reader()
+        If dsDefault IsNot Nothing Then
+            Dispose()
+        End If
+        ptPatientStageSelect3 = Nothing
+        connDefault = Nothing
         Initialize()
         orderString = GetOrderString(Order, true)
         reverseOrderString = GetOrderString(Order, false)
@@ -64,10 +69,10 @@ Public Class vwPatientStageByPatientIDDataReader : Implements System.IDisposable
         If Not m_Disposed Then
             m_Disposed = true
             Try
-                ptPatientStageSelect3.Close()
+                If ptPatientStageSelect3 IsNot Nothing Then ptPatientStageSelect3.Close()
             Finally
                 Try
-                    connDefault.Close()
+                    If connDefault IsNot Nothing Then connDefault.Close()
                 Finally
                     Cleanup()
                 End Try
@@ -197,7 +202,7 @@ Public Class vwPatientStageByPatientIDDataReader : Implements System.IDisposable
     End Function
 
     Protected Sub Cleanup()
-        dsDefault.Dispose()
+        If dsDefault IsNot Nothing Then dsDefault.Dispose()
     End Sub
 
     Private Sub Initialize()
