@@ -61,6 +61,8 @@ Public Class vwPatientStageDataReader
 
     ' Default Order is: PatientStageID
     Private Sub init_reader()
+        ' Release anything left open by an earlier Open before its references are replaced.
+        Dispose()
         ' Initialize clears m_Disposed, so an instance can be opened again after Dispose.
         Initialize()
 
@@ -177,12 +179,12 @@ Public Class vwPatientStageDataReader
             ' Set before closing, so a second call does nothing.
             m_Disposed = True
             Try
-                ptPatientStageSelect3.Close()
+                If ptPatientStageSelect3 IsNot Nothing Then ptPatientStageSelect3.Close()
             Finally
                 ' The nested Finally blocks still close the connection and run Cleanup when an
                 ' earlier Close throws.
                 Try
-                    connDefault.Close()
+                    If connDefault IsNot Nothing Then connDefault.Close()
                 Finally
                     Cleanup()
                 End Try
@@ -287,7 +289,7 @@ Public Class vwPatientStageDataReader
     ' datastore and connection handles.
 
     Protected Sub Cleanup()
-        dsDefault.Dispose()
+        If dsDefault IsNot Nothing Then dsDefault.Dispose()
     End Sub
 
     ' The initialize subroutine assigns default values to used members.
