@@ -287,8 +287,8 @@ Public Class vwPatientTherapyInfoDataAdapter
 #End Region
 
     Public Overridable Function FillSchema(ByVal dataSet As DataSet, ByVal schemaType As System.Data.SchemaType) As System.Data.DataTable() Implements System.Data.IDataAdapter.FillSchema
-        Dim dataTables(dataSet.Tables.Count) As DataTable
-        dataSet.Tables.CopyTo(dataTables, dataSet.Tables.Count)
+        Dim dataTables(dataSet.Tables.Count - 1) As DataTable
+        dataSet.Tables.CopyTo(dataTables, 0)
         Return dataTables
     End Function
 
@@ -316,8 +316,8 @@ Public Class vwPatientTherapyInfoDataAdapter
 
         If fillDataParameters Is Nothing Then
             GetFillParameters()
-            fillDataParameters(0).Value = longPatientID
         End If
+        fillDataParameters(0).Value = longPatientID
     End Sub
 
     Public Overridable Overloads Function Fill(ByVal dataSet As vwPatientTherapyInfoDataSet, ByVal longPatientID As Int64) As Integer Implements IvwPatientTherapyInfoDataAdapter.Fill
