@@ -48,6 +48,12 @@ Public Class vwPatientTherapyInfoDataReader
     ''' </summary>
     Public Function Open(ByVal longPatientID As Long) As IDataReader
 
+        If dsDefault IsNot Nothing AndAlso Not m_Disposed Then
+            Dispose()
+        End If
+        ptPatientTherapyInfoSelect3 = Nothing
+        connDefault = Nothing
+
         init_reader()
 
         m_Closed = False
@@ -108,10 +114,10 @@ Public Class vwPatientTherapyInfoDataReader
             ' Nested Finally blocks still close the connection and dispose the data store when
             ' closing the reader throws.
             Try
-                Me.ptPatientTherapyInfoSelect3.Close()
+                If Me.ptPatientTherapyInfoSelect3 IsNot Nothing Then Me.ptPatientTherapyInfoSelect3.Close()
             Finally
                 Try
-                    Me.connDefault.Close()
+                    If Me.connDefault IsNot Nothing Then Me.connDefault.Close()
                 Finally
                     cleanup()
                 End Try
@@ -232,7 +238,7 @@ Public Class vwPatientTherapyInfoDataReader
 
     Protected Sub Cleanup()
 
-        dsDefault.Dispose()
+        If dsDefault IsNot Nothing Then dsDefault.Dispose()
     End Sub
 
     Private Sub Initialize()
