@@ -119,8 +119,8 @@ Public Class vwPostcodesDataAdapter
 	End Property
 
 	Overridable Public Function FillSchema(dataSet As DataSet, schemaType As System.Data.SchemaType) As System.Data.DataTable() Implements System.Data.IDataAdapter.FillSchema
-		Dim DataTables(dataSet.Tables.Count) As DataTable
-		dataSet.Tables.CopyTo(DataTables, dataSet.Tables.Count)
+		Dim DataTables(dataSet.Tables.Count - 1) As DataTable
+		dataSet.Tables.CopyTo(DataTables, 0)
 		Return DataTables
 	End Function
 
@@ -143,9 +143,8 @@ Public Class vwPostcodesDataAdapter
 	Private Sub SetFillParameters(strPostcodeNumber As String)
 		If fillDataParameters Is Nothing Then
 			GetFillParameters()
-			
-			fillDataParameters(0).Value = strPostcodeNumber
 		End If
+		fillDataParameters(0).Value = strPostcodeNumber
 	End Sub
 
 	''' <summary>
