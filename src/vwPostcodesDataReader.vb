@@ -33,6 +33,7 @@ Public Class vwPostcodesDataReader
 	End Sub
 
 	Private Sub init_reader()
+		Dispose()
 		Initialize()
 		orderString = GetOrderString(Order, true)
 		reverseOrderString = GetOrderString(Order, false)
@@ -84,12 +85,12 @@ Public Class vwPostcodesDataReader
         	' The nested Finally blocks close the connection and dispose the store even if closing
         	' the reader throws.
         	try
-				xPostcodesSelect3.Close()
+				If xPostcodesSelect3 IsNot Nothing Then xPostcodesSelect3.Close()
 			Finally 
 	            Try 
-                	connDefault.Close
+                	If connDefault IsNot Nothing Then connDefault.Close
 	        	Finally	
-        		    Cleanup()
+        		    If dsDefault IsNot Nothing Then Cleanup()
             	End Try			
 			End Try
 		End If
