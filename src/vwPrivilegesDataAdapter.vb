@@ -148,7 +148,7 @@ Public Class vwPrivilegesDataAdapter
     ''' Returns the tables already in the dataset. The database is not queried.
     ''' </summary>
     Public Overridable Function FillSchema(ByVal dataSet As System.Data.DataSet, ByVal schemaType As System.Data.SchemaType) As System.Data.DataTable() Implements System.Data.IDataAdapter.FillSchema
-        Dim dataTables(dataSet.Tables.Count) As System.Data.DataTable
+        Dim dataTables(dataSet.Tables.Count - 1) As System.Data.DataTable
         dataSet.Tables.CopyTo(dataTables, 0)
         Return dataTables
     End Function
@@ -184,9 +184,9 @@ Public Class vwPrivilegesDataAdapter
     Private Sub SetFillParameters(ByVal strDescription As String)
         If fillDataParameters Is Nothing Then
             GetFillParameters()
-
-            fillDataParameters(0).Value = strDescription
         End If
+
+        fillDataParameters(0).Value = strDescription
     End Sub
 
     ''' <summary>
@@ -276,7 +276,7 @@ Public Class vwPrivilegesDataAdapter
     End Function
 
     Public Overridable Function Fill(ByVal dataSet As System.Data.DataSet) As Integer Implements System.Data.IDataAdapter.Fill
-        vwPrivilegesSet = dataSet
+        vwPrivilegesSet = TryCast(dataSet, vwPrivilegesDataSet)
         If Not (vwPrivilegesSet Is Nothing) Then
             Return Fill(vwPrivilegesSet)
         End If
@@ -290,7 +290,7 @@ Public Class vwPrivilegesDataAdapter
     End Function
 
     Public Overridable Function FillPage(ByVal dataSet As System.Data.DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements DeKlaritPatientTracking.IvwPrivilegesDataAdapter.FillPage
-        vwPrivilegesSet = dataSet
+        vwPrivilegesSet = TryCast(dataSet, vwPrivilegesDataSet)
         If Not (vwPrivilegesSet Is Nothing) Then
             Return FillPage(vwPrivilegesSet, startRow, maxRows)
         End If
