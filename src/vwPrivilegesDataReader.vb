@@ -111,13 +111,13 @@ Public Class vwPrivilegesDataReader
             m_Disposed = True
 
             Try
-                xPrivilegesSelect3.Close()
+                If xPrivilegesSelect3 IsNot Nothing Then xPrivilegesSelect3.Close()
 
             Finally
                 Try
-                    connDefault.Close()
+                    If connDefault IsNot Nothing Then connDefault.Close()
                 Finally
-                    Cleanup()
+                    If dsDefault IsNot Nothing Then Cleanup()
                 End Try
             End Try
 
