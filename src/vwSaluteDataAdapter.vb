@@ -128,8 +128,8 @@ Public Class vwSaluteDataAdapter
     End Property
 
     Public Overridable Function FillSchema(ByVal dataSet As DataSet, ByVal schemaType As SchemaType) As DataTable() Implements System.Data.IDataAdapter.FillSchema
-        Dim retVal(dataSet.Tables.Count) As DataTable
-        dataSet.Tables.CopyTo(retVal, dataSet.Tables.Count)
+        Dim retVal(dataSet.Tables.Count - 1) As DataTable
+        dataSet.Tables.CopyTo(retVal, 0)
         Return retVal
     End Function
 
@@ -161,8 +161,8 @@ Public Class vwSaluteDataAdapter
 
         If fillDataParameters Is Nothing Then
             GetFillParameters()
-            fillDataParameters(0).Value = strSalute
         End If
+        fillDataParameters(0).Value = strSalute
     End Sub
 
 #End Region
