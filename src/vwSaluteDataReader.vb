@@ -77,6 +77,7 @@ Public Class vwSaluteDataReader
 #End Region
 
 	Public Function Open  (ByVal strSalute as String) As IDataReader
+		Dispose()
 		init_reader()
 		m_Closed = false
 		' The read-write connection is enlisted in daCurrentTransaction when one is set.
@@ -115,10 +116,10 @@ Public Class vwSaluteDataReader
 		   m_Disposed = true
 
 			Try
-			   xSalutationSelect3.Close
+			   If Not xSalutationSelect3 Is Nothing Then xSalutationSelect3.Close
 			Finally
 				Try
-				   connDefault.Close
+				   If Not connDefault Is Nothing Then connDefault.Close
 				Finally
 				   Cleanup
 				End Try
@@ -212,7 +213,7 @@ Public Class vwSaluteDataReader
 #End Region
 
 	protected Sub Cleanup ()
-		dsDefault.Dispose
+		If Not dsDefault Is Nothing Then dsDefault.Dispose
 	End Sub
 
 	Private Sub Initialize()
