@@ -18,6 +18,7 @@ Public Class vwSiteBySiteDescriptionDataAdapter
     ' Member Data Variables
     Private vwSiteBySiteDescriptionSet As vwSiteBySiteDescriptionDataSet
     Private daCurrentTransaction As IDbTransaction
+    Private transactionFromSlot As Boolean
     Private filterCondition As String
     Private filterString As String
     Private filterStringCond As String
@@ -77,6 +78,7 @@ Public Class vwSiteBySiteDescriptionDataAdapter
         End Get
         Set(ByVal Value As IDbTransaction)
             Me.daCurrentTransaction = Value
+            Me.transactionFromSlot = False
         End Set
     End Property
 
@@ -103,6 +105,7 @@ Public Class vwSiteBySiteDescriptionDataAdapter
 			End If
 			sOrderSep = ", "
 		Next
+		If Not s.Contains("TM1.[SiteID]") Then s = s & If(s = "", " ORDER BY ", ", ") & "TM1.[SiteID]"
 		Return s
 	End Function
 
@@ -175,12 +178,10 @@ Public Class vwSiteBySiteDescriptionDataAdapter
     End Function
 
     Private Sub SetFillParameters(ByVal strSiteDescription As String)
-        ' The description is stored only when the array is first created. The Fill(dataSet) and
+        ' The description is stored on every call. The Fill(dataSet) and
         ' FillPage(dataSet, ...) overloads later read that stored value.
-        If fillDataParameters Is Nothing Then
-            GetFillParameters()
-            fillDataParameters(0).Value = strSiteDescription
-        End If
+        GetFillParameters()
+        fillDataParameters(0).Value = strSiteDescription
     End Sub
 
     ''' <summary>
@@ -262,8 +263,8 @@ Public Class vwSiteBySiteDescriptionDataAdapter
     ''' <remarks>For standard calls into the data connection, an overload exists that 
     ''' allows a strongly typed dataset to be passed.</remarks>
     Public Overridable Function Fill(ByVal dataSet As DataSet) As Integer Implements IDataAdapter.Fill, IvwSiteBySiteDescriptionDataAdapter.Fill
-        ' CType throws InvalidCastException for a DataSet of another type.
-        vwSiteBySiteDescriptionSet = CType(dataSet, vwSiteBySiteDescriptionDataSet)
+        ' A DataSet of another type is filled through a typed copy that is then merged into it.
+        vwSiteBySiteDescriptionSet = TryCast(dataSet, vwSiteBySiteDescriptionDataSet)
         If Not (vwSiteBySiteDescriptionSet Is Nothing) Then
             Return Fill(vwSiteBySiteDescriptionSet)
         Else
@@ -287,9 +288,9 @@ Public Class vwSiteBySiteDescriptionDataAdapter
     End Function
 
     Public Overridable Function Fill(ByVal dataSet As vwSiteBySiteDescriptionDataSet) As Integer Implements IvwSiteBySiteDescriptionDataAdapter.Fill
-        ' Needs fillDataParameters to exist already, from GetFillParameters or an earlier call
+        ' Needs fillDataParameters to exist with a value, from GetFillParameters or an earlier call
         ' given a description. Otherwise ArgumentException is thrown.
-        If Not (fillDataParameters Is Nothing) Then
+        If Not (fillDataParameters Is Nothing OrElse fillDataParameters(0).Value Is Nothing) Then
             Fill(dataSet, fillDataParameters(0).Value.ToString())
         Else
             Throw New ArgumentException
@@ -298,7 +299,7 @@ Public Class vwSiteBySiteDescriptionDataAdapter
     End Function
 
     Public Overridable Function FillPage(ByVal dataSet As vwSiteBySiteDescriptionDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwSiteBySiteDescriptionDataAdapter.FillPage
-        If Not (fillDataParameters Is Nothing) Then
+        If Not (fillDataParameters Is Nothing OrElse fillDataParameters(0).Value Is Nothing) Then
             FillPage(dataSet, fillDataParameters(0).Value.ToString(), startRow, maxRows)
         Else
             Throw New ArgumentException
@@ -436,9 +437,10 @@ Public Class vwSiteBySiteDescriptionDataAdapter
 
         ' An explicitly set Transaction wins. Only when none is set is the one in the thread's
         ' named data slot used.
-        If Transaction Is Nothing Then
-            Transaction = CType(Thread.GetData( _
+        If Transaction Is Nothing OrElse transactionFromSlot Then
+            daCurrentTransaction = CType(Thread.GetData( _
                      Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), System.Data.IDbTransaction)
+            transactionFromSlot = Not (daCurrentTransaction Is Nothing)
         End If
     End Sub
 
