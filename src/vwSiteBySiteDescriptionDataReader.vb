@@ -68,6 +68,11 @@ Public Class vwSiteBySiteDescriptionDataReader
 	End Sub
 
     Private Sub init_reader()
+        If Not m_Disposed AndAlso Not dsDefault Is Nothing Then
+            Me.Dispose()
+        End If
+        ptSiteSelect3 = Nothing
+        connDefault = Nothing
         Initialize()
 
         orderString = GetOrderString(Order, True)
@@ -123,11 +128,11 @@ Public Class vwSiteBySiteDescriptionDataReader
             ' The nested Finally blocks ensure the connection is closed and the store disposed
             ' even if closing the reader throws.
             Try
-                ptSiteSelect3.Close()
+                If Not ptSiteSelect3 Is Nothing Then ptSiteSelect3.Close()
 
             Finally
                 Try
-                    connDefault.Close()
+                    If Not connDefault Is Nothing Then connDefault.Close()
                 Finally
                     Cleanup()
                 End Try
@@ -190,7 +195,7 @@ Public Class vwSiteBySiteDescriptionDataReader
     End Function
 
     Protected Sub Cleanup()
-        dsDefault.Dispose()
+        If Not dsDefault Is Nothing Then dsDefault.Dispose()
     End Sub
 
     Private Sub Initialize()
