@@ -24,9 +24,11 @@ Public Class vwSiteDataReader
         End Get
         Set(ByVal Value As IDbTransaction)
             daCurrentTransaction = Value
+            m_TransactionFromSlot = False
         End Set
     End Property
     Dim daCurrentTransaction As IDbTransaction
+    Private m_TransactionFromSlot As Boolean
 
     Private filterCondition As String
     Private filterString As String
@@ -103,10 +105,10 @@ Public Class vwSiteDataReader
             ' The nested Finally blocks close the connection and dispose the store even if
             ' closing the reader throws.
             Try
-                ptSiteSelect3.Close()
+                If ptSiteSelect3 IsNot Nothing Then ptSiteSelect3.Close()
             Finally
                 Try
-                    connDefault.Close()
+                    If connDefault IsNot Nothing Then connDefault.Close()
                 Finally
                     Cleanup()
                 End Try
@@ -186,7 +188,7 @@ Public Class vwSiteDataReader
         Return attributeNames(CInt(attribute))
     End Function
     Protected Sub Cleanup()
-        dsDefault.Dispose()
+        If dsDefault IsNot Nothing Then dsDefault.Dispose()
     End Sub
     Private Sub Initialize()
         m_Disposed = False
@@ -195,8 +197,9 @@ Public Class vwSiteDataReader
         m_WhereString = ""
         lV8strSite = ""
         ' With no transaction set, the one stored in the thread's named slot is used.
-        If Transaction Is Nothing Then
-            Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
+        If Transaction Is Nothing OrElse m_TransactionFromSlot Then
+            daCurrentTransaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
+            m_TransactionFromSlot = True
         End If
     End Sub
 End Class
