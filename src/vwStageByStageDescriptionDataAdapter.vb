@@ -242,13 +242,12 @@ Public Class vwStageByStageDescriptionDataAdapter
     ' * Select method: 
     '----------------
     Private Sub SetFillParameters(ByVal strStageDescription As String)
-        ' The value is stored only when the parameter array is first created. Once
-        ' GetFillParameters has run, later calls leave the stored description as it was, while
-        ' AV8strStag still carries the new one.
+        ' The parameter array is created on first use, and every call stores the given
+        ' description in it, matching AV8strStag.
         If fillDataParameters Is Nothing Then
             GetFillParameters()
-            fillDataParameters(0).Value = strStageDescription
         End If
+        fillDataParameters(0).Value = strStageDescription
     End Sub
 
     ' * Select method to fill a Typed Data Set: 
@@ -362,9 +361,9 @@ Public Class vwStageByStageDescriptionDataAdapter
     ' * Other overloads to strongly-type the parameters
     '-------------------------------------------------
     Public Overridable Function Fill(ByVal dataSet As DataSet) As Integer Implements IDataAdapter.Fill, IvwStageByStageDescriptionDataAdapter.Fill
-        ' With Option Strict Off, a plain DataSet is cast implicitly to the typed set. An object
-        ' of any other DataSet class raises InvalidCastException.
-        vwStageByStageDescriptionSet = dataSet
+        ' A typed set is filled directly. Any other DataSet is filled through a new typed set
+        ' that is then merged into it.
+        vwStageByStageDescriptionSet = TryCast(dataSet, vwStageByStageDescriptionDataSet)
         If (vwStageByStageDescriptionSet IsNot Nothing) Then
             Return Fill(vwStageByStageDescriptionSet)
         Else
