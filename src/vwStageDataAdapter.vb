@@ -157,8 +157,8 @@ Public Class vwStageDataAdapter
 	End Property
 
 	Public Overridable Function FillSchema(ByVal dataSet As DataSet, ByVal schemaType As SchemaType) As DataTable() Implements IDataAdapter.FillSchema
-		Dim table(dataSet.Tables.Count) As DataTable
-		dataSet.Tables.CopyTo(table, dataSet.Tables.Count)
+		Dim table(dataSet.Tables.Count - 1) As DataTable
+		dataSet.Tables.CopyTo(table, 0)
 		Return table
 	End Function
 
@@ -188,15 +188,15 @@ Public Class vwStageDataAdapter
 	End Function
 
 	''' <summary>
-	''' Values are stored only when this call creates the parameter array; an array that already
-	''' exists keeps the values it has.
+	''' The parameter array is created when it does not exist yet, and the values are stored on
+	''' every call.
 	''' </summary>
 	Private Sub SetFillParameters(ByVal strStageDescription as String, ByVal boolIsActive as Boolean)
 		If fillDataParameters Is Nothing Then
 			GetFillParameters()
+		End If
       fillDataParameters(0).Value = strStageDescription
       fillDataParameters(1).Value = boolIsActive
-		End If
 	End Sub
 
 #End Region
@@ -299,7 +299,7 @@ Public Class vwStageDataAdapter
 
 	' Original DataAdapter interface methods
 	Public Overloads Overridable Function Fill(ByVal dataSet As DataSet) As Integer Implements IDataAdapter.Fill, IvwStageDataAdapter.Fill
-		vwStageSet = CType(dataSet, vwStageDataSet)
+		vwStageSet = TryCast(dataSet, vwStageDataSet)
 
 		If Not (vwStageSet Is Nothing) Then
 			Return Fill(vwStageSet)
