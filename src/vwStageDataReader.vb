@@ -82,6 +82,8 @@ Public Class vwStageDataReader
   ''' The returned reader is the same one Dispose closes; read it fully before disposing.
   ''' </summary>
   Public Function Open (ByVal strStageDescription as String, ByVal boolIsActive as Boolean) as IDataReader
+      If Not dsDefault Is Nothing Then Dispose()
+      ptStageSelect3 = Nothing
       init_reader
       m_Closed = False
 
@@ -117,12 +119,12 @@ Public Class vwStageDataReader
   ''' earlier step throws.
   ''' </summary>
   Public Sub Dispose() Implements IDisposable.Dispose
-      If Not m_Disposed Then
+      If Not m_Disposed AndAlso Not dsDefault Is Nothing Then
 
           m_Disposed = True
 
           Try
-              ptStageSelect3.Close()
+              If Not ptStageSelect3 Is Nothing Then ptStageSelect3.Close()
           Finally
               Try
                   connDefault.Close()
