@@ -197,9 +197,9 @@ Public Class vwStatesDataAdapter
     Public Overridable Function FillSchema(ByVal dataSet As DataSet, ByVal schemaType As SchemaType) As DataTable() _
        Implements IDataAdapter.FillSchema
 
-        Dim result() As DataTable = New DataTable(dataSet.Tables.Count) {}
+        Dim result() As DataTable = New DataTable(dataSet.Tables.Count - 1) {}
 
-        dataSet.Tables.CopyTo(result, dataSet.Tables.Count)
+        dataSet.Tables.CopyTo(result, 0)
 
         Return result
 
@@ -626,9 +626,9 @@ Public Class vwStatesDataAdapter
 
         m_StateName = ""
 
-        ' The thread's transaction slot is read only when no Transaction is set. Once picked up,
-        ' that transaction stays for later calls.
-        If Transaction Is Nothing Then
+        ' The thread's transaction slot is read only when no Transaction is set or the set one has
+        ' finished. Once picked up, that transaction stays for later calls until it finishes.
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If
 
