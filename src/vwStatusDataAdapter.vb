@@ -85,8 +85,8 @@ Private daCurrentTransaction As IDbTransaction
 	End Property
 
 	Public Overridable Function FillSchema(ByVal dataSet As DataSet, ByVal schemaType As SchemaType) As DataTable() Implements IDataAdapter.FillSchema
-           Dim tableArray(dataSet.Tables.Count) As DataTable
-           dataSet.Tables.CopyTo(tableArray, dataSet.Tables.Count)
+           Dim tableArray(dataSet.Tables.Count - 1) As DataTable
+           dataSet.Tables.CopyTo(tableArray, 0)
            Return tableArray
        End Function
 
@@ -109,8 +109,8 @@ Private daCurrentTransaction As IDbTransaction
        Private Sub SetFillParameters(ByVal strStatus As String)
            If (fillDataParameters Is Nothing) Then
                GetFillParameters()
-               fillDataParameters(0).Value = strStatus
            End If
+           fillDataParameters(0).Value = strStatus
        End Sub
 
 
@@ -198,8 +198,8 @@ Private daCurrentTransaction As IDbTransaction
 		connxStatusSelect1 = dsDefault.GetReadOnlyConnection()
 
 			Dim m_WhereString As String 
-			m_WhereString = " WHERE [StatusName] like '%' + @strStatus + '%'"
-			scmdbuf = "SELECT COUNT(*) FROM [xStatus]" & m_WhereString & "  "
+			m_WhereString = " WHERE " & filterString & "  TM1.[StatusName] like '%' + @strStatus + '%'"
+			scmdbuf = "SELECT COUNT(*) FROM [xStatus] TM1" & m_WhereString & "  "
 			cmxStatusSelect1 = connxStatusSelect1.GetCommand(scmdbuf, False)
 			If cmxStatusSelect1.IDbCommand.Parameters.Count = 0 Then
 				cmxStatusSelect1.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@strStatus", DbType.AnsiString, 50))
@@ -230,9 +230,9 @@ Private daCurrentTransaction As IDbTransaction
   '/-------------------------------------------------------------------/ 
 	Public Overridable Overloads Function Fill(ByVal dataSet As DataSet) As Integer Implements IDataAdapter.Fill, IvwStatusDataAdapter.Fill
 
-		' A typed vwStatusDataSet is passed on to the typed overload. Any other DataSet cannot
-		' be assigned to vwStatusSet.
-		vwStatusSet = dataSet
+		' A typed vwStatusDataSet is passed on to the typed overload. Any other DataSet is
+		' filled through a new vwStatusDataSet and merged.
+		vwStatusSet = TryCast(dataSet, vwStatusDataSet)
 
 		If Not vwStatusSet Is Nothing Then
 
@@ -250,7 +250,7 @@ Private daCurrentTransaction As IDbTransaction
   '/-------------------------------------------------------------------/ 
 	Public Overridable Overloads Function FillPage(ByVal dataSet As DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwStatusDataAdapter.FillPage
 		' Execute the fill command using the current value of the variables
-		vwStatusSet = dataSet
+		vwStatusSet = TryCast(dataSet, vwStatusDataSet)
 
 		If Not vwStatusSet Is Nothing Then
 
