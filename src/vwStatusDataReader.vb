@@ -30,6 +30,8 @@ Public Class vwStatusDataReader
         ' Reset on every Open so Dispose releases the resources of the latest reader.
         m_Disposed = False
         m_Closed = True
+        connDefault = Nothing
+        xStatusSelect3 = Nothing
 
     End Sub
 #End Region ' Constructors and Finalizers
@@ -85,11 +87,15 @@ Public Class vwStatusDataReader
             m_Disposed = True
 
             Try
-                xStatusSelect3.Close()
+                If xStatusSelect3 IsNot Nothing Then
+                    xStatusSelect3.Close()
+                End If
 
             Finally
                 Try
-                    connDefault.Close()
+                    If connDefault IsNot Nothing Then
+                        connDefault.Close()
+                    End If
 
                 Finally
                     Cleanup()
