@@ -52,6 +52,9 @@ Public Class vwSuburbsDataReader
 
     Public Function Open(ByVal strSuburb As String) As IDataReader
 
+        If Not Me.dsDefault Is Nothing Then
+            Dispose()
+        End If
         init_reader()
         m_Closed = False
         connDefault = Me.dsDefault.GetReadWriteConnection(daCurrentTransaction)
@@ -79,10 +82,14 @@ Public Class vwSuburbsDataReader
         If Not m_Disposed Then
             m_Disposed = True
             Try
-                CType(xSuburbsSelect3, System.Data.IDataReader).Close()
+                If Not xSuburbsSelect3 Is Nothing Then
+                    CType(xSuburbsSelect3, System.Data.IDataReader).Close()
+                End If
             Finally
                 Try
-                    connDefault.Close()
+                    If Not connDefault Is Nothing Then
+                        connDefault.Close()
+                    End If
                 Finally
                     Cleanup()
                 End Try
@@ -185,7 +192,9 @@ Public Class vwSuburbsDataReader
     End Enum
 
     Protected Sub Cleanup()
-        Me.dsDefault.Dispose()
+        If Not Me.dsDefault Is Nothing Then
+            Me.dsDefault.Dispose()
+        End If
     End Sub
 
     Private Sub Initialize()
