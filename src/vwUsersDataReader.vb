@@ -59,6 +59,9 @@ Private cmxUsersSelect3 As ReadWriteCommand
 Private xUsersSelect3 As IDataReader
 
 Public Function Open(strName As String , strDescription As String , blnIsActive As Boolean ) As IDataReader
+If (dsDefault IsNot Nothing AndAlso Not m_Disposed) Then
+Dispose()
+End If
 init_reader()
 m_Closed = False
 connDefault = dsDefault.GetReadWriteConnection(daCurrentTransaction)
@@ -91,10 +94,14 @@ Public Sub Dispose() Implements IDisposable.Dispose
 If (Not m_Disposed) Then
 m_Disposed = True
 Try
+If (xUsersSelect3 IsNot Nothing) Then
 xUsersSelect3.Close
+End If
 Finally
 Try
+	If (connDefault IsNot Nothing) Then
 	connDefault.Close
+	End If
 Finally
 	Cleanup()
 End Try
@@ -198,7 +205,9 @@ Public Shared Function GetAttributeName(attribute As Attribute) As String
 End Function
 
 Protected Sub Cleanup()
+    If (dsDefault IsNot Nothing) Then
     dsDefault.Dispose()
+    End If
 End Sub
 
 Private Sub Initialize()
