@@ -73,6 +73,8 @@ Public Class vwcContactsDataReader
         ' A new data store is created on each Open because Dispose disposes the previous one. This
         ' also lets a closed reader be opened again.
         dsDefault = New DataStore(New SqlServerHandler, "System.Data.SqlClient", Configuration.ConnectionString, DeklaritTransaction.TransactionSlotName)
+        connDefault = Nothing
+        xContactsSelect3 = Nothing
         m_Disposed = False
         m_Closed = True
     End Sub
@@ -125,10 +127,10 @@ Public Class vwcContactsDataReader
             Try
                 ' The nested Finally blocks close the connection and dispose the data store even
                 ' if an earlier step throws.
-                xContactsSelect3.Close()
+                If xContactsSelect3 IsNot Nothing Then xContactsSelect3.Close()
             Finally
                 Try
-                    connDefault.Close()
+                    If connDefault IsNot Nothing Then connDefault.Close()
                 Finally
                     Cleanup()
                 End Try
@@ -230,7 +232,7 @@ Public Class vwcContactsDataReader
 
     'Release unmanaged resources
     Protected Sub Cleanup()
-        dsDefault.Dispose()
+        If dsDefault IsNot Nothing Then dsDefault.Dispose()
     End Sub
 
     'Initialize attribute values
