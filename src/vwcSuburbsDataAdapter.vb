@@ -158,8 +158,8 @@ Private resourceManagerTables As System.Resources.ResourceManager
 	Private Sub SetFillParameters(ByVal strSuburb As String)
 		If fillDataParameters Is Nothing Then
 			GetFillParameters() ' Create the array!
-			fillDataParameters(0).Value = strSuburb
 		End If
+		fillDataParameters(0).Value = strSuburb
 	End Sub
 
 	Public Overridable Function Fill(ByVal dataSet As vwcSuburbsDataSet, ByVal strSuburb As String) As Integer Implements IvwcSuburbsDataAdapter.Fill
@@ -244,9 +244,9 @@ Private resourceManagerTables As System.Resources.ResourceManager
 
 
 	Public Overridable Function Fill(ByVal dataSet As System.Data.DataSet) As Integer Implements System.Data.IDataAdapter.Fill, IvwcSuburbsDataAdapter.Fill
-		' Under late binding this assignment is a runtime cast, so dataSet must be a
-		' vwcSuburbsDataSet.
-		vwcSuburbsSet = dataSet
+		' A dataSet that is not a vwcSuburbsDataSet is filled through a new vwcSuburbsDataSet
+		' and merged.
+		vwcSuburbsSet = TryCast(dataSet, vwcSuburbsDataSet)
 		If Not vwcSuburbsSet Is Nothing Then
 			Return (Fill(vwcSuburbsSet))   ' Fill  Multiple Tables
 		End If
@@ -270,7 +270,7 @@ Private resourceManagerTables As System.Resources.ResourceManager
 	Public Overridable Function Fill(ByVal dataSet As vwcSuburbsDataSet) As Integer Implements IvwcSuburbsDataAdapter.Fill
 		' Throws ArgumentException when no search text has been supplied through a Fill, FillPage
 		' or GetRecordCount call.
-		If Not fillDataParameters Is Nothing Then
+		If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
 			Fill(dataSet, fillDataParameters(0).Value.ToString)
 		Else
 			Throw New ArgumentException
@@ -279,7 +279,7 @@ Private resourceManagerTables As System.Resources.ResourceManager
 	End Function
 
 	Public Overridable Function FillPage(ByVal dataSet As vwcSuburbsDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwcSuburbsDataAdapter.FillPage
-		If Not fillDataParameters Is Nothing Then
+		If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
 			FillPage(dataSet, fillDataParameters(0).Value.ToString, startRow, maxRows)
 		Else
 			Throw New ArgumentException
