@@ -60,6 +60,7 @@ Private m_WhereString As String
 	End Property
 
 	Public Function Open(ByVal strSuburb As String) As IDataReader
+		Dispose()
 		init_reader()
 		m_Closed = False
 
@@ -99,11 +100,11 @@ Private m_WhereString As String
 			' The nested Finally blocks make sure the connection close and Cleanup still run if an
 			' earlier close throws.
 			Try
-				xSuburbsSelect3.Close()
+				If Not xSuburbsSelect3 Is Nothing Then xSuburbsSelect3.Close()
 
 			Finally
 				Try
-					connDefault.Close()
+					If Not connDefault Is Nothing Then connDefault.Close()
 
 				Finally
 					Cleanup()
@@ -200,7 +201,7 @@ Private m_WhereString As String
 	End Function
 	Protected Sub Cleanup()
 
-		dsDefault.Dispose()
+		If Not dsDefault Is Nothing Then dsDefault.Dispose()
 	End Sub
 
 	Private Sub Initialize()
