@@ -117,7 +117,7 @@ Public Class xAddressTypesDataReader
                 End If
             Finally
                 Try
-                    connDefault.Close()
+                    If Not connDefault Is Nothing Then connDefault.Close()
                 Finally
                     Me.Cleanup()
                 End Try
@@ -132,7 +132,7 @@ Public Class xAddressTypesDataReader
     '-----------------------------------------------------------------
 
     Protected Sub Cleanup()
-        dsDefault.Dispose()
+        If Not dsDefault Is Nothing Then dsDefault.Dispose()
 
         '---BEGIN_GENERATED_CODE_CLASS_CLEANUP---
         '---MANUAL---
