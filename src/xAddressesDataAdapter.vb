@@ -311,7 +311,8 @@ Public Class xAddressesDataAdapter
   End Class
 
   ''' <summary>
-  ''' Thrown when a write reports a foreign key error yet all six parent rows are found.
+  ''' Thrown when a write reports a foreign key error yet all six parent rows are found, or when
+  ''' a delete is blocked by rows that still reference the address.
   ''' </summary>
   <Serializable()> _
    Public Class ForeignKeyNotFoundException
@@ -436,8 +437,8 @@ Public Class xAddressesDataAdapter
   End Property
 
   Public Overridable Function FillSchema(ByVal dataSet As System.Data.DataSet, ByVal schemaType As System.Data.SchemaType) As System.Data.DataTable() Implements System.Data.IDataAdapter.FillSchema
-    Dim dt(dataSet.Tables.Count) As DataTable
-    dataSet.Tables.CopyTo(dt, dataSet.Tables.Count)
+    Dim dt(dataSet.Tables.Count - 1) As DataTable
+    dataSet.Tables.CopyTo(dt, 0)
     Return dt
   End Function
 
@@ -1080,8 +1081,8 @@ Public Class xAddressesDataAdapter
         Next Ixaddresses
         ' Reached only after every row is saved. On failure the dataset keeps its pending
         ' changes, so the save can be retried.
-        dataSet.AcceptChanges()
         connDefault.Commit()
+        dataSet.AcceptChanges()
       Catch ex As Exception
         ' Exceptions thrown by event handlers also land here and undo the whole save.
         connDefault.Rollback()
@@ -1340,6 +1341,10 @@ Public Class xAddressesDataAdapter
     cmDefault.SetParameter(6, rowxAddresses.Item("CountryID"))
     cmDefault.SetParameter(7, rowxAddresses.Item("CompanyID"))
     Dim IdentityReader As IDataReader = cmDefault.FetchData()
+    If cmDefault.DupKey Then
+      IdentityReader.Close()
+      Throw New Deklarit.DuplicateKeyException(resourceManager.GetString("noupdate"))
+    End If
     If Not cmDefault.ForeignKeyError AndAlso Not cmDefault.DupKey Then
       ' SCOPE_IDENTITY() comes back as a decimal, hence GetDecimal before the conversion.
       ' Writing it to rowxAddresses puts the new key on the caller's own row.
@@ -1405,6 +1410,9 @@ Public Class xAddressesDataAdapter
     cmDefault.ErrorMask = cmDefault.ErrorMask Or ErrorMask.ForeignKeyError
     cmDefault.SetParameter(0, rowxAddresses.Item("AddressID"))
     cmDefault.ExecuteStmt()
+    If cmDefault.ForeignKeyError Then
+      Throw New ForeignKeyNotFoundException(resourceManager.GetString("refinterror"))
+    End If
     OnxAddressesUpdated(New xAddressesEventArgs(rowxAddresses, StatementType.Delete))
     ' At this point rowxAddresses is the clone made by ReadRowXaddresses.
     rowxAddresses.Delete()
