@@ -21,6 +21,7 @@ Public Class xAddressesDataReader : Implements IDisposable
 
 	Private m_Disposed As Boolean 'use to detect redundant calls. Starts equal false.
 	Private m_Closed As Boolean
+	Private m_TransactionFromSlot As Boolean
 
 	Private dsDefault As DataStore
 	Private connDefault As ReadWriteConnection
@@ -41,6 +42,10 @@ Public Class xAddressesDataReader : Implements IDisposable
 	End Sub
 
 	Private Sub init_reader()
+
+		If Not dsDefault Is Nothing Then
+			Dispose()
+		End If
 
 		Initialize()
 
@@ -65,6 +70,7 @@ Public Class xAddressesDataReader : Implements IDisposable
            End Get
            Set(ByVal Value As IDbTransaction)
                daCurrentTransaction = Value
+               m_TransactionFromSlot = False
            End Set
        End Property
 
@@ -379,7 +385,9 @@ Public Class xAddressesDataReader : Implements IDisposable
 				' store when closing the reader throws.
 				Try
 
-					connDefault.Close()
+					If Not connDefault Is Nothing Then
+						connDefault.Close()
+					End If
 
 				Finally
 					Cleanup()
@@ -397,7 +405,9 @@ Public Class xAddressesDataReader : Implements IDisposable
 
 
 	Protected Sub Cleanup()
-		dsDefault.Dispose()
+		If Not dsDefault Is Nothing Then
+			dsDefault.Dispose()
+		End If
 	End Sub
 
 
@@ -410,12 +420,13 @@ Public Class xAddressesDataReader : Implements IDisposable
 		m_Closed = false
 		scmdbuf = ""
 
-		If Transaction Is Nothing Then
+		If Transaction Is Nothing OrElse m_TransactionFromSlot Then
 			' When no transaction was assigned, the one stored in this thread's named data
 			' slot is joined, so a transaction begun elsewhere on the same thread also covers
 			' these reads and deletes. An explicitly set Transaction always takes precedence
 			' over the slot.
-			Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
+			daCurrentTransaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
+			m_TransactionFromSlot = True
 		End If
 	End Sub
 
