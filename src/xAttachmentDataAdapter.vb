@@ -114,8 +114,8 @@ Public Class xAttachmentDataAdapter
 	End Property
 
 	Public Overridable Function FillSchema(ByVal dataSet As DataSet, ByVal schemaType As SchemaType) As DataTable() Implements IDataAdapter.FillSchema
-		Dim dataTables(dataSet.Tables.Count) As DataTable
-		dataSet.Tables.CopyTo(dataTables, dataSet.Tables.Count)
+		Dim dataTables(dataSet.Tables.Count - 1) As DataTable
+		dataSet.Tables.CopyTo(dataTables, 0)
 		FillSchema = dataTables
 	End Function
 
@@ -343,6 +343,7 @@ Public Class xAttachmentDataAdapter
 		Else
 			' This is reached only when the dataset is Nothing, because CType throws for any other
 			' DataSet type.
+			Cleanup()
 			Throw new ArgumentException(resourceManager.GetString("nulldset"))
 		End If
 		Return 0
@@ -491,6 +492,11 @@ Public Class xAttachmentDataAdapter
             ' The generated id is written back into the dataset row.
             rowxAttachment.AttachmentID = Convert.ToInt64(readerInsert.GetDecimal(0))
             readerInsert.Close()
+        End If
+
+        If (insertCommand.DupKey) Then
+            readerInsert.Close()
+            Throw New Deklarit.DuplicateKeyException(resourceManager.GetString("noupdate"))
         End If
 
         If (insertCommand.ForeignKeyError) Then
