@@ -23,6 +23,7 @@ Implements IDisposable
     Private cmxAttachmentDelete2 As ReadWriteCommand
 #End Region
     Private Sub init_reader()
+        If (Not dsDefault Is Nothing) AndAlso (Not connDefault Is Nothing) Then Me.Dispose()
         Initialize()
         dsDefault = New DataStore(New SqlServerHandler(), "System.Data.SqlClient", Configuration.ConnectionString, DeklaritTransaction.TransactionSlotName)
         m_Disposed = False
