@@ -116,8 +116,8 @@ Public Class xAttachmentTypeDataAdapter
     End Property
 
     Public Overridable Function FillSchema(ByVal dataSet As DataSet, ByVal schemaType As SchemaType) As DataTable() Implements IDataAdapter.FillSchema
-        Dim tables(dataSet.Tables.Count) As DataTable
-        dataSet.Tables.copyTo(tables, dataSet.Tables.Count)
+        Dim tables(dataSet.Tables.Count - 1) As DataTable
+        dataSet.Tables.copyTo(tables, 0)
         Return tables
     End Function
 
@@ -242,8 +242,9 @@ Public Class xAttachmentTypeDataAdapter
     End Function
 
     Public Overridable Overloads Function Update(ByVal dataSet As DataSet) As Integer Implements IDataAdapter.Update, IxAttachmentTypeDataAdapter.Update
+        Dim typedSet As xAttachmentTypeDataSet = CType(dataSet, xAttachmentTypeDataSet)
         InitializeMembers()
-        xAttachmentTypeSet = dataSet
+        xAttachmentTypeSet = typedSet
         connDefault = dsDefault.GetReadWriteConnection(daCurrentTransaction)
         If Not xAttachmentTypeSet Is Nothing Then
             Try
@@ -280,6 +281,7 @@ Public Class xAttachmentTypeDataAdapter
             End Try
         Else
             ' A Nothing DataSet is rejected with ArgumentException before any SQL runs.
+            Cleanup()
             Throw New System.ArgumentException(resourceManager.GetString("nulldset"))
         End If
         Return 0
