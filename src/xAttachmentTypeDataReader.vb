@@ -87,7 +87,7 @@ Public Class xAttachmentTypeDataReader : Implements IDisposable
                 ' Nested Finally blocks close the connection and dispose the data store even if
                 ' closing the reader throws.
                 Try
-                    connDefault.Close()
+                    If Not connDefault Is Nothing Then connDefault.Close()
                 Finally
                     Cleanup()
                 End Try
@@ -101,7 +101,7 @@ Public Class xAttachmentTypeDataReader : Implements IDisposable
     End Sub
 
     Protected Sub Cleanup()
-        dsDefault.Dispose()
+        If Not dsDefault Is Nothing Then dsDefault.Dispose()
     End Sub
     Private Sub Initialize()
         m_Disposed = False
