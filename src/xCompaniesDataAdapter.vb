@@ -80,8 +80,8 @@ Public Class xCompaniesDataAdapter
 #Region " Public Methods "
 
     Public Overridable Function FillSchema(ByVal dataSet As DataSet, ByVal schemaType As System.Data.SchemaType) As DataTable() Implements System.Data.IDataAdapter.FillSchema
-        Dim schema(dataSet.Tables.Count) As DataTable
-        dataSet.Tables.CopyTo(schema, dataSet.Tables.Count)
+        Dim schema(dataSet.Tables.Count - 1) As DataTable
+        dataSet.Tables.CopyTo(schema, 0)
         Return schema
     End Function
 
@@ -129,9 +129,9 @@ Public Class xCompaniesDataAdapter
     ''' <remarks>All rows of the xCompaniesDataSet.xCompanies table will be selected.</remarks>
     Public Overridable Function Fill(ByVal dataSet As xCompaniesDataSet) As Integer Implements IxCompaniesDataAdapter.Fill
 
-        ' Set once GetFillParameters has been called. Fill then loads only the company whose
-        ' ID is in parameter 0, and throws xCompaniesNotFoundException if there is none.
-        If (Me.fillDataParameters IsNot Nothing) Then
+        ' Set once GetFillParameters has been called. When parameter 0 holds a value, Fill
+        ' loads only the company with that ID, and throws xCompaniesNotFoundException if there is none.
+        If (Me.fillDataParameters IsNot Nothing AndAlso Me.fillDataParameters(0).Value IsNot Nothing) Then
             Return Fill(dataSet, Long.Parse(Me.fillDataParameters(0).Value.ToString()))
         End If
 
@@ -278,7 +278,7 @@ Public Class xCompaniesDataAdapter
     End Function
 
     Public Overridable Function Fill(ByVal dataSet As System.Data.DataSet) As Integer Implements System.Data.IDataAdapter.Fill, IxCompaniesDataAdapter.Fill
-        Me.xCompaniesSet = CType(dataSet, xCompaniesDataSet)
+        Me.xCompaniesSet = TryCast(dataSet, xCompaniesDataSet)
         If (Not Me.xCompaniesSet Is Nothing) Then
             Return Me.Fill(Me.xCompaniesSet)
         Else
@@ -653,6 +653,10 @@ Public Class xCompaniesDataAdapter
             Me.CheckIntegrityErrorsXcompanies()
         End If
 
+        ' Check Duplicate Key Errors
+        If (InsertxCompanies.DupKey) Then
+            Throw New Deklarit.DuplicateKeyException(resourceManager.GetString("noupdate"))
+        End If
 
         ' Raised after the write, still inside the transaction.
         Me.OnxCompaniesUpdated(New xCompaniesEventArgs(Me.rowxCompanies, StatementType.Insert))
