@@ -21,6 +21,8 @@ Public Class xCompaniesDataReader
 
 	Private Sub init_reader()
 
+		If Not dsDefault Is Nothing Then Dispose()
+
 		' Runs first so Transaction is resolved before the store and the connection are created.
 		Initialize()
 
@@ -164,7 +166,7 @@ Public Class xCompaniesDataReader
 				' The nested Finally blocks dispose the store even if closing the reader or the
 				' connection throws.
 				Try
-					connDefault.Close()
+					If Not connDefault Is Nothing Then connDefault.Close()
 				Finally
 					Cleanup()
 				End Try
@@ -180,7 +182,7 @@ Public Class xCompaniesDataReader
 
 	Protected Sub Cleanup()	
 
-		dsDefault.Dispose()
+		If Not dsDefault Is Nothing Then dsDefault.Dispose()
 	End Sub
 
 	Private Sub Initialize()
