@@ -116,8 +116,8 @@ Public Class xCompanyTypesDataAdapter
   End Property
 
   Public Overridable Function FillSchema(ByVal dataSet As DataSet, ByVal schemaType As SchemaType) As DataTable() Implements IDataAdapter.FillSchema
-      Dim result(dataSet.Tables.Count) As DataTable
-      dataSet.Tables.CopyTo(result, dataSet.Tables.Count)
+      Dim result(dataSet.Tables.Count - 1) As DataTable
+      dataSet.Tables.CopyTo(result, 0)
       Return result
   End Function
 
@@ -180,7 +180,7 @@ Public Class xCompanyTypesDataAdapter
   End Function ' FillByPrimaryKey
 
   Public Overridable Function Fill(ByVal dataSet As DataSet) As Integer Implements System.Data.IDataAdapter.Fill, IxCompanyTypesDataAdapter.Fill
-      Me.xCompanyTypesSet = CType(dataSet, xCompanyTypesDataSet)
+      Me.xCompanyTypesSet = TryCast(dataSet, xCompanyTypesDataSet)
       If (Not (Me.xCompanyTypesSet) Is Nothing) Then
           Return Me.Fill(Me.xCompanyTypesSet)
       Else
@@ -286,8 +286,8 @@ Public Class xCompanyTypesDataAdapter
               Next
               ' Changes are accepted only after every row has been written. Any failure rolls
               ' back all rows and rethrows, leaving the row states intact.
-              dataSet.AcceptChanges()
               connDefault.Commit()
+              dataSet.AcceptChanges()
 
           Catch ex As Exception
               connDefault.Rollback()
