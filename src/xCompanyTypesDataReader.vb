@@ -18,6 +18,11 @@ Public Class xCompanyTypesDataReader
     Public Sub New()
     End Sub
     Private Sub init_reader()
+        If Not dsDefault Is Nothing Then
+            Dispose()
+            connDefault = Nothing
+            xCompanyTypesSelect5 = Nothing
+        End If
         Initialize()
 
         dsDefault = New DataStore(New SqlServerHandler, "System.Data.SqlClient", Configuration.ConnectionString, DeklaritTransaction.TransactionSlotName)
@@ -87,7 +92,9 @@ Public Class xCompanyTypesDataReader
                 ' The nested Finally blocks close the connection and dispose the data store
                 ' even if closing the reader throws.
                 Try
-                    connDefault.Close()
+                    If Not connDefault Is Nothing Then
+                        connDefault.Close()
+                    End If
                 Finally
                     Cleanup()
                 End Try
@@ -98,7 +105,9 @@ Public Class xCompanyTypesDataReader
         Dispose()
     End Sub
     Protected Sub Cleanup()
-        dsDefault.Dispose()
+        If Not dsDefault Is Nothing Then
+            dsDefault.Dispose()
+        End If
     End Sub
 
     Private Sub Initialize()
