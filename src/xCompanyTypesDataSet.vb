@@ -377,7 +377,7 @@ Public Class xCompanyTypesDataSet
             type.Attributes.Add(attribute1)
             Dim attribute2 As XmlSchemaAttribute = New XmlSchemaAttribute()
             attribute2.Name = "tableTypeName"
-            attribute2.FixedValue = "InvoiceDataTable"
+            attribute2.FixedValue = "xCompanyTypesDataTable"
             type.Attributes.Add(attribute2)
             type.Particle = sequence
             Return type
