@@ -225,8 +225,8 @@ End Function
 			Next
 			' Reached only after every row was written. A failure before this leaves the row
 			' states in place so the same DataSet can be saved again.
-			dataSet.AcceptChanges()
 			connDefault.Commit()
+			dataSet.AcceptChanges()
            Catch e As Exception
 			connDefault.Rollback()
 			Throw e
