@@ -26,6 +26,7 @@ Public Class xConfigurationsDataReader
     ''' Each Open call builds a new DataStore and resets the state flags.
     ''' </summary>
     Private Overloads Sub init_reader()
+        If Not dsDefault Is Nothing Then Dispose()
         Initialize()
 
         dsDefault = New Deklarit.Data.DataStore(New SqlServerHandler, "System.Data.SqlClient", Configuration.ConnectionString, DeklaritTransaction.TransactionSlotName)
@@ -96,7 +97,9 @@ Public Class xConfigurationsDataReader
                     xConfigurationsSelect5.Close()
                 End If
             Finally
-                Try : connDefault.Close() : Finally
+                Try
+                    If Not connDefault Is Nothing Then connDefault.Close()
+                Finally
                     Cleanup()
                 End Try
             End Try
@@ -111,7 +114,7 @@ Public Class xConfigurationsDataReader
     End Sub
     
     Protected Sub Cleanup()
-        dsDefault.Dispose()
+        If Not dsDefault Is Nothing Then dsDefault.Dispose()
     End Sub
 #End Region
 
