@@ -115,8 +115,8 @@ Public Class xContactsDataAdapter
 
 	Public Overridable Function FillSchema(ByVal dataSet As DataSet, ByVal schemaType As SchemaType) As DataTable() Implements IDataAdapter.FillSchema
 		Dim dataTables As DataTable()
-		ReDim dataTables(dataSet.Tables.Count)
-		dataSet.Tables.CopyTo(dataTables, dataSet.Tables.Count)
+		ReDim dataTables(dataSet.Tables.Count - 1)
+		dataSet.Tables.CopyTo(dataTables, 0)
 		Return dataTables
 	End Function
 
@@ -373,9 +373,9 @@ Public Class xContactsDataAdapter
 	End Function
 
 	Public Overridable Function Fill(ByVal dataSet As DataSet) As Integer Implements IDataAdapter.Fill, IxContactsDataAdapter.Fill
-		' The argument must be an xContactsDataSet; CType throws InvalidCastException for any
-		' other DataSet type.
-		xContactsSet = CType(dataSet, xContactsDataSet)
+		' An xContactsDataSet is filled directly; any other DataSet type is filled through a
+		' merge.
+		xContactsSet = TryCast(dataSet, xContactsDataSet)
 
 		If (Not xContactsSet Is Nothing) Then
 			Return Fill(xContactsSet)
@@ -773,6 +773,9 @@ Public Class xContactsDataAdapter
 		' the Updated event below is not raised for it.
 		If cmxContacts6.ForeignKeyError Then
 			CheckIntegrityErrorsXcontacts()
+		End If
+		If cmxContacts6.DupKey Then
+			Throw New Deklarit.DuplicateKeyException(resourceManager.GetString("noupdate"))
 		End If
 		OnxContactsUpdated(New xContactsEventArgs(rowxContacts, StatementType.Insert))
 		EndLevelXcontacts()
