@@ -197,7 +197,7 @@ Public Class xContactsDataReader
                 Try
                     ' Close the AppBlocks connection
                     ' to the database
-                    Me.connDefault.Close()
+                    If Not Me.connDefault Is Nothing Then Me.connDefault.Close()
                 Finally
                     ' Cleanup my own resources
                     Me.Cleanup()
@@ -215,7 +215,7 @@ Public Class xContactsDataReader
     ' Get rid of all those managed objects 
     Protected Sub Cleanup()
         ' dispose AppBlocks resources
-        dsDefault.Dispose()
+        If Not dsDefault Is Nothing Then dsDefault.Dispose()
     End Sub
 
     ' Initialize Reader variables
