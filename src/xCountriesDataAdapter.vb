@@ -401,10 +401,11 @@ Public Class xCountriesDataAdapter
 
     Public Overridable Overloads Function Update(ByVal dataSet As System.Data.DataSet) As Integer Implements System.Data.IDataAdapter.Update, IxCountriesDataAdapter.Update
 
-        InitializeMembers()
         ' CType throws InvalidCastException for a DataSet that is not an xCountriesDataSet.
         ' Only Nothing reaches the ArgumentException branch.
-        xCountriesSet = CType(dataSet, xCountriesDataSet)
+        Dim typedSet As xCountriesDataSet = CType(dataSet, xCountriesDataSet)
+        InitializeMembers()
+        xCountriesSet = typedSet
         ' The write connection is bound to daCurrentTransaction, which may come from the
         ' caller or from the thread slot.
         connDefault = dsDefault.GetReadWriteConnection(daCurrentTransaction)
@@ -434,8 +435,8 @@ Public Class xCountriesDataAdapter
                         End If
                     End If
                 Next
-                dataSet.AcceptChanges()
                 connDefault.Commit()
+                dataSet.AcceptChanges()
             Catch exp As Exception
                 connDefault.Rollback()
                 Throw exp
@@ -443,6 +444,7 @@ Public Class xCountriesDataAdapter
                 Cleanup()
             End Try
         Else
+            Cleanup()
             Throw New ArgumentException(resourceManager.GetString("nulldset"))
         End If
         Return 0
