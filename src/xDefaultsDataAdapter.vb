@@ -92,8 +92,8 @@ Public Class xDefaultsDataAdapter
 #Region "Fill Methods"
     Public Overridable Function FillSchema(ByVal dataSet As DataSet, ByVal schemaType As SchemaType) As DataTable() Implements IDataAdapter.FillSchema
         Dim x As DataTable()
-        ReDim x(dataSet.Tables.Count)
-        dataSet.Tables.CopyTo(x, dataSet.Tables.Count)
+        ReDim x(dataSet.Tables.Count - 1)
+        dataSet.Tables.CopyTo(x, 0)
         Return x
     End Function
     Public Overridable Function Fill(ByVal dataSet As xDefaultsDataSet, ByVal dataRecord As IDataRecord) As Integer
@@ -153,7 +153,7 @@ Public Class xDefaultsDataAdapter
     'this adapter is only capable of loading a dataset of it's type
 
     Public Overridable Function Fill(ByVal dataSet As DataSet) As Integer Implements IDataAdapter.Fill, IxDefaultsDataAdapter.Fill
-        xDefaultsSet = CType(dataSet, xDefaultsDataSet)
+        xDefaultsSet = TryCast(dataSet, xDefaultsDataSet)
         If Not xDefaultsSet Is Nothing Then
             Return Fill(xDefaultsSet)
         Else
