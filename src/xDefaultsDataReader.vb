@@ -5,6 +5,7 @@ Public Class xDefaultsDataReader
 	Implements IDisposable
 
 	Private Sub init_reader()
+		If dsDefault IsNot Nothing Then Dispose()
 		Initialize()
 		dsDefault = New DataStore(New SqlServerHandler(), "System.Data.SqlClient", Configuration.ConnectionString, DeklaritTransaction.TransactionSlotName)
 		m_Disposed = False
@@ -88,7 +89,7 @@ Public Class xDefaultsDataReader
 				' The connection is closed even if closing the reader throws, and the data
 				' store is disposed even if that fails.
 				Try
-					connDefault.Close()
+					If connDefault IsNot Nothing Then connDefault.Close()
 				Finally
 					Cleanup()
 				End Try
@@ -101,7 +102,7 @@ Public Class xDefaultsDataReader
 	End Sub
 
 	Protected Sub Cleanup()
-		dsDefault.Dispose()
+		If dsDefault IsNot Nothing Then dsDefault.Dispose()
 	End Sub
 
 #End Region
