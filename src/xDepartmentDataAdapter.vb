@@ -107,7 +107,7 @@ Public Class xDepartmentDataAdapter
 	End Function
 
 	Public Overridable Overloads Function Fill(dataSet As xDepartmentDataSet) As Integer Implements IxDepartmentDataAdapter.Fill
-		If fillDataParameters IsNot Nothing Then
+		If fillDataParameters IsNot Nothing AndAlso fillDataParameters(0).Value IsNot Nothing AndAlso Not Convert.IsDBNull(fillDataParameters(0).Value) Then
 			' The DepartmentID value placed in the array returned by GetFillParameters
 			' switches Fill to a single-row load. That load throws
 			' xDepartmentNotFoundException when no row matches.
@@ -281,6 +281,7 @@ Public Class xDepartmentDataAdapter
 
 		Else
 			' Only an xDepartmentDataSet can be saved.
+			Cleanup()
 			Throw New ArgumentException(resourceManager.GetString("nulldset"))
 		End If
 		Return 0 ' for now, until some certain use for the record count...
