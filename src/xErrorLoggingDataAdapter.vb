@@ -125,8 +125,8 @@ Public Class xErrorLoggingDataAdapter
     End Property
 
     Public Overridable Function FillSchema(ByVal dataSet As DataSet, ByVal schemaType As System.Data.SchemaType) As DataTable() Implements System.Data.IDataAdapter.FillSchema
-        Dim dataTables(dataSet.Tables.Count) As DataTable
-        dataSet.Tables.CopyTo(dataTables, dataSet.Tables.Count)
+        Dim dataTables(dataSet.Tables.Count - 1) As DataTable
+        dataSet.Tables.CopyTo(dataTables, 0)
         Return dataTables
     End Function
 #End Region
@@ -276,7 +276,7 @@ Public Class xErrorLoggingDataAdapter
 #Region "IDataAdapter.Fill implementation"
 
     Public Overridable Function Fill(ByVal dataSet As DataSet) As Integer Implements System.Data.IDataAdapter.Fill, IxErrorLoggingDataAdapter.Fill
-        Me.xErrorLoggingSet = CType(dataSet, xErrorLoggingDataSet)
+        Me.xErrorLoggingSet = TryCast(dataSet, xErrorLoggingDataSet)
         If Not (Me.xErrorLoggingSet Is Nothing) Then
             'Existing typesafe DataSet
             Return Me.Fill(Me.xErrorLoggingSet)
