@@ -22,6 +22,7 @@ Public Class xErrorLoggingDataReader
     Dim cmxErrorLoggingDelete2 As ReadWriteCommand
 
     Private Sub init_reader()
+        If Not dsDefault Is Nothing Then Dispose()
         Initialize()
         dsDefault = New DataStore(New SqlServerHandler, "System.Data.SqlClient", Configuration.ConnectionString, DeklaritTransaction.TransactionSlotName)
         m_Disposed = False
@@ -107,7 +108,7 @@ Public Class xErrorLoggingDataReader
                 End If
             Finally
                 Try
-                    Me.connDefault.Close()
+                    If Not Me.connDefault Is Nothing Then Me.connDefault.Close()
                 Finally
                     Me.Cleanup()
                 End Try
@@ -120,7 +121,7 @@ Public Class xErrorLoggingDataReader
     End Sub
 
     Protected Sub Cleanup()
-        Me.dsDefault.Dispose()
+        If Not Me.dsDefault Is Nothing Then Me.dsDefault.Dispose()
     End Sub
 
     Private Sub Initialize()
