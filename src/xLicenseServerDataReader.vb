@@ -142,7 +142,9 @@ Public Class xLicenseServerDataReader
                 End If
             Finally
                 Try
-                    connDefault.Close()
+                    If Not connDefault Is Nothing Then
+                        connDefault.Close()
+                    End If
                 Finally
                     Cleanup()
                 End Try
@@ -160,7 +162,9 @@ Public Class xLicenseServerDataReader
     '   Perform cleanup for this instance
     '
     Protected Sub Cleanup()
-        dsDefault.Dispose()
+        If Not dsDefault Is Nothing Then
+            dsDefault.Dispose()
+        End If
     End Sub
 #End Region
 
