@@ -72,8 +72,8 @@ Public Class xPrivilegesDataAdapter
     End Property
 
     Public Overridable Function FillSchema(ByVal dataSet As DataSet, ByVal schemaType As System.Data.SchemaType) As System.Data.DataTable() Implements System.Data.IDataAdapter.FillSchema
-        Dim tables((dataSet.Tables.Count + 1) - 1) As DataTable
-        dataSet.Tables.CopyTo(tables, dataSet.Tables.Count)
+        Dim tables(dataSet.Tables.Count - 1) As DataTable
+        dataSet.Tables.CopyTo(tables, 0)
         Return tables
     End Function
 
@@ -213,10 +213,15 @@ Public Class xPrivilegesDataAdapter
     ''' </summary>
     Public Overridable Function Update(ByVal dataSet As System.Data.DataSet) As Integer Implements System.Data.IDataAdapter.Update, IxPrivilegesDataAdapter.Update
         InitializeMembers()
-        xPrivilegesSet = DirectCast(dataSet, xPrivilegesDataSet)
-        ' The connection joins daCurrentTransaction, which may come from the thread's
-        ' transaction slot (see Initialize).
-        connDefault = dsDefault.GetReadWriteConnection(daCurrentTransaction)
+        Try
+            xPrivilegesSet = DirectCast(dataSet, xPrivilegesDataSet)
+            ' The connection joins daCurrentTransaction, which may come from the thread's
+            ' transaction slot (see Initialize).
+            connDefault = dsDefault.GetReadWriteConnection(daCurrentTransaction)
+        Catch
+            Cleanup()
+            Throw
+        End Try
         If Not xPrivilegesSet Is Nothing Then
             Try
                 connDefault.BeginTransaction()
@@ -247,6 +252,7 @@ Public Class xPrivilegesDataAdapter
                 Cleanup()
             End Try
         Else
+            Cleanup()
             Throw New ArgumentException(resourceManager.GetString("nulldset"))
         End If
 
