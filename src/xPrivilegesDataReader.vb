@@ -71,7 +71,7 @@ Public Class xPrivilegesDataReader
                 ' The nested Finally blocks dispose the data store even when closing the reader or
                 ' connection throws.
                 Try
-                    connDefault.Close()
+                    If Not connDefault Is Nothing Then connDefault.Close()
                 Finally
                     Cleanup()
                 End Try
@@ -83,7 +83,7 @@ Public Class xPrivilegesDataReader
         Dispose()
     End Sub
     Protected Sub Cleanup()
-        dsDefault.Dispose()
+        If Not dsDefault Is Nothing Then dsDefault.Dispose()
     End Sub
 
 
