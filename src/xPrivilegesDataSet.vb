@@ -139,8 +139,7 @@ Public Class xPrivilegesDataSet
             Me.InitVars()
         Else
             ' In this branch the schema built by the constructor is kept and only data is read.
-            ' The extended properties are cleared first, so the ones in the stream replace them.
-            Me.ExtendedProperties.Clear()
+            ' The extended properties are kept too, since the stream carries none.
             Me.ReadXml(reader)
             Me.InitVars()
         End If
@@ -400,7 +399,7 @@ Public Class xPrivilegesDataSet
             type.Attributes.Add(attribute1)
             Dim attribute2 As System.Xml.Schema.XmlSchemaAttribute = New System.Xml.Schema.XmlSchemaAttribute
             attribute2.Name = "tableTypeName"
-            attribute2.FixedValue = "InvoiceDataTable"
+            attribute2.FixedValue = "xPrivilegesDataTable"
             type.Attributes.Add(attribute2)
             type.Particle = sequence
             Return type
