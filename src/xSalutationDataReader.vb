@@ -12,6 +12,7 @@ Public Class xSalutationDataReader
 	Private cmxSalutationSelect5 As ReadWriteCommand
 	
 	Private Sub init_reader()
+		If dsDefault IsNot Nothing Then Dispose()
 		Initialize()
 		dsDefault = New DataStore(New SqlServerHandler(), "System.Data.SqlClient", Configuration.ConnectionString, DeklaritTransaction.TransactionSlotName)
 		m_Disposed = False
@@ -68,7 +69,7 @@ Public Class xSalutationDataReader
 				' Nested Finally blocks close the connection and dispose the data store even if an
 				' earlier step throws.
 				Try
-					connDefault.Close()
+					If connDefault IsNot Nothing Then connDefault.Close()
 				Finally
 					Cleanup()
 				End Try
@@ -81,7 +82,7 @@ Public Class xSalutationDataReader
 	End Sub
 	
 	Protected Sub Cleanup()
-		dsDefault.Dispose()
+		If dsDefault IsNot Nothing Then dsDefault.Dispose()
 	End Sub
 #End Region
     Private Sub Initialize()
