@@ -111,8 +111,8 @@ Implements IDataAdapter, IxStatesDataAdapter
 	End Property
 
 	Public Overridable Function FillSchema(ByVal dataSet As System.Data.DataSet, ByVal schemaType As System.Data.SchemaType) As System.Data.DataTable() Implements System.Data.IDataAdapter.FillSchema
-		Dim result(dataSet.Tables.Count) As DataTable
-		dataSet.Tables.CopyTo(result, dataSet.Tables.Count)
+		Dim result(dataSet.Tables.Count - 1) As DataTable
+		dataSet.Tables.CopyTo(result, 0)
 		Return result
 	End Function
 #End Region
