@@ -21,6 +21,11 @@ Public Class xStatesDataReader
 
 
     Private Sub init_reader()
+        If Not (dsDefault Is Nothing) Then
+            Dispose()
+            xStatesSelect5 = Nothing
+            connDefault = Nothing
+        End If
         Initialize()
         dsDefault = New DataStore(New SqlServerHandler, _
           "System.Data.SqlClient", Configuration.ConnectionString, DeklaritTransaction.TransactionSlotName)
@@ -77,7 +82,9 @@ Public Class xStatesDataReader
                 End If
             Finally
                 Try
-                    connDefault.Close()
+                    If Not (connDefault Is Nothing) Then
+                        connDefault.Close()
+                    End If
                 Finally
                     Cleanup()
                 End Try
@@ -89,7 +96,9 @@ Public Class xStatesDataReader
     End Sub
 
     Protected Sub Cleanup()
-        dsDefault.Dispose()
+        If Not (dsDefault Is Nothing) Then
+            dsDefault.Dispose()
+        End If
     End Sub
 
     Private Sub Initialize()
