@@ -1,6 +1,7 @@
 Public Class xStatusDataReader
   Implements IDisposable
   Private daCurrentTransaction As System.Data.IDbTransaction
+  Private m_SlotTransaction As Boolean
   Private scmdbuf As String
   Private m_Disposed As Boolean
   Private m_Closed As Boolean
@@ -13,6 +14,9 @@ Public Class xStatusDataReader
   End Sub
 
   Private Sub init_reader()
+    If Not dsDefault Is Nothing Then
+      Dispose()
+    End If
     Initialize()
 
     dsDefault = New Deklarit.Data.DataStore(New Deklarit.Data.SqlServerHandler(), "System.Data.SqlClient", Configuration.ConnectionString, DeKlaritPatientTracking.DeklaritTransaction.TransactionSlotName)
@@ -28,6 +32,7 @@ Public Class xStatusDataReader
     End Get
     Set(ByVal Value As System.Data.IDbTransaction)
       daCurrentTransaction = Value
+      m_SlotTransaction = False
     End Set
   End Property
 
@@ -81,7 +86,9 @@ Public Class xStatusDataReader
         ' The nested Finally blocks close the connection and dispose the store even if closing the
         ' reader throws.
         Try
-          connDefault.Close()
+          If Not connDefault Is Nothing Then
+            connDefault.Close()
+          End If
         Finally
           Cleanup()
         End Try
@@ -94,7 +101,9 @@ Public Class xStatusDataReader
   End Sub
 
   Protected Sub Cleanup()
-    dsDefault.Dispose()
+    If Not dsDefault Is Nothing Then
+      dsDefault.Dispose()
+    End If
   End Sub
 
   Private Sub Initialize()
@@ -104,8 +113,9 @@ Public Class xStatusDataReader
 
     ' A transaction set through the property wins; otherwise the one stored in the named thread
     ' slot is joined.
-    If Transaction Is Nothing Then
-      Transaction = CType(Threading.Thread.GetData(Threading.Thread.GetNamedDataSlot(DeKlaritPatientTracking.DeklaritTransaction.TransactionSlotName)), System.Data.IDbTransaction)
+    If daCurrentTransaction Is Nothing OrElse m_SlotTransaction Then
+      daCurrentTransaction = CType(Threading.Thread.GetData(Threading.Thread.GetNamedDataSlot(DeKlaritPatientTracking.DeklaritTransaction.TransactionSlotName)), System.Data.IDbTransaction)
+      m_SlotTransaction = True
     End If
   End Sub
 End Class
