@@ -80,9 +80,9 @@ Public Class xStatusDataAdapter
 	End Property
 
 	Public Overridable Function FillSchema(dataSet As DataSet, schemaType As SchemaType) As DataTable() Implements System.Data.IDataAdapter.FillSchema
-		Dim schemaTables(dataSet.Tables.Count) As DataTable
+		Dim schemaTables(dataSet.Tables.Count - 1) As DataTable
 
-		dataSet.Tables.CopyTo(schemaTables, dataSet.Tables.Count)
+		dataSet.Tables.CopyTo(schemaTables, 0)
 
 		Return schemaTables
 	End Function
@@ -271,10 +271,10 @@ Public Class xStatusDataAdapter
 						End If
 					End If
 				Next
-				' Changes are accepted before the commit. Any exception during the loop rolls back
-				' every row written so far.
-				dataSet.AcceptChanges()
+				' Changes are accepted only after the commit succeeds. Any exception during the loop
+				' rolls back every row written so far.
 				connDefault.Commit()
+				dataSet.AcceptChanges()
 			Catch ex As Exception
 				connDefault.Rollback()
 				Throw ex
@@ -283,6 +283,7 @@ Public Class xStatusDataAdapter
 			End Try
 		Else
 			' Update accepts only a typed xStatusDataSet, whereas Fill also accepts a generic one.
+			Cleanup()
 			Throw New ArgumentException(resourceManagerMessages.GetString("nulldset"))
 		End If
 
