@@ -106,11 +106,11 @@ Public Class xSuburbsDataAdapter
 
 	Public Overridable Function FillSchema(ByVal dataSet As DataSet, ByVal schemaType As SchemaType) As DataTable() Implements System.Data.IDataAdapter.FillSchema
 
-		Dim dataTableArray As DataTable() = New DataTable(dataSet.Tables.Count) {}
+		Dim dataTableArray As DataTable() = New DataTable(dataSet.Tables.Count - 1) {}
 
 		'  now copy the tables
 
-		dataSet.Tables.CopyTo(dataTableArray, dataSet.Tables.Count)
+		dataSet.Tables.CopyTo(dataTableArray, 0)
 
 
 		Return dataTableArray
