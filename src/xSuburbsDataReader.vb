@@ -38,6 +38,7 @@ Public Class xSuburbsDataReader
     ' Automatically generate this method at design time:
     Public Function Open() As System.Data.IDataReader
         ' Each Open builds a new data store. A transaction set before Open is kept.
+        If Not m_Disposed AndAlso Not (dsDefault Is Nothing) Then Dispose()
         init_reader()
         m_Closed = False
         connDefault = dsDefault.GetReadWriteConnection(daCurrentTransaction)
@@ -50,6 +51,7 @@ Public Class xSuburbsDataReader
     End Function
     ' Automatically generate this code at design time:
     Public Function OpenBySuburbID(ByVal suburbID As Long) As System.Data.IDataReader
+        If Not m_Disposed AndAlso Not (dsDefault Is Nothing) Then Dispose()
         init_reader()
         m_Closed = False
         connDefault = dsDefault.GetReadWriteConnection(daCurrentTransaction)
@@ -76,7 +78,7 @@ Public Class xSuburbsDataReader
                 ' Nested Finally blocks close the connection and dispose the data store even when
                 ' closing the reader throws.
                 Try
-                    connDefault.Close()
+                    If Not (connDefault Is Nothing) Then connDefault.Close()
                 Finally
                     Cleanup()
                 End Try
@@ -90,7 +92,7 @@ Public Class xSuburbsDataReader
     'Cleanup
     Protected Sub Cleanup()
         ' Tidying up code here
-        dsDefault.Dispose()
+        If Not (dsDefault Is Nothing) Then dsDefault.Dispose()
     End Sub
     'Initialize
     Private Sub Initialize()
