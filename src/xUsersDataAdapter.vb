@@ -95,9 +95,9 @@ Public Class xUsersDataAdapter
 
 
     Public Overridable Function FillSchema(ByVal dataSet As DataSet, ByVal schemaType As SchemaType) As DataTable() Implements IDataAdapter.FillSchema
-        Dim tables(dataSet.Tables.Count) As DataTable
+        Dim tables(dataSet.Tables.Count - 1) As DataTable
 
-        dataSet.Tables.CopyTo(tables, dataSet.Tables.Count)
+        dataSet.Tables.CopyTo(tables, 0)
         Return tables
     End Function
     ' Overloaded Fill methods
@@ -233,7 +233,7 @@ Public Class xUsersDataAdapter
     End Function
 
     Public Overridable Overloads Function Fill(ByVal dataSet As DataSet) As Integer Implements IDataAdapter.Fill, IxUsersDataAdapter.Fill
-        xUsersSet = CType(dataSet, xUsersDataSet)
+        xUsersSet = TryCast(dataSet, xUsersDataSet)
         If (Not xUsersSet Is Nothing) Then
             Return Fill(xUsersSet)
         Else
@@ -503,7 +503,12 @@ Public Class xUsersDataAdapter
         Dim resultSet As IDataReader = cmdxUsers.FetchData
         If Not (cmdxUsers.ForeignKeyError OrElse cmdxUsers.DupKey) Then
             rowxUsers.UserID = Convert.ToInt64(resultSet.GetDecimal(0))
+        End If
+        If (Not resultSet Is Nothing) Then
             resultSet.Close()
+        End If
+        If (cmdxUsers.DupKey) Then
+            Throw New Deklarit.DuplicateKeyException(resourceManager.GetString("noupdate"))
         End If
         If (cmdxUsers.ForeignKeyError) Then
             CheckIntegrityErrorsXusers()
