@@ -17,6 +17,7 @@ Public Class xDepartmentDataReader
 	End Sub
 
 	Private Sub init_reader()
+		Me.Dispose()
 		Me.Initialize()
 
 		Me.dsDefault = New Deklarit.Data.DataStore(New Deklarit.Data.SqlServerHandler(), "System.Data.SqlClient", DeKlaritPatientTracking.Configuration.ConnectionString, DeklaritTransaction.TransactionSlotName)
@@ -91,7 +92,9 @@ Public Class xDepartmentDataReader
                 ' Nested Finally blocks close the connection even if closing the reader throws,
                 ' and dispose the data store even if closing the connection throws.
                 Try
-                    Me.connDefault.Close()
+                    If (Me.connDefault IsNot Nothing) Then
+                        Me.connDefault.Close()
+                    End If
                 Finally
                     Me.Cleanup()
                 End Try
@@ -106,7 +109,9 @@ Public Class xDepartmentDataReader
     End Sub
 
     Protected Sub Cleanup()
-        Me.dsDefault.Dispose()
+        If (Me.dsDefault IsNot Nothing) Then
+            Me.dsDefault.Dispose()
+        End If
     End Sub
 
     Private Sub Initialize()
