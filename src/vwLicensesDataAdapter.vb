@@ -170,8 +170,8 @@ Public Class vwLicensesDataAdapter
 	Public Overridable Overloads Function FillSchema(ByVal dataSet As DataSet, ByVal schemaType As SchemaType) _
 		As DataTable() Implements System.Data.IDataAdapter.FillSchema
 
-		Dim t(dataSet.Tables.Count) As DataTable
-		dataSet.Tables.CopyTo(t, dataSet.Tables.Count)
+		Dim t(dataSet.Tables.Count - 1) As DataTable
+		dataSet.Tables.CopyTo(t, 0)
 		Return t
 	End Function
 

@@ -159,8 +159,8 @@ Public Class vwcContactsDataAdapter
 
 
     Public Overridable Function FillSchema(ByVal dataSet As DataSet, ByVal schemaType As SchemaType) As DataTable() Implements IDataAdapter.FillSchema
-        Dim t As DataTable() = New DataTable(dataSet.Tables.Count) {}
-        dataSet.Tables.CopyTo(t, dataSet.Tables.Count)
+        Dim t As DataTable() = New DataTable(dataSet.Tables.Count - 1) {}
+        dataSet.Tables.CopyTo(t, 0)
         Return t
     End Function
 
