@@ -164,9 +164,7 @@ Public Class ptPatientTherapyInfoDataSet
             Me.InitVars()
         Else
             ' In this branch the XML is read straight into the built-in schema. The set-level
-            ' extended properties added by InitClass are cleared first and are not restored
-            ' afterwards.
-            Me.ExtendedProperties.Clear()
+            ' extended properties added by InitClass are kept.
             Me.ReadXml(reader)
             Me.InitVars()
         End If

@@ -135,9 +135,7 @@ Public Class ptStageDataSet
             ' complete once the merged columns exist.
             Me.InitVars()
         Else
-            ' The read starts from an empty property collection, so only properties carried in the
-            ' incoming XML remain afterwards.
-            Me.ExtendedProperties.Clear()
+            ' The extended properties added by InitClass are kept, since the XML carries none.
             Me.ReadXml(reader)
             Me.InitVars()
         End If
@@ -402,7 +400,7 @@ Public Class ptStageDataSet
             type.Attributes.Add(attribute1)
             Dim attribute2 As XmlSchemaAttribute = New XmlSchemaAttribute()
             attribute2.Name = "tableTypeName"
-            attribute2.FixedValue = "InvoiceDataTable"
+            attribute2.FixedValue = "ptStageDataTable"
             type.Attributes.Add(attribute2)
             type.Particle = sequence
             Return type

@@ -144,8 +144,7 @@ Public Class sCompaniesDataSet
             ' field must be re-read here. Without this they keep pointing at the discarded table.
             Me.InitVars()
         Else
-            ' The entries added by InitClass are dropped here and are not restored after the read.
-            Me.ExtendedProperties.Clear()
+            ' The entries added by InitClass are kept.
             Me.ReadXml(reader)
             Me.InitVars()
         End If

@@ -143,8 +143,7 @@ Public Class vwCompaniesDataSet
             Me.InitVars()
         Else
             ' In this branch the schema built by the constructor is kept and only data is read
-            ' into it; the DataSet-level extended properties set by InitClass are cleared first.
-            Me.ExtendedProperties.Clear()
+            ' into it; the DataSet-level extended properties set by InitClass are kept.
             Me.ReadXml(reader)
             Me.InitVars()
         End If

@@ -134,8 +134,7 @@ Public Class vwCompanyTypesDataSet
             Me.InitVars()
         Else
             ' Schema is excluded from the payload, so the data is read into the existing typed
-            ' table. The extended properties added in InitClass are dropped first.
-            Me.ExtendedProperties.Clear()
+            ' table. The extended properties added in InitClass are kept.
             Me.ReadXml(reader)
             Me.InitVars()
         End If

@@ -100,7 +100,6 @@ Public Class xAttachmentDataSet
             Me.Merge(ds, False, System.Data.MissingSchemaAction.Add)
             Me.InitVars()
         Else
-            Me.ExtendedProperties.Clear()
             Me.ReadXml(reader)
             Me.InitVars()
         End If

@@ -126,7 +126,6 @@ Public Class xCompanyTypesDataSet
             ' rebound or it would point at a discarded table.
             Me.InitVars()
         Else
-            Me.ExtendedProperties.Clear()
             Me.ReadXml(reader)
             Me.InitVars()
         End If

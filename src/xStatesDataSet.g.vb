@@ -108,7 +108,6 @@ Public Class xStatesDataSet
 			Merge(e, False, System.Data.MissingSchemaAction.Add)
 			InitVars
 		Else
-			ExtendedProperties.Clear()
 			ReadXml(reader)
 			InitVars
 		End If
