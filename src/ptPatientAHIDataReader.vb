@@ -32,6 +32,7 @@ Public Class ptPatientAHIDataReader
 #Region "GetByStatement Members"
 
 	    Private Sub init_reader()
+            If Not dsDefault Is Nothing Then Dispose()
             ' Initialize must run before the DataStore is built so the transaction is resolved
             ' before GetReadWriteConnection sees it.
             Initialize()

@@ -31,6 +31,7 @@ Public Class ptPatientESSDataReader
 
 
 Private Sub init_reader()
+    If Not dsDefault Is Nothing Then Dispose()
 
     
     Initialize()

@@ -36,6 +36,7 @@ Public Class ptPatientTherapyInfoDataReader
    ''' uses whatever transaction Initialize leaves in daCurrentTransaction.
    ''' </summary>
    private Sub init_reader()
+       If Not dsDefault Is Nothing Then Dispose()
        Initialize()
        ' A new DataStore is built on every Open or Delete call. Because m_Disposed is reset
        ' here, the instance can run another query after Dispose.

@@ -20,6 +20,7 @@ Public Class ptStageDataReader
     End Sub
 
     Private Sub init_reader()
+        If Not dsDefault Is Nothing Then Dispose()
         Initialize()
         'Create the datastore
         dsDefault = New DataStore(New Deklarit.Data.SqlServerHandler, _

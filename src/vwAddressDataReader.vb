@@ -48,6 +48,7 @@ Partial Public Class vwAddressDataReader
     End Sub
 
     Private Sub init_reader()
+        If Not dsDefault Is Nothing Then Dispose()
 
         ' Initialize private attributes
         Initialize()

@@ -39,6 +39,7 @@ Public Class vwAddressTypesDataReader
 
 	' init_reader used by: Open
 	Private Sub init_reader()
+		If Not dsDefault Is Nothing Then Dispose()
 
 		' Each Open creates a new data store and resets m_Disposed, so a disposed instance can
 		' be opened again.

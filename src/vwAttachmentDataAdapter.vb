@@ -595,6 +595,7 @@ Public Class vwAttachmentDataReader
     ''' Open. Each Open also creates a new DataStore.
     ''' </summary>
     Private Sub init_reader()
+        If Not dsDefault Is Nothing Then Dispose()
         Initialize()
         
         ' Deklarit order string method for normal cursor

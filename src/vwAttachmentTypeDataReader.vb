@@ -52,6 +52,7 @@ Public Class vwAttachmentTypeDataReader
     ''' between Opens take effect.
     ''' </summary>
     Private Sub init_reader()
+        If Not dsDefault Is Nothing Then Dispose()
         Me.Initialize()
         ' GenXAS
         orderString = GetOrderString(Order, True)

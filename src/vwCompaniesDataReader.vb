@@ -34,6 +34,7 @@ Public Class vwCompaniesDataReader
     End Sub
 
     Private Sub init_reader()
+        If Not dsDefault Is Nothing Then Dispose()
         Initialize()
         ' The order is rebuilt on each Open, so changes made to Order after construction take
         ' effect.

@@ -148,6 +148,7 @@ Public Class vwCompanyTypesDataReader
     ''' order strings.
     ''' </summary>
     Private Sub init_reader()
+        If Not dsDefault Is Nothing Then Dispose()
         ' Initializes values
         Initialize()
         ' Ensure ORDER string is up-to-date

@@ -43,6 +43,7 @@ Public Class vwHumidifierByHumidifierNameDataReader
     ''' Resets m_Disposed, so one instance can be opened again after Close.
     ''' </summary>
     Private Sub init_reader()
+        If Not dsDefault Is Nothing Then Dispose()
         Initialize()
         orderString = GetOrderString(Order, True)
         reverseOrderString = GetOrderString(Order, False)

@@ -72,6 +72,7 @@ Public Class vwLicensesDataReader
 	' Initialize components for reader access
 
 	Private Sub init_reader()
+		If Not dsDefault Is Nothing Then Dispose()
 		Initialize()
 
 		orderString = GetOrderString(Order, True)

@@ -79,6 +79,7 @@ Public Class vwMachineByMachineNameDataReader
     End Function
 
     Private Sub init_reader()
+        If Not dsDefault Is Nothing Then Dispose()
 
         'start of initialize
         Initialize()

@@ -31,6 +31,7 @@ Public Sub New()
 End Sub
 
 Private Sub init_reader()
+	If Not dsDefault Is Nothing Then Dispose()
 	Initialize()
 	orderString = GetOrderString(Order, True)
 	reverseOrderString = GetOrderString(Order, False)

@@ -82,6 +82,7 @@ Public Class vwOutcomeDataReader
    	''' before Open applies.
    	''' </summary>
    	Private Sub init_reader()
+		If Not dsDefault Is Nothing Then Dispose()
 		Initialize()
  		orderString = GetOrderString(Order, true)
 		reverseOrderString = GetOrderString(Order, false)	

@@ -50,6 +50,7 @@ Public Class vwPrivilegesDataReader
     ''' A new DataStore is made for every Open, and Cleanup disposes it.
     ''' </summary>
     Private Sub init_reader()
+        If Not dsDefault Is Nothing Then Dispose()
 
         Initialize()
 

@@ -55,6 +55,7 @@ Public Class vwSiteDataReader
         reverseOrderString = vwSiteDataReader.GetOrderString(Me.Order, False)
     End Sub
     Private Sub init_reader()
+        If Not dsDefault Is Nothing Then Dispose()
         Initialize()
         orderString = vwSiteDataReader.GetOrderString(Me.Order, True)
         reverseOrderString = vwSiteDataReader.GetOrderString(Me.Order, False)

@@ -655,6 +655,7 @@ Public Class vwStageByStageDescriptionDataReader
     ' Initialization of new DataStore
     '--------------------------------
     Private Sub init_reader()
+        If Not dsDefault Is Nothing Then Dispose()
         ' Initialize runs first. Then every Open gets a new DataStore, and Dispose later releases
         ' that store.
         Initialize()

@@ -67,6 +67,7 @@ Public Class vwStatesDataReader
     Private xStatesSelect3 As System.Data.IDataReader
 
     Private Sub init_reader()
+        If Not dsDefault Is Nothing Then Dispose()
 
         Initialize()
 

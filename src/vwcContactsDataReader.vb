@@ -66,6 +66,7 @@ Public Class vwcContactsDataReader
     End Sub
 
     Private Sub init_reader()
+        If Not dsDefault Is Nothing Then Dispose()
         'Initialize local variables
         Me.Initialize()
         orderString = GetOrderString(Order, True)

@@ -39,6 +39,7 @@ Public Class xAddressTypesDataReader
     '---END_GENERATED_CODE_METHODS_ADDITIONS---
 
     Private Sub init_reader()
+        If Not dsDefault Is Nothing Then Dispose()
         Initialize()
 
         dsDefault = New DataStore(New SqlServerHandler, "System.Data.SqlClient", Configuration.ConnectionString, DeklaritTransaction.TransactionSlotName)

@@ -26,6 +26,7 @@ Public Class xAttachmentTypeDataReader : Implements IDisposable
         End Sub
 
         Private Sub init_reader()
+            If Not dsDefault Is Nothing Then Dispose()
             Initialize()
             dsDefault = New DataStore(New SqlServerHandler(), "System.Data.SqlClient", Configuration.ConnectionString, DeklaritTransaction.TransactionSlotName)
             m_Disposed = False

@@ -41,6 +41,7 @@ Public Class xContactsDataReader
 
     ' Initialize new reader data store object
     Private Sub init_reader()
+        If Not dsDefault Is Nothing Then Dispose()
 
         ' Initialize Reader variables
         Me.Initialize()

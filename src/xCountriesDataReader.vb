@@ -36,6 +36,7 @@ Public Class xCountriesDataReader : Implements IDisposable
     ''' opened.
     ''' </summary>
     Private Sub init_reader()
+        If Not dsDefault Is Nothing Then Dispose()
 
         'call initialize function to initialize all members
         Initialize()

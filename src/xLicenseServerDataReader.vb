@@ -24,6 +24,7 @@ Public Class xLicenseServerDataReader
     Private xLicenseServerSelect5 As IDataReader
 
     Private Sub init_reader()
+        If Not dsDefault Is Nothing Then Dispose()
 
         Initialize()
 

@@ -22,6 +22,7 @@ Public Class xLicensesDataReader
 	End Sub
 
 	Private Sub init_reader()
+		If Not dsDefault Is Nothing Then Dispose()
 
 		Initialize()
 

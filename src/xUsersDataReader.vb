@@ -19,6 +19,7 @@ Public Class xUsersDataReader
     Dim connDefault As Deklarit.Data.ReadWriteConnection
 
     Private Sub init_reader()
+        If Not dsDefault Is Nothing Then Dispose()
 
         Initialize()
 
