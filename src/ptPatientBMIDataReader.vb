@@ -116,7 +116,7 @@ Public Class ptPatientBMIDataReader
         ' The nested Finally blocks let the DataStore be disposed even if closing the reader or
         ' the connection throws.
         Try
-          connDefault.Close()
+          If Not connDefault Is Nothing Then connDefault.Close()
         Finally
           Me.Cleanup()
         End Try
@@ -131,7 +131,7 @@ Public Class ptPatientBMIDataReader
 
 #Region "Cleanup and Initialization"
   Protected Sub Cleanup()
-    dsDefault.Dispose()
+    If Not dsDefault Is Nothing Then dsDefault.Dispose()
   End Sub
 
   Private Sub Initialize()

@@ -115,7 +115,7 @@ Public Class ptPatientBerlinPosDataReader
         End If
       Finally
         Try
-          connDefault.Close()
+          If Not connDefault Is Nothing Then connDefault.Close()
         Finally
           Cleanup()
         End Try
@@ -128,7 +128,7 @@ Public Class ptPatientBerlinPosDataReader
   End Sub
   
   Protected Sub Cleanup()
-    dsDefault.Dispose()
+    If Not dsDefault Is Nothing Then dsDefault.Dispose()
   End Sub
   
   Private Sub Initialize()

@@ -288,7 +288,7 @@ Public Class ptPatientTherapyInfoDataReader
                ' The nested Finally blocks mean the connection is closed and the DataStore
                ' disposed even when closing the reader throws.
                Try
-                   connDefault.Close()
+                   If Not connDefault Is Nothing Then connDefault.Close()
                Finally
                    Cleanup()
                End Try
@@ -309,7 +309,7 @@ Public Class ptPatientTherapyInfoDataReader
    ''' Disposes the DataStore built by the last init_reader call.
    ''' </summary>
    Protected Sub Cleanup()
-       dsDefault.Dispose()
+       If Not dsDefault Is Nothing Then dsDefault.Dispose()
    End Sub 'Cleanup
 
    ''' <summary>

@@ -659,10 +659,10 @@ Public Class vwAttachmentDataReader
         If (Not Me.m_Disposed) Then
             Me.m_Disposed = True
             Try
-                xAttachmentSelect3.Close()
+                If Not xAttachmentSelect3 Is Nothing Then xAttachmentSelect3.Close()
             Finally
                 Try
-                    connDefault.Close()
+                    If Not connDefault Is Nothing Then connDefault.Close()
                 Finally
                     Cleanup()
                 End Try
@@ -730,7 +730,7 @@ Public Class vwAttachmentDataReader
 
 
     Protected Sub Cleanup()
-        dsDefault.Dispose()
+        If Not dsDefault Is Nothing Then dsDefault.Dispose()
     End Sub
 
 

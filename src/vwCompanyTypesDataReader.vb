@@ -237,10 +237,10 @@ Public Class vwCompanyTypesDataReader
             ' The nested Finally blocks close the connection and dispose the DataStore even if
             ' closing the reader throws.
             Try
-                xCompanyTypesSelect3.Close()
+                If Not xCompanyTypesSelect3 Is Nothing Then xCompanyTypesSelect3.Close()
             Finally
                 Try
-                    connDefault.Close()
+                    If Not connDefault Is Nothing Then connDefault.Close()
                 Finally
                     Cleanup()
                 End Try
@@ -343,7 +343,7 @@ Public Class vwCompanyTypesDataReader
 
     Protected Sub Cleanup()
         ' Dispose the DataStore
-        dsDefault.Dispose()
+        If Not dsDefault Is Nothing Then dsDefault.Dispose()
     End Sub
 
 #End Region 'Cleanup

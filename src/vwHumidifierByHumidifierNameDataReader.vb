@@ -87,10 +87,10 @@ Public Class vwHumidifierByHumidifierNameDataReader
         If Not m_Disposed Then
             m_Disposed = True
             Try
-                ptHumidifierSelect3.Close()
+                If Not ptHumidifierSelect3 Is Nothing Then ptHumidifierSelect3.Close()
             Finally
                 Try
-                    connDefault.Close()
+                    If Not connDefault Is Nothing Then connDefault.Close()
                 Finally
                     Cleanup()
                 End Try
@@ -161,7 +161,7 @@ Public Class vwHumidifierByHumidifierNameDataReader
     End Function
 
     Protected Sub Cleanup()
-        dsDefault.Dispose()
+        If Not dsDefault Is Nothing Then dsDefault.Dispose()
     End Sub
 
     Private Sub Initialize()

@@ -151,12 +151,12 @@ Public Class vwLicensesDataReader
 			' close buffers
 			' Close reader, connection and cleanup
 			Try
-				xLicensesSelect3.Close()
+				If Not xLicensesSelect3 Is Nothing Then xLicensesSelect3.Close()
 			Finally
 				' Nested Finally blocks close the connection and run Cleanup even if closing the
 				' reader throws.
 				Try
-					connDefault.Close()
+					If Not connDefault Is Nothing Then connDefault.Close()
 				Finally
 					Cleanup()
 				End Try
@@ -234,7 +234,7 @@ Public Class vwLicensesDataReader
 	' dispose database objects
 
 	Protected Sub Cleanup()
-		dsDefault.Dispose()
+		If Not dsDefault Is Nothing Then dsDefault.Dispose()
 	End Sub
 
 	Private Sub Initialize()

@@ -82,10 +82,10 @@ Public Sub Dispose() Implements IDisposable.Dispose
 	If Not m_Disposed Then
 		m_Disposed = True
 		Try
-			ptOutcomeSelect3.Close()
+			If Not ptOutcomeSelect3 Is Nothing Then ptOutcomeSelect3.Close()
 		Finally
 			Try
-				connDefault.Close()
+				If Not connDefault Is Nothing Then connDefault.Close()
 			Finally
 				Cleanup()
 			End Try
@@ -171,7 +171,7 @@ Public Shared Function GetAttributeName(ByVal attribute As Attribute) As String
 End Function
 
 Protected Sub Cleanup()
-	dsDefault.Dispose()
+	If Not dsDefault Is Nothing Then dsDefault.Dispose()
 End Sub
 
 

@@ -139,10 +139,10 @@ Public Class vwOutcomeDataReader
 			If Not m_Disposed Then
                 m_Disposed = true
 				Try
-					ptOutcomeSelect3.Close()
+					If Not ptOutcomeSelect3 Is Nothing Then ptOutcomeSelect3.Close()
 				Finally
 					Try
-						connDefault.Close()
+						If Not connDefault Is Nothing Then connDefault.Close()
 					Finally
 						Cleanup()
 					End Try
@@ -206,7 +206,7 @@ Public Class vwOutcomeDataReader
 	End Function
 
 	Protected Sub Cleanup()
-		dsDefault.Dispose()
+		If Not dsDefault Is Nothing Then dsDefault.Dispose()
 	End Sub
 
 	Private Sub Initialize()

@@ -109,10 +109,10 @@ Public Class vwPatientBMIDataReader
         If Not m_Disposed Then
             m_Disposed = True
             Try
-                ptPatientBMISelect3.Close()
+                If Not ptPatientBMISelect3 Is Nothing Then ptPatientBMISelect3.Close()
             Finally
                 Try
-                    connDefault.Close()
+                    If Not connDefault Is Nothing Then connDefault.Close()
                 Finally
                     Cleanup()
                 End Try
@@ -201,7 +201,7 @@ Public Class vwPatientBMIDataReader
     End Function
 
     Protected Sub Cleanup()
-        dsDefault.Dispose()
+        If Not dsDefault Is Nothing Then dsDefault.Dispose()
     End Sub
 
     ''' <summary>

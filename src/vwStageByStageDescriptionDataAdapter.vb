@@ -727,14 +727,13 @@ Public Class vwStageByStageDescriptionDataReader
         If Not m_Disposed Then
             m_Disposed = True
             Try
-                ' Open must have run first, because it creates the reader, connection and data
-                ' store used here.
-                ptStageSelect3.Close()
+                ' Before any Open the reader, connection and data store are Nothing, and are skipped.
+                If Not ptStageSelect3 Is Nothing Then ptStageSelect3.Close()
             Finally
                 ' The nested Finally blocks close the connection and dispose the store even if
                 ' closing the reader throws.
                 Try
-                    connDefault.Close()
+                    If Not connDefault Is Nothing Then connDefault.Close()
                 Finally
                     Cleanup()
                 End Try
@@ -802,7 +801,7 @@ Public Class vwStageByStageDescriptionDataReader
     ' * Cleaup method:
     ' **************
     Protected Sub Cleanup()
-        dsDefault.Dispose()
+        If Not dsDefault Is Nothing Then dsDefault.Dispose()
     End Sub
     '*****************************************
     '

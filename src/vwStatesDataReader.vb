@@ -149,13 +149,13 @@ Public Class vwStatesDataReader
             ' closing the reader throws.
             Try
 
-                xStatesSelect3.Close()
+                If Not xStatesSelect3 Is Nothing Then xStatesSelect3.Close()
 
             Finally
 
                 Try
 
-                    connDefault.Close()
+                    If Not connDefault Is Nothing Then connDefault.Close()
 
                 Finally
 
@@ -277,7 +277,7 @@ Public Class vwStatesDataReader
     End Function   'GetAttributeName
 
     Protected Sub Cleanup()
-        dsDefault.Dispose()
+        If Not dsDefault Is Nothing Then dsDefault.Dispose()
     End Sub   'Cleanup
 
     Private Sub Initialize()

@@ -216,7 +216,7 @@ Public Class vwStatusDataReader
 #Region "Initialize and Cleanup methods"
     Protected Sub Cleanup()
 
-        dsDefault.Dispose()
+        If Not dsDefault Is Nothing Then dsDefault.Dispose()
 
     End Sub
 

@@ -155,7 +155,7 @@ Implements IDisposable
                 ' The nested Finally blocks close the connection and dispose the data store even
                 ' when closing the reader throws.
                 Try
-                    connDefault.Close()
+                    If Not connDefault Is Nothing Then connDefault.Close()
                 Finally
                     Me.Cleanup()
                 End Try
@@ -169,7 +169,7 @@ Implements IDisposable
     End Sub ' Close
 
     Protected Sub Cleanup()
-        dsDefault.Dispose()
+        If Not dsDefault Is Nothing Then dsDefault.Dispose()
     End Sub ' Cleanup
 #End Region
 

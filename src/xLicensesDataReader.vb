@@ -93,7 +93,7 @@ Public Class xLicensesDataReader
 				' The nested Finally blocks still close the connection and dispose the data store
 				' if closing the reader throws.
 				try
-					connDefault.Close()
+					If Not connDefault Is Nothing Then connDefault.Close()
 				finally
 					Cleanup()
 				end try
@@ -112,7 +112,7 @@ Public Class xLicensesDataReader
 
 	Protected Sub Cleanup()
 
-		dsDefault.Dispose()
+		If Not dsDefault Is Nothing Then dsDefault.Dispose()
 
 	End Sub
 	Private Sub Initialize()

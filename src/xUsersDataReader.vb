@@ -147,7 +147,7 @@ Public Class xUsersDataReader
                 ' Nested Finally blocks make the connection close and the data store disposal run
                 ' even if closing the reader throws.
                 Try
-                    connDefault.Close()
+                    If Not connDefault Is Nothing Then connDefault.Close()
                 Finally
                     Cleanup()
                 End Try
@@ -164,7 +164,7 @@ Public Class xUsersDataReader
 
     Protected Sub Cleanup()
 
-        dsDefault.Dispose()
+        If Not dsDefault Is Nothing Then dsDefault.Dispose()
 
     End Sub
 
