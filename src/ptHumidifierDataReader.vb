@@ -107,7 +107,7 @@ Public Class ptHumidifierDataReader
 		m_Closed = False
 		scmdbuf = ""
 		' With no transaction set, a transaction stored in the thread's named data slot is joined.
-		If Transaction Is Nothing Then Transaction = Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName))
+		If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then Transaction = Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName))
 	End Sub
 #End Region
 

@@ -851,7 +851,7 @@ Public Class ptMachineDataAdapter
         m_TopRowCount = 0
 
         ' Transaction variables initializing
-        If Transaction Is Nothing Then
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             ' If no transaction was assigned, one stored in the thread's named slot is used, so
             ' work started elsewhere on the same thread can be joined.
             Transaction = DirectCast(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), System.Data.IDbTransaction)

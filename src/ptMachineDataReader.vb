@@ -86,7 +86,7 @@ Public Class ptMachineDataReader
 		m_Disposed = False
 		m_Closed = False
 		scmdbuf = ""
-		If Transaction Is Nothing Then ' Set Transaction from thread context
+		If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then ' Set Transaction from thread context
 			' A transaction set explicitly wins; otherwise the one in the thread's named slot is
 			' used, which may be Nothing.
 			Transaction = System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName))

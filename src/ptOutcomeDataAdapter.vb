@@ -1006,7 +1006,7 @@ Public Class ptOutcomeDataAdapter : Implements System.Data.IDataAdapter, IptOutc
         ' When no transaction was assigned, takes any transaction stored on the current thread
         ' under the DeKlarit slot name. InitializeMembers builds the data store with the same slot
         ' name.
-        If Transaction Is Nothing Then
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If
     End Sub

@@ -111,7 +111,7 @@ Public Class ptOutcomeDataReader
 		' If Transaction is not yet set, check if we are in a 
 		' transaction. The DeklaritTransaction object uses 
 		' thread static storage to keep the transaction in
-		If Transaction Is Nothing Then
+		If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
 			Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
 		End If
 		

@@ -1346,7 +1346,7 @@ Public Class ptPatientAHIDataAdapter
 
         ' A Transaction set explicitly takes precedence. The thread slot is consulted only
         ' when none was set.
-        If (Transaction Is Nothing) Then
+        If (Transaction Is Nothing OrElse Transaction.Connection Is Nothing) Then
             ' If the transaction is not set through the IDataAdapter interface, 
             ' try to get it from the thread data
             Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)

@@ -892,7 +892,7 @@ Public Class ptPatientBMIDataAdapter
         ' Only when no transaction was set, this takes the one a caller stored in this thread's
         ' named data slot. Update then passes it to GetReadWriteConnection without the caller
         ' handing it in.
-        If Me.Transaction Is Nothing Then
+        If Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing Then
             Me.Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), System.Data.IDbTransaction)
         End If
     End Sub

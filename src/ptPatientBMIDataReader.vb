@@ -141,7 +141,7 @@ Public Class ptPatientBMIDataReader
 
     ' A transaction set through the property before opening wins; the thread's slot is read only
     ' when none was set.
-    If Me.Transaction Is Nothing Then
+    If Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing Then
       'get the current transaction from the thread
       Me.Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
     End If

@@ -1160,7 +1160,7 @@ Public Class ptPatientBerlinPosDataAdapter
 
 		' A transaction set explicitly through the Transaction property wins. Otherwise the
 		' one stored in the thread's named data slot, if any, is used.
-		If (Me.Transaction Is Nothing) Then
+		If (Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing) Then
 			Me.Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
 		End If
 

@@ -138,7 +138,7 @@ Public Class ptPatientBerlinPosDataReader
     
     scmdbuf = ""
     
-    If Transaction Is Nothing Then
+    If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
       ' An explicitly set transaction wins; otherwise the one stored in the thread's named slot is
       ' joined, which may be Nothing.
       Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)

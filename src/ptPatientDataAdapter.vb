@@ -1394,7 +1394,7 @@ Public Class ptPatientDataAdapter
         ' If no transaction was assigned, a transaction stored by DeklaritTransaction in the
         ' thread's named data slot is used. This lets the save join work already running on the
         ' same thread.
-        If Transaction Is Nothing Then
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             Transaction = DirectCast(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If
     End Sub

@@ -143,7 +143,7 @@ Public Class ptPatientDataReader
         m_Disposed = False
         m_Closed = False
         scmdbuf = ""
-        If Transaction Is Nothing Then
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             ' An explicitly set Transaction wins. Otherwise the transaction stored in the thread's
             ' named slot is joined, and Transaction stays Nothing if the slot is empty.
             Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)

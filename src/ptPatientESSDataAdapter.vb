@@ -1119,7 +1119,7 @@ Public Class ptPatientESSDataAdapter
         m_TopRowCount = 0
         ' Only filled when unset, so a transaction set through the property wins over the one in
         ' the thread's named data slot.
-        If (Transaction Is Nothing) Then
+        If (Transaction Is Nothing OrElse Transaction.Connection Is Nothing) Then
             Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If
 

@@ -187,7 +187,7 @@ Private Sub Initialize()
 
     ' When no transaction is set, the one stored in the thread's named slot is joined, so calls on
     ' this thread share its connection.
-    If Transaction Is Nothing Then
+    If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
         Transaction = Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName))
     End If
 End Sub

@@ -1093,7 +1093,7 @@ Public Class ptPatientStageDataAdapter
       Me.m_TopRowCount = 0
       ' When no transaction was set through the Transaction property, the one stored in the
       ' thread's named data slot is used. Update then joins it.
-      If Transaction Is Nothing Then Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
+      If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
    End Sub
 
 

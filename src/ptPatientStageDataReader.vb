@@ -309,7 +309,7 @@ Public Class ptPatientStageDataReader
         ' An explicitly set Transaction wins. The thread's named data slot is read only when none
         ' was set, so a transaction already running on this thread is joined without passing it
         ' in. An empty slot leaves Transaction as Nothing.
-        If Transaction Is Nothing Then
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If
     End Sub

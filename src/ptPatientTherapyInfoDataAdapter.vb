@@ -1743,7 +1743,7 @@ Public Class ptPatientTherapyInfoDataAdapter
 
 		' Only when no transaction was set, one is taken from this thread's named data slot;
 		' the slot is per thread, so a transaction stored on another thread is not seen.
-		If (Transaction Is Nothing) Then
+		If (Transaction Is Nothing OrElse Transaction.Connection Is Nothing) Then
 			Me.Transaction = DirectCast(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
 		End If
 

@@ -323,7 +323,7 @@ Public Class ptPatientTherapyInfoDataReader
        ' set defaults
        scmdbuf = ""
        'Transaction assignment.
-       If Me.Transaction Is Nothing Then Me.Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
+       If Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing Then Me.Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
 
    End Sub 'Initialize
 

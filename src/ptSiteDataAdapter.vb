@@ -925,7 +925,7 @@ Public Class ptSiteDataAdapter
 
         ' With no explicit Transaction, the adapter uses the transaction stored in the thread's
         ' named data slot, if there is one.
-        If Me.Transaction Is Nothing Then
+        If Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing Then
             Me.Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If
     End Sub

@@ -574,7 +574,7 @@ Public Class sAttachmentDataAdapter
         m__ForeignIDIsNull = False
         m_ForeignID = CType(0, Int16)
 
-        If (Me.Transaction Is Nothing) Then
+        If (Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing) Then
             Me.Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If
 

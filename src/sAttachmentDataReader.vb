@@ -237,7 +237,7 @@ Public Class sAttachmentDataReader
 
         ' A Transaction that is already set is kept. Otherwise one is taken from the current
         ' thread's named data slot.
-        If (Me.Transaction Is Nothing) Then
+        If (Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing) Then
             Me.Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If
 

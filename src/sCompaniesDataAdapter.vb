@@ -524,7 +524,7 @@ Public Class sCompaniesDataAdapter
 
         ' The thread's named data slot is used only when no Transaction was set; an explicitly
         ' assigned transaction wins.
-        If Transaction Is Nothing Then
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If
     End Sub

@@ -229,7 +229,7 @@ Public Class sCompaniesDataReader
 
         ' The thread's named data slot is consulted only when no Transaction was assigned before
         ' Open.
-        If Transaction Is Nothing Then
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If
     End Sub

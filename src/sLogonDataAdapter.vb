@@ -490,7 +490,7 @@ rowxUsers.AcceptChanges()
    m_UserPassword = ""
    m__UserNameIsNull = False
    m_UserName = ""
-   If Transaction Is Nothing Then
+   If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
      Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), System.Data.IDbTransaction)
    End If
 

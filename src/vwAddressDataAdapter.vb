@@ -624,7 +624,7 @@ Public Class vwAddressDataAdapter
        m_CompanyID = 0L
        ' A transaction set explicitly is kept. Otherwise the one stored in the named thread
        ' data slot is used, if any.
-       If Me.Transaction Is Nothing Then Me.Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), System.Data.IDbTransaction)
+       If Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing Then Me.Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), System.Data.IDbTransaction)
    End Sub
 
 End Class

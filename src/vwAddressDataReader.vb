@@ -234,7 +234,7 @@ Partial Public Class vwAddressDataReader
 
         'If the transaction property is not set, try and get one from
         'the thread storage
-        If Me.Transaction Is Nothing Then
+        If Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing Then
             ' This runs only when no transaction was assigned. It picks up a transaction stored in
             ' the named thread slot, so the reader can join that transaction.
             Me.Transaction = DirectCast(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)

@@ -267,7 +267,7 @@ Public Class vwAddressTypesDataReader
 		m_WhereString = ""
 		lV8strAddr = ""
 
-		If Transaction Is Nothing Then
+		If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
 			Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
 		End If
 

@@ -502,7 +502,7 @@ Public Class vwAttachmentDataAdapter
         Me.m__AttachmentFileNameIsNull = False
         Me.m_AttachmentFileName = ""
 
-        If Transaction Is Nothing Then
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             ' When no transaction is set, take one stored in the thread's named data slot. Once
             ' assigned, it is kept for later calls on this adapter.
             Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
@@ -743,7 +743,7 @@ Public Class vwAttachmentDataReader
         Me.scmdbuf = ""
         Me.m_WhereString = ""
 
-        If Transaction Is Nothing Then
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If
     End Sub

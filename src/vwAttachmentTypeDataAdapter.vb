@@ -530,7 +530,7 @@ Public Class vwAttachmentTypeDataAdapter
         m__AttachmentTypeIsActiveIsNull = False
         m_AttachmentTypeIsActive = False
         ' GenXAS
-        If Transaction Is Nothing Then
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             ' When no transaction is assigned, the one stored in the thread's named data slot is
             ' used. If that slot is empty, Transaction stays Nothing.
             Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)

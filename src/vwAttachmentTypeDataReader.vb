@@ -226,7 +226,7 @@ Public Class vwAttachmentTypeDataReader
         Me.m_WhereString = ""
         Me.lV8strAtta = ""
         ' GenXAS
-        If Transaction Is Nothing Then
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             ' With no transaction assigned, the one in the thread's named data slot is used.
             Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If

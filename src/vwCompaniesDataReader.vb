@@ -232,7 +232,7 @@ Public Class vwCompaniesDataReader
         lV9strName = ""
         ' A transaction set by the caller takes precedence. Otherwise the one stored in the
         ' thread's named data slot, if any, is used.
-        If Me.Transaction Is Nothing Then
+        If Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing Then
             Me.Transaction = Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName))
         End If
     End Sub

@@ -498,9 +498,9 @@ Public Class vwCompanyInfoContactsDataAdapter
         m_CompanyID = 0
 
         ' Takes the transaction from the thread's named data slot only when none was set on
-        ' this instance. Once stored, it stays in use for later fills until Transaction is set
-        ' back to Nothing.
-        If Me.Transaction Is Nothing Then
+        ' this instance or the one set has completed. Once stored, it stays in use for later fills
+        ' until it completes or Transaction is set back to Nothing.
+        If Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing Then
             Me.Transaction = CType( _
              System.Threading.Thread.GetData( _
               System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)),  _

@@ -228,7 +228,7 @@ Public Class vwCompanyInfoContactsDataReader
 		m_Closed = False
 		scmdbuf = ""
 		m_WhereString = ""
-		If (Transaction Is Nothing) Then
+		If (Transaction Is Nothing OrElse Transaction.Connection Is Nothing) Then
 			' A transaction set through the property takes precedence. Otherwise the one stored in
 			' the thread's named data slot is used.
 			Transaction = Threading.Thread.GetData(Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName))

@@ -768,8 +768,8 @@ Public Class vwCompanyTypesDataAdapter
         m_CompanyTypeShow = False
 
         ' An explicitly set Transaction takes precedence. Otherwise the one in the thread's
-        ' named slot is used, and it stays set for later calls on this instance.
-        If Transaction Is Nothing Then
+        ' named slot is used, and it stays set for later calls on this instance until it completes.
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             Transaction = CType(System.Threading.Thread.GetData( _
                 System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If

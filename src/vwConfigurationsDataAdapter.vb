@@ -628,7 +628,7 @@ Public Class vwConfigurationsDataAdapter
         m__ConfigurationPCIsNull = False
         m_ConfigurationPC = ""
 
-        If (Transaction Is Nothing) Then
+        If (Transaction Is Nothing OrElse Transaction.Connection Is Nothing) Then
             Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), System.Data.IDbTransaction)
         End If
 

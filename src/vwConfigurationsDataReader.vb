@@ -234,7 +234,7 @@ Public Class vwConfigurationsDataReader
 
         ' A transaction already set is kept. Otherwise the one stored in the thread slot is
         ' used.
-        If (Transaction Is Nothing) Then
+        If (Transaction Is Nothing OrElse Transaction.Connection Is Nothing) Then
             Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), System.Data.IDbTransaction)
         End If
 

@@ -738,7 +738,7 @@ Public Class vwDefaultsDataAdapter
       m_DefaultKey = "" 
       m__DefaultValueIsNull = False
       m_DefaultValue = "" 
-      If Transaction Is Nothing Then
+      If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
         Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
       End If
   End Sub

@@ -311,7 +311,7 @@ Public Class vwDefaultsDataReader
       scmdbuf = "" 
       m_WhereString = "" 
       lV8strKey = "" 
-      If Transaction Is Nothing Then
+      If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
         Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
       End If
 

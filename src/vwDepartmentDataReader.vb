@@ -250,7 +250,7 @@ Public Class vwDepartmentDataReader
 
         ' Keeps a transaction set by the caller. Otherwise it takes the one in the thread's named
         ' slot, which may be Nothing.
-        If Transaction Is Nothing Then
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If
     End Sub

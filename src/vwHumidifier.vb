@@ -552,8 +552,8 @@ attributeValue As Attribute) As String
         m_HumidifierActive = False
 
         ' An explicitly set Transaction takes precedence. Otherwise the one stored in the
-        ' named thread slot is taken, and it then stays on this instance for later calls.
-        If Transaction Is Nothing Then
+        ' named thread slot is taken, and it then stays on this instance for later calls until it completes.
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             Transaction = DirectCast(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If
     End Sub
@@ -794,7 +794,7 @@ AscendingOrder As Boolean) As String
         scmdbuf = ""
         m_WhereString = ""
 
-        If Transaction Is Nothing Then
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             Transaction = DirectCast(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If
     End Sub

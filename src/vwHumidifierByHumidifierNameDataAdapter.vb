@@ -419,7 +419,7 @@ Public Class vwHumidifierByHumidifierNameDataAdapter
         m_HumidifierName = ""
         m__HumidifierActiveIsNull = False
         m_HumidifierActive = False
-        If Transaction Is Nothing Then
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeKlaritPatientTracking.DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If
     End Sub

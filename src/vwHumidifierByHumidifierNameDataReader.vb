@@ -170,8 +170,8 @@ Public Class vwHumidifierByHumidifierNameDataReader
         scmdbuf = ""
         m_WhereString = ""
         ' The transaction is read from the thread's named slot only when none was set, and it is
-        ' then kept for later Open calls.
-        If Transaction Is Nothing Then
+        ' then kept for later Open calls until it completes.
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeKlaritPatientTracking.DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If
     End Sub

@@ -580,8 +580,8 @@ Public Class vwLicensesDataAdapter
 		m_LicenseValue = ""
 
 		' Uses the transaction in the thread's named slot only when none is set. Once picked up,
-		' it stays for later calls.
-		If Transaction Is Nothing Then
+		' it stays for later calls until it completes.
+		If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
 			Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
 		End If
 	End Sub

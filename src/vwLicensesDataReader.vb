@@ -246,7 +246,7 @@ Public Class vwLicensesDataReader
 		lV9strValu = ""
 
 		' Uses the thread's ambient transaction only when none is already set.
-		If Transaction Is Nothing Then
+		If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
 			Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
 		End If
 	End Sub

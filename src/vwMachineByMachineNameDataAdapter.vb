@@ -586,8 +586,8 @@ m_TopRowCount = 0
 
 ' A Transaction set explicitly by the caller wins. Otherwise the transaction stored in
 ' the thread's named slot is used, and that value stays on this instance for later
-' calls.
-If Transaction Is Nothing Then
+' calls until it completes.
+If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
 
 Transaction = Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName))
 

@@ -256,8 +256,8 @@ Public Shared Function GetAttributeName(ByVal attribute As Attribute) As String
         m_WhereString = ""
 
         ' A Transaction set explicitly by the caller wins. Otherwise the thread's named slot
-        ' is read, and that value stays on this instance for later opens.
-        If Transaction Is Nothing Then
+        ' is read, and that value stays on this instance for later opens until it completes.
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
 
             Transaction = Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName))
 

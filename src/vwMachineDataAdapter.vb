@@ -458,7 +458,7 @@ Public Class vwMachineDataAdapter
 		m__MachineActiveIsNull = False
 		m_MachineActive = False
 
-		If Transaction Is Nothing Then
+		If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
 			Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
 		End If
 	End Sub

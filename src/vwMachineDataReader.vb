@@ -199,7 +199,7 @@ Public Class vwMachineDataReader
 		m_Closed = False
 		scmdbuf = ""
 		m_WhereString = ""
-		If Transaction Is Nothing Then
+		If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
 			Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
 		End If
 	End Sub

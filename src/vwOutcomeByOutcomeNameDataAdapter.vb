@@ -455,8 +455,8 @@ Private Sub Initialize()
 	m_OutcomeIsActive = False
 
 	' An explicitly set Transaction wins. Otherwise the one stored in the thread's named data
-	' slot is used, and it then stays set for later calls.
-	If Transaction is Nothing Then
+	' slot is used, and it then stays set for later calls until it completes.
+	If Transaction is Nothing OrElse Transaction.Connection is Nothing Then
 		Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
 	End If
 End Sub

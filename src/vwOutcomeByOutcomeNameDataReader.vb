@@ -182,8 +182,8 @@ Private Sub Initialize()
 	m_WhereString = ""
 
 	' Falls back to the transaction in the thread's named data slot, which then stays set for
-	' later Opens.
-	If Transaction is Nothing Then
+	' later Opens until it completes.
+	If Transaction is Nothing OrElse Transaction.Connection is Nothing Then
 		Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
 	End If
 End Sub

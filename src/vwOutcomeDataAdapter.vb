@@ -485,7 +485,7 @@ Public Class vwOutcomeDataAdapter
 		m__OutcomeIsActiveIsNull = false
         m_OutcomeIsActive = false
 	
-		If Transaction Is Nothing Then
+		If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
 			Transaction = Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName))
 		End If
 	End Sub

@@ -218,7 +218,7 @@ Public Class vwOutcomeDataReader
 		If m_SlotTransaction Then
 			daCurrentTransaction = Nothing
 		End If
-		If Transaction Is Nothing Then
+		If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
 			Transaction = Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName))
 			m_SlotTransaction = Not Transaction Is Nothing
 		End If

@@ -634,7 +634,7 @@ Initialize()
         m__PatientAHIDateIsNull = False
         m_PatientAHIDate = DateTime.MinValue
 
-        If Me.Transaction Is Nothing Then
+        If Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing Then
             Me.Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), System.Data.IDbTransaction)
         End If
     End Sub

@@ -513,6 +513,6 @@ Public Class vwPatientBMIDataAdapter
         m_BMI = 0
         m__PatientBMIDateIsNull = False
         m_PatientBMIDate = Date.MinValue
-        If (Transaction Is Nothing) Then Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
+        If (Transaction Is Nothing OrElse Transaction.Connection Is Nothing) Then Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
     End Sub
 End Class

@@ -212,6 +212,6 @@ Public Class vwPatientBMIDataReader
         m_Closed = False
         scmdbuf = ""
         m_WhereString = ""
-        If (Transaction Is Nothing) Then Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
+        If (Transaction Is Nothing OrElse Transaction.Connection Is Nothing) Then Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
     End Sub
 End Class

@@ -428,7 +428,7 @@ Public Class vwPatientBerlinPosDataAdapter
         Me.m__PatientBerlinPosDateIsNull = False
         Me.m_PatientBerlinPosDate = Nothing
 
-        If Transaction Is Nothing Then
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             Transaction = System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName))
         End If
 

@@ -686,7 +686,7 @@ Public Class vwPatientDataAdapter
         m_PatientTherapyInfoMachineSerial = ""
         m__SiteIDIsNull = False
         m_SiteID = 0
-        If (Transaction Is Nothing) Then
+        If (Transaction Is Nothing OrElse Transaction.Connection Is Nothing) Then
             ' Without an explicit Transaction, the one stored in the thread's named data slot is
             ' used. It may be Nothing, and then reads open their own connection.
             Transaction = CType(Threading.Thread.GetData(Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), System.Data.IDbTransaction)

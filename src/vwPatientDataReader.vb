@@ -314,7 +314,7 @@ Public Class vwPatientDataReader
            'The transaction may have been set either through 
            'client-side demarcation (i.e. pre code) or using 
            'transaction.generate 
-           If Transaction Is Nothing Then
+           If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
                ' The thread's named slot is read only when no transaction was assigned, so an
                ' explicitly set Transaction takes precedence.
                Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)

@@ -566,7 +566,7 @@ m_ESS = 0
 m__PatientESSDateIsNull = false
 m_PatientESSDate = date.MinValue
   ' Gets the transaction (if any) from data slot and assigns it
-  If Transaction Is Nothing Then
+  If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
 ' An explicitly assigned transaction wins; the thread's data slot is used only
 ' when none is set.
 Transaction = Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName))

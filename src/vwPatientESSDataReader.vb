@@ -240,7 +240,7 @@ Public Class vwPatientESSDataReader
 		scmdbuf = ""
 		m_WhereString = ""
 	    ' Gets the transaction (if any) from data slot and assigns it
-	    If Transaction Is Nothing Then
+	    If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
 			' An explicitly assigned transaction wins; the thread's data slot is used only
 			' when none is set.
 			Transaction = Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName))

@@ -497,8 +497,8 @@ Public Class vwPatientLostEquipmentDataAdapter
         m__PatientTherapyEquipmentDueDateIsNull=false
         m_PatientTherapyEquipmentDueDate=DateTime.MinValue
         ' With no transaction set, one is taken from the thread's named data slot; it then stays
-        ' on the adapter for later fills.
-        If Transaction Is Nothing Then
+        ' on the adapter for later fills until it completes.
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             Transaction=Threading.Thread.GetData(Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName))
         End If
     End Sub

@@ -174,7 +174,7 @@ Public Class vwPatientLostEquipmentDataReader
 
         m_WhereString = ""
 
-        If Transaction Is Nothing Then
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot( _
                                 DeklaritTransaction.TransactionSlotName)), _
                                 IDbTransaction)

@@ -624,7 +624,7 @@ Public Class vwPatientStageByPatientIDDataAdapter
         m_OutcomeDescription = ""
         m__PatientStageNoteIsNull = False
         m_PatientStageNote = ""
-        If (Me.Transaction Is Nothing) Then
+        If (Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing) Then
             Me.Transaction = CType(Threading.Thread.GetData( _
               Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If

@@ -212,7 +212,7 @@ Public Class vwPatientStageByPatientIDDataReader : Implements System.IDisposable
         m_WhereString = ""
         ' A transaction set through the property takes precedence. Otherwise the one stored in the
         ' thread's named slot is joined.
-        If (Transaction is Nothing) Then
+        If (Transaction is Nothing OrElse Transaction.Connection is Nothing) Then
             Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If
     End Sub

@@ -303,7 +303,7 @@ Public Class vwPatientStageDataReader
         lV9strLast = ""
         lV10strSit = ""
 
-        If Transaction Is Nothing Then
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             ' A transaction set by the caller wins. Otherwise the one stored in the thread's named
             ' slot is used, if there is one.
             Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), System.Data.IDbTransaction)

@@ -734,8 +734,8 @@ m_WhereString & "" & orderString & ")" & orderString & ")" & orderString & ""
         m_PatientTherapyReviewingClinician = ""
 
         ' A transaction is picked up from the thread slot only when none is set. Once assigned
-        ' it stays on this adapter for later fills, because Initialize does not clear it.
-        If Me.Transaction Is Nothing Then
+        ' it stays on this adapter for later fills until it completes.
+        If Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing Then
             Me.Transaction = Threading.Thread.GetData(Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName))
         End If
     End Sub

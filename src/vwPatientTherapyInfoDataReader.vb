@@ -249,7 +249,7 @@ Public Class vwPatientTherapyInfoDataReader
         m_WhereString = ""
         ' A transaction set through the property wins; otherwise the one in the thread's named
         ' data slot is used.
-        If Me.Transaction Is Nothing Then
+        If Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing Then
             Me.Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If
 

@@ -443,7 +443,7 @@ Public Class vwPostcodesDataAdapter
 
         ' When no transaction was set, the one stored in the thread's named slot is used. This may
         ' still be Nothing.
-        If me.Transaction is Nothing Then
+        If me.Transaction is Nothing OrElse me.Transaction.Connection is Nothing Then
             Me.Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), System.Data.IDbTransaction)
         End If
 	End Sub

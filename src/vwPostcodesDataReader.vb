@@ -205,7 +205,7 @@ Public Class vwPostcodesDataReader
 		m_WhereString = ""
 		lV8strPost = ""
 		' Falls back to the transaction stored in the thread's named slot when none was set.
-		if Transaction is Nothing Then
+		if Transaction is Nothing OrElse Transaction.Connection is Nothing Then
             Me.Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), System.Data.IDbTransaction)
 		End If
 	End SUb

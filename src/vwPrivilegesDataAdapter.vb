@@ -488,7 +488,7 @@ Public Class vwPrivilegesDataAdapter
         m__PrivilegeDescriptionIsNull = False
         m_PrivilegeDescription = ""
 
-        If (Transaction Is Nothing) Then
+        If (Transaction Is Nothing OrElse Transaction.Connection Is Nothing) Then
             Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If
 

@@ -224,7 +224,7 @@ Public Class vwPrivilegesDataReader
         m_WhereString = ""
         lV8strDesc = ""
 
-        If (Transaction Is Nothing) Then
+        If (Transaction Is Nothing OrElse Transaction.Connection Is Nothing) Then
             Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If
 

@@ -516,7 +516,7 @@ Public Class vwSaluteDataAdapter
             m_SalutationID = 0
             m__SalutationNameIsNull = False
             m_SalutationName = ""
-            If Transaction Is Nothing Then
+            If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
                 Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
             End If
         End Sub

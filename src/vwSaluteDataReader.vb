@@ -222,7 +222,7 @@ Public Class vwSaluteDataReader
 		scmdbuf = ""
 		m_WhereString = ""
 		lV8strSalu = ""
-		If Transaction Is Nothing Then
+		If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
 			Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
 		End If
 	End Sub

@@ -207,7 +207,7 @@ Public Class vwSiteBySiteDescriptionDataReader
 
         ' An explicitly set Transaction wins. Only when none is set is the one in the thread's
         ' named data slot picked up.
-        If Transaction Is Nothing Then
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             Transaction = CType(Thread.GetData( _
                      Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), System.Data.IDbTransaction)
 		End If

@@ -466,7 +466,7 @@ Public Class vwSiteDataAdapter
         m_SiteIsActive = False
         ' With no transaction set, the one stored in the thread's named slot is used. If that
         ' slot is empty the adapter works outside a transaction.
-        If Transaction Is Nothing Then
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If
     End Sub

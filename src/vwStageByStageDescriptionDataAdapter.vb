@@ -589,7 +589,7 @@ Public Class vwStageByStageDescriptionDataAdapter
         m_StageDescription = ""
         ' An explicitly set Transaction takes precedence. Otherwise the adapter picks up the
         ' transaction stored in the thread's named data slot, which may be Nothing.
-        If Transaction Is Nothing Then
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             Transaction = Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName))
         End If
     End Sub
@@ -818,7 +818,7 @@ Public Class vwStageByStageDescriptionDataReader
         m_WhereString = ""
         ' As in the adapter, an explicit Transaction wins over the one in the thread's named data
         ' slot.
-        If Transaction Is Nothing Then
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             Transaction = Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName))
         End If
     End Sub

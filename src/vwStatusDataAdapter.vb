@@ -519,7 +519,7 @@ Private daCurrentTransaction As IDbTransaction
 		m__StatusNameIsNull   = False
 		m_StatusName = ""
 
-		if Me.Transaction Is Nothing then
+		if Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing then
 			' Without an explicit transaction, the one stored in the thread's named data slot
 			' is used. Once assigned, it stays for later calls.
 			Me.Transaction = Thread.GetData(Thread.GetNamedDataSlot(DeKlaritTransaction.TransactionSlotName))

@@ -230,7 +230,7 @@ Public Class vwStatusDataReader
         m_WhereString = ""
         lV8strStat = ""
 
-        If Me.Transaction Is Nothing Then
+        If Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing Then
             ' Falls back to the transaction in the thread's named data slot when none was set.
             ' Once assigned, it stays for later Opens.
             Me.Transaction = Thread.GetData(Thread.GetNamedDataSlot(DeKlaritTransaction.TransactionSlotName))

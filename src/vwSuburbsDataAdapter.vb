@@ -421,7 +421,7 @@ Public Class vwSuburbsDataAdapter
         Me.m_SuburbID = 0
         Me.m__SuburbNameIsNull = False
         Me.m_SuburbName = ""
-        If (Me.Transaction Is Nothing) Then
+        If (Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing) Then
             Me.Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If
     End Sub

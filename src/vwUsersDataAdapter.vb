@@ -699,7 +699,7 @@ Public Class vwUsersDataAdapter
 		m_PrivilegeID = 0 ' Appoggio PrivilegeID
 		m__UserIsActiveIsNull = False
 		m_UserIsActive = False ' Appoggio UserIsActive
-		If Me.Transaction Is Nothing Then
+		If Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing Then
 			' The transaction is taken from the thread's named data slot only when none was
 			' assigned through the Transaction property.
 			Me.Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)

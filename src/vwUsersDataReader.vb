@@ -218,7 +218,7 @@ m_WhereString = ""
 lV8strName = ""
 lV9strDesc = ""
 
-If (Transaction is Nothing) Then
+If (Transaction is Nothing OrElse Transaction.Connection is Nothing) Then
 Transaction = Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName))
 End If
 End Sub

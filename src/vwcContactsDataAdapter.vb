@@ -540,7 +540,7 @@ Public Class vwcContactsDataAdapter
         m__CompanyIDIsNull = False
         m_CompanyID = 0
 
-        If (Me.Transaction Is Nothing) Then
+        If (Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing) Then
             ' With no transaction set, the one in this thread's named data slot is used. If the
             ' slot is empty, it stays Nothing and reads open their own connection.
             Me.Transaction = Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName))

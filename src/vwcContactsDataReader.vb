@@ -242,7 +242,7 @@ Public Class vwcContactsDataReader
         m_Closed = False
         scmdbuf = ""
         m_WhereString = ""
-        If (Me.Transaction Is Nothing) Then
+        If (Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing) Then
             ' With no transaction set, the one in this thread's named data slot is used. If the
             ' slot is empty, it stays Nothing.
             Me.Transaction = Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName))

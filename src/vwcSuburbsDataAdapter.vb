@@ -514,8 +514,8 @@ Private resourceManagerTables As System.Resources.ResourceManager
 		m_SuburbName = ""
 
 		' A transaction in the thread's named slot is adopted only when none is set. Once adopted,
-		' it stays on this instance for later calls.
-		If Me.Transaction Is Nothing Then
+		' it stays on this instance for later calls until it completes.
+		If Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing Then
 			Me.Transaction = System.Threading.Thread.GetData( _
 				System.Threading.Thread.GetNamedDataSlot( _
 					DeklaritTransaction.TransactionSlotName))

@@ -212,8 +212,8 @@ Private m_WhereString As String
 		m_WhereString = ""
 		lV8strSubu = ""
 		' Adopts the thread-slot transaction only when none has been assigned, and keeps it for
-		' later Open calls.
-		If Me.Transaction Is Nothing Then
+		' later Open calls until it completes.
+		If Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing Then
 			Me.Transaction = System.Threading.Thread.GetData( _
 				System.Threading.Thread.GetNamedDataSlot( _
 					DeklaritTransaction.TransactionSlotName))

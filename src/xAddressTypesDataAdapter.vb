@@ -1020,7 +1020,7 @@ Public Class xAddressTypesDataAdapter
     Me.m_TopRowCount = 0
     ' When no transaction was assigned, one stored in the thread's named data slot is picked up,
     ' so work started by other code on the same thread joins it.
-    If Transaction Is Nothing Then
+    If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
       Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), _
        IDbTransaction)
     End If

@@ -147,7 +147,7 @@ Public Class xAddressTypesDataReader
 
         scmdbuf = ""
 
-        If Transaction Is Nothing Then
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             ' A transaction set through the property wins; only when none is set is the one stored
             ' in the thread's named slot picked up.
             Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)

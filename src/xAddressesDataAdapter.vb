@@ -1921,8 +1921,8 @@ Public Class xAddressesDataAdapter
     sWhereSep = ""
     m_TopRowCount = 0
     ' When no transaction was set, the one stored in the thread's named slot is used. Once set,
-    ' the property keeps it for later calls on this adapter.
-    If Transaction Is Nothing Then
+    ' the property keeps it for later calls on this adapter until it completes.
+    If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
       Me.Transaction = CType(Threading.Thread.GetData(Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), System.Data.IDbTransaction)
     End If
   End Sub

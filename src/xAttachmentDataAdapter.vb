@@ -824,7 +824,7 @@ Public Class xAttachmentDataAdapter
 		m_TopRowCount = 0
 		' When no transaction is assigned, the one stored in the named thread data slot is used,
 		' so the adapter joins a transaction started on the same thread.
-		If Transaction Is Nothing Then Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
+		If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
 	End Sub
 	
 	#End Region

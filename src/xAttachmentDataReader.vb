@@ -178,7 +178,7 @@ Implements IDisposable
         m_Disposed = False
         m_Closed = False
         scmdbuf = ""
-        If Me.Transaction Is Nothing Then
+        If Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing Then
             ' An explicitly assigned Transaction wins. Otherwise the transaction stored in the
             ' thread's named slot is picked up, so the object joins the ambient transaction.
             Me.Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), System.Data.IDbTransaction)

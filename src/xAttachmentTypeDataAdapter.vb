@@ -710,7 +710,7 @@ Public Class xAttachmentTypeDataAdapter
         m_WhereString = ""
         sWhereSep = ""
         m_TopRowCount = 0
-        If Transaction Is Nothing Then
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             ' With no transaction set explicitly, the one stored in the DeklaritTransaction thread
             ' slot is used, so the adapter joins work already started on this thread.
             Transaction = Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName))

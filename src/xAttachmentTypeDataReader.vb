@@ -112,7 +112,7 @@ Public Class xAttachmentTypeDataReader : Implements IDisposable
 
         ' An explicitly set Transaction wins; the thread's named slot is read only when none was
         ' assigned before Open.
-        If Transaction Is Nothing Then
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), System.Data.IDbTransaction)
         End If
 

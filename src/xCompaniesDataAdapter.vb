@@ -1321,7 +1321,7 @@ Public Class xCompaniesDataAdapter
         ' A Transaction set by the caller takes priority. Otherwise the one stored in the
         ' thread's named data slot is used, so work on this thread can join an outer
         ' transaction.
-        If (Me.Transaction Is Nothing) Then
+        If (Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing) Then
             Me.Transaction = CType(Threading.Thread.GetData(Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If
     End Sub

@@ -192,7 +192,7 @@ Public Class xCompaniesDataReader
 
 		scmdbuf = ""
 
-		If Transaction Is Nothing Then
+		If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
 			' An explicitly set Transaction wins. Otherwise the one stored in the thread's named
 			' data slot is used.
 			Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)

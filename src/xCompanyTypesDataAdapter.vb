@@ -850,7 +850,7 @@ End Sub 'OnUpdated
       Me.m_TopRowCount = 0
       ' A transaction set earlier is kept. Otherwise the one stored in the thread's named slot
       ' is used, which may be Nothing.
-      If Me.Transaction Is Nothing Then
+      If Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing Then
           Me.Transaction = CType(System.Threading.Thread.GetData(Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
       End If
   End Sub

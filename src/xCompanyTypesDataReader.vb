@@ -117,7 +117,7 @@ Public Class xCompanyTypesDataReader
 
         ' An explicitly set Transaction wins; otherwise the thread's named transaction slot
         ' supplies it, so set the property before calling Open.
-        If Transaction Is Nothing Then
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             Transaction = System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName))
         End If
     End Sub

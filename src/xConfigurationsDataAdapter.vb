@@ -763,7 +763,7 @@ Private Sub Initialize()
 	m_WhereString = ""
 	sWhereSep = ""
 	m_TopRowCount = 0
-	If Transaction Is Nothing Then
+	If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
        			' When no transaction was set, any transaction stored in the named thread slot
        			' is used, so this adapter joins work already started on the same thread.
        			Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)

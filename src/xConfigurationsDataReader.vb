@@ -125,7 +125,7 @@ Public Class xConfigurationsDataReader
         scmdbuf = ""
         ' Without an explicit transaction, this picks up the one stored in the thread's named
         ' slot, so the reader joins a transaction already running on this thread.
-        If Transaction Is Nothing Then Transaction = CType(Threading.Thread.GetData(Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then Transaction = CType(Threading.Thread.GetData(Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
     End Sub
 
 End Class

@@ -1435,8 +1435,8 @@ Public Class xContactsDataAdapter
 		m_TopRowCount = 0
 
 		' The transaction from the named thread slot is picked up only when none is set. Once set,
-		' it stays for every later call on this instance.
-		If Me.Transaction Is Nothing Then
+		' it stays for every later call on this instance until it completes.
+		If Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing Then
 			Me.Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
 		End If
 	End Sub

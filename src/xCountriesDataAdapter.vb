@@ -857,9 +857,8 @@ Public Class xCountriesDataAdapter
         sWhereSep = ""
         m_TopRowCount = 0
         ' When no transaction has been set, the one stored in the thread's named slot is used.
-        ' Once picked up, it stays for the adapter's lifetime, because later calls do not
-        ' reset it.
-        If Transaction Is Nothing Then
+        ' Once picked up, it stays for later calls until it completes.
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If
     End Sub

@@ -169,7 +169,7 @@ Public Class xCountriesDataReader : Implements IDisposable
         'empty buffer
         scmdbuf = ""
         'set default transaction object
-        If Transaction Is Nothing Then _
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then _
             Transaction = _
             CType(Thread.GetData(Thread.GetNamedDataSlot( _
             DeklaritTransaction.TransactionSlotName)), System.Data.IDbTransaction)

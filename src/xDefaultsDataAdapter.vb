@@ -585,7 +585,7 @@ Public Class xDefaultsDataAdapter
         m_WhereString = ""
         sWhereSep = ""
         m_TopRowCount = 0
-        If Transaction Is Nothing Then
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             ' With no transaction set, the adapter joins the transaction stored in the
             ' thread's named data slot, if there is one.
             Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)

@@ -113,7 +113,7 @@ Public Class xDefaultsDataReader
 		m_Disposed = False
 		m_Closed = False
 		scmdbuf = ""
-		If Transaction Is Nothing Then
+		If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
 			' With no transaction set, the one stored in this thread's named transaction slot
 			' is used, so readers join the caller's active transaction.
 			Transaction = CType(Threading.Thread.GetData(Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)

@@ -815,7 +815,7 @@ Public Class xDepartmentDataAdapter
 
 		 'if transaction has not been set then set to the transaction by
 		 'consulting thread local storage
-		If Me.Transaction Is Nothing Then
+		If Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing Then
 			' When no transaction was assigned, the one stored in the thread's named data slot
 			' is used. A transaction started elsewhere on the same thread is then shared.
 			Me.Transaction = DirectCast(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), System.Data.IDbTransaction)

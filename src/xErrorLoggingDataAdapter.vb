@@ -1084,7 +1084,7 @@ Public Class xErrorLoggingDataAdapter
         m_TopRowCount = 0
         ' Picks up an ambient transaction from the thread slot so this adapter can join a caller's
         ' transaction.
-        If Me.Transaction Is Nothing Then Me.Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
+        If Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing Then Me.Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
 
 
     End Sub

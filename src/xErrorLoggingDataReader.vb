@@ -130,7 +130,7 @@ Public Class xErrorLoggingDataReader
         Me.scmdbuf = ""
         ' A transaction assigned before opening takes precedence; otherwise the one stored in the
         ' thread's named DeKlarit slot is used, which may also be Nothing.
-        If Me.Transaction Is Nothing Then
+        If Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing Then
             Me.Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If
     End Sub

@@ -817,7 +817,7 @@ Public Class xLicenseServerDataAdapter
         m_TopRowCount = 0
 
         'Use Transaction Slot in this case becuase the transaction object is not available in this assembly
-        If Transaction Is Nothing Then
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             Transaction = CType(System.Threading.Thread.GetData( _
              System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If

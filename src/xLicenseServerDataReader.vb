@@ -176,7 +176,7 @@ Public Class xLicenseServerDataReader
         scmdbuf = ""
         ' An explicitly set Transaction takes precedence; the transaction stored in the
         ' thread's named data slot is used only when none was set.
-        If Transaction Is Nothing Then
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot( _
               DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If

@@ -841,7 +841,7 @@ Public Class xLicensesDataAdapter
 		sWhereSep = ""
 		m_TopRowCount = 0
 		' For backward-compatibility
-		If Transaction Is Nothing Then
+		If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
 			' If no transaction was assigned, the one stored in the thread's named data slot is
 			' used.
 			Transaction = System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName))

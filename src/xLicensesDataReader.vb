@@ -121,7 +121,7 @@ Public Class xLicensesDataReader
 		scmdbuf = ""
 		' With no transaction set, the reader joins the transaction stored in the thread's named
 		' data slot.
-		if (Transaction is nothing) then
+		if (Transaction is nothing OrElse Transaction.Connection is nothing) then
 			Transaction = CType(Threading.Thread.GetData(Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
 		end if
 

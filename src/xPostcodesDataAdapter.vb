@@ -858,7 +858,7 @@ Private Sub OnxPostcodesUpdated(ByVal e As xPostcodesEventArgs)
 
     ' A transaction stored in the thread's named data slot is picked up when none was set, so
     ' Update joins a DeklaritTransaction started earlier on the same thread.
-    If Transaction Is Nothing Then
+    If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
       Transaction = CType(Threading.Thread.GetData(
         Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
     End If

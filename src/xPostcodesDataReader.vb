@@ -153,7 +153,7 @@ Public Class xPostcodesDataReader
 
         ' Joins the transaction stored in the thread's named data slot, but only when none was set
         ' through Transaction; a transaction set explicitly always wins.
-        If Me.Transaction Is Nothing Then Me.Transaction = _
+        If Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing Then Me.Transaction = _
                 CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), System.Data.IDbTransaction)
 
     End Sub

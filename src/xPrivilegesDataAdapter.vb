@@ -781,7 +781,7 @@ Public Class xPrivilegesDataAdapter
 
         ' When no transaction was assigned, the one stored in the named thread slot is used.
         ' This lets work on the same thread share one transaction.
-        If Me.Transaction Is Nothing Then
+        If Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing Then
             Me.Transaction = CType(Threading.Thread.GetData(Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If
 

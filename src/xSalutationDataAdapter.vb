@@ -627,7 +627,7 @@ Public Class xSalutationDataAdapter
     m_TopRowCount = 0
     ' A transaction set through the Transaction property takes precedence. Otherwise the one
     ' stored in the thread's named data slot is used.
-    If (Transaction Is Nothing) Then
+    If (Transaction Is Nothing OrElse Transaction.Connection Is Nothing) Then
       Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
     End If
   End Sub

@@ -698,7 +698,7 @@ Implements IDataAdapter, IxStatesDataAdapter
 
 		' With no transaction set, the one stored in the Deklarit thread slot is used, which lets
 		' Update join an outer transaction.
-		If Me.Transaction Is Nothing Then Me.Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
+		If Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing Then Me.Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
 
 	End Sub
 	''' <summary>

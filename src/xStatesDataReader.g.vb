@@ -105,7 +105,7 @@ Public Class xStatesDataReader
         m_Disposed = False
         m_Closed = False
         scmdbuf = ""
-        If (Transaction Is Nothing) Then
+        If (Transaction Is Nothing OrElse Transaction.Connection Is Nothing) Then
             Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If
     End Sub

@@ -776,7 +776,7 @@ Public Class xSuburbsDataAdapter
 
 		m_TopRowCount = 0
 
-		If Transaction Is Nothing Then
+		If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
 			' With no transaction set, the adapter takes the one stored in the named thread
 			' slot. That lets calls on the same thread share one transaction.
 			Transaction = CType(Threading.Thread.GetData(Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)

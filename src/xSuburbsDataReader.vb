@@ -102,7 +102,7 @@ Public Class xSuburbsDataReader
         ' Automatically generated at design time
         scmdbuf = ""
         ' Transaction
-        If Transaction Is Nothing Then
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             ' Only when no transaction was set, take the one stored in the calling thread's named
             ' data slot, so the reader joins that thread's current transaction.
             Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), System.Data.IDbTransaction)

@@ -891,7 +891,7 @@ Public Class xUsersDataAdapter
         sWhereSep = ""
         m_TopRowCount = 0
 
-        If (Me.Transaction Is Nothing) Then
+        If (Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing) Then
             Me.Transaction = CType(System.Threading.Thread.GetData(System.Threading.Thread.GetNamedDataSlot( _
                                                    DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If

@@ -177,7 +177,7 @@ Public Class xUsersDataReader
 
         ' An explicitly assigned Transaction always wins; the thread's named data slot is read
         ' only when none was set.
-        If Transaction Is Nothing Then
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             Transaction = System.Threading.Thread.GetData( _
                System.Threading.Thread.GetNamedDataSlot( _
                DeklaritTransaction.TransactionSlotName))

@@ -118,7 +118,7 @@ Public Class xDepartmentDataReader
         m_Disposed = False
         m_Closed = False
         scmdbuf = ""
-        If (Me.Transaction Is Nothing) Then
+        If (Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing) Then
             ' A transaction set through the Transaction property wins; otherwise the one stored in
             ' the thread's named slot is joined.
             Me.Transaction = DirectCast(Threading.Thread.GetData(Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
