@@ -166,9 +166,10 @@ Namespace SqlServerOnSqlite
             Me.Inner = inner
         End Sub
 
+        ''' <summary>Nothing once Commit or Rollback has ended the transaction.</summary>
         Protected Overrides ReadOnly Property DbConnection() As DbConnection
             Get
-                Return m_Connection
+                Return If(m_Connection.CurrentTransaction Is Me, m_Connection, Nothing)
             End Get
         End Property
 
