@@ -166,7 +166,7 @@ Public Class ptHumidifierDataAdapter
     Public Overridable Overloads Function Fill(ByVal dataSet As ptHumidifierDataSet) As Integer _
         Implements IptHumidifierDataAdapter.Fill
 
-        If Me.fillDataParameters Is Nothing Then
+        If Me.fillDataParameters Is Nothing OrElse Me.fillDataParameters(0).Value Is Nothing Then
             Try
                 InitializeMembers()
                 ptHumidifierSet = dataSet

@@ -109,9 +109,9 @@ Public Class ptMachineDataAdapter
     End Function
 
     Public Overloads Overridable Function Fill(ByVal dataSet As ptMachineDataSet) As Integer Implements IptMachineDataAdapter.Fill
-        ' Once GetFillParameters has been called, Fill loads a single machine. The first
+        ' Once GetFillParameters has been called and a value set, Fill loads a single machine. The first
         ' parameter's value must parse as Int64, or Int64.Parse throws.
-        If fillDataParameters IsNot Nothing Then
+        If fillDataParameters IsNot Nothing AndAlso fillDataParameters(0).Value IsNot Nothing Then
             Fill(dataSet, Int64.Parse(fillDataParameters(0).Value.ToString))
         Else
             Try

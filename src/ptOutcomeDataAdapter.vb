@@ -140,7 +140,7 @@ Public Class ptOutcomeDataAdapter : Implements System.Data.IDataAdapter, IptOutc
 
 
     Public Overridable Function [Fill](ByVal dataSet As ptOutcomeDataSet) As Integer Implements IptOutcomeDataAdapter.Fill
-        If fillDataParameters IsNot Nothing Then
+        If fillDataParameters IsNot Nothing AndAlso fillDataParameters(0).Value IsNot Nothing Then
             ' When fill parameters exist, the first one must hold an integer key. Fill then loads
             ' that single outcome and throws NotFound if it is absent.
             [Fill](dataSet, Int64.Parse(fillDataParameters(0).Value.ToString))

@@ -343,8 +343,8 @@ Public Class ptPatientAHIDataAdapter
 
     Public Overridable Overloads Function Fill(ByVal dataSet As ptPatientAHIDataSet) As Integer Implements IptPatientAHIDataAdapter.Fill
         ' Once GetFillParameters has been called, Fill loads only the record whose key is in
-        ' parameter 0, and that value must be set to a number. Otherwise, all rows load.
-        If (fillDataParameters IsNot Nothing) Then
+        ' parameter 0, when that value is set. Otherwise, all rows load.
+        If (fillDataParameters IsNot Nothing AndAlso fillDataParameters(0).Value IsNot Nothing) Then
             Fill(dataSet, Long.Parse(fillDataParameters(0).Value.ToString))
         Else
             Try

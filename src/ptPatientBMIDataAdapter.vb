@@ -163,9 +163,9 @@ Public Class ptPatientBMIDataAdapter
 	'<param name="dataSet"> The <c>ptPatientBMIDataSet</c> to fill with records</param>
     Public Overridable Overloads Function Fill(ByVal dataSet As ptPatientBMIDataSet) As Integer Implements IptPatientBMIDataAdapter.Fill
         ' Once GetFillParameters has been called, this loads only the reading whose id is in the
-        ' first parameter's Value and throws if it is absent. Value must hold text that Long.Parse
-        ' accepts. Otherwise every reading is loaded.
-        If Not Me.fillDataParameters Is Nothing Then
+        ' first parameter's Value and throws if it is absent. A Value that is set must hold text that
+        ' Long.Parse accepts. Without one every reading is loaded.
+        If Not Me.fillDataParameters Is Nothing AndAlso Not Me.fillDataParameters(0).Value Is Nothing Then
             Fill(dataSet, Long.Parse(fillDataParameters(0).Value.ToString))
         Else
             Try

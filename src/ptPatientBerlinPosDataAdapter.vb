@@ -280,8 +280,8 @@ Public Class ptPatientBerlinPosDataAdapter
 
 	Public Overridable Overloads Function Fill(ByVal dataSet As ptPatientBerlinPosDataSet) As Int32 Implements IptPatientBerlinPosDataAdapter.Fill
 		' Once GetFillParameters has created the parameter, Fill loads only the record whose
-		' ID is in its Value. Without it, the whole table is loaded.
-		If Not fillDataParameters Is Nothing Then
+		' ID is in its Value. Without a Value, the whole table is loaded.
+		If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
 			Fill(dataSet, Long.Parse(fillDataParameters(0).Value.ToString))
 		Else
 			Try

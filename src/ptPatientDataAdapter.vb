@@ -216,9 +216,9 @@ Public Class ptPatientDataAdapter
     ''' <returns>Zero.</returns>
     Public Overridable Function Fill(ByVal dataSet As ptPatientDataSet) As Integer Implements IptPatientDataAdapter.Fill
         ' After GetFillParameters has been called, Fill loads the single patient whose PatientID
-        ' is in the first parameter's Value. That Value must be set, because Long.Parse reads it
-        ' through its string form.
-        If fillDataParameters IsNot Nothing Then
+        ' is in the first parameter's Value, when it is set. Long.Parse reads it through its string
+        ' form.
+        If fillDataParameters IsNot Nothing AndAlso fillDataParameters(0).Value IsNot Nothing Then
             Fill(dataSet, Long.Parse(fillDataParameters(0).Value.ToString()))
         Else
             Try

@@ -133,7 +133,7 @@ Public Class ptPatientESSDataAdapter
 
         ' Set through GetFillParameters. The first parameter's Value must be present and parse as
         ' a Long PatientESSID, and only that entry is loaded.
-        If (Not fillDataParameters Is Nothing) Then
+        If (Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing) Then
             Dim objPatientESSID As Long = Long.Parse(fillDataParameters(0).Value.ToString())
 
             Fill(dataSet, objPatientESSID)

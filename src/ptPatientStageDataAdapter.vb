@@ -82,8 +82,8 @@ Public Class ptPatientStageDataAdapter
 
    Public Overloads Overridable Function Fill(ByVal dataSet As ptPatientStageDataSet) As Integer Implements IptPatientStageDataAdapter.Fill
       ' Once GetFillParameters has created the parameter, this overload loads the single row whose
-      ' key is that parameter's value, not the whole table.
-      If fillDataParameters IsNot Nothing Then
+      ' key is that parameter's value, when it is set, not the whole table.
+      If fillDataParameters IsNot Nothing AndAlso fillDataParameters(0).Value IsNot Nothing Then
          Fill(dataSet, Long.Parse(fillDataParameters(0).Value.ToString))
          Exit Function
       End If

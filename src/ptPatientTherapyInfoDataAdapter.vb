@@ -241,10 +241,10 @@ Public Class ptPatientTherapyInfoDataAdapter
 	''' <param name="dataSet">The dataSet to load the table into</param>
 	Public Overridable Function Fill(ByVal dataSet As ptPatientTherapyInfoDataSet) As Integer Implements IptPatientTherapyInfoDataAdapter.Fill
 
-		' Once GetFillParameters has made its parameter array, this overload no longer loads
+		' Once GetFillParameters has made its parameter array and a Value is set, this overload no longer loads
 		' every row: it loads only the row whose key is in the first parameter's Value and
 		' throws if that row is missing.
-		If Not (fillDataParameters Is Nothing) Then
+		If Not (fillDataParameters Is Nothing) AndAlso Not (fillDataParameters(0).Value Is Nothing) Then
 			' The Value is read back through ToString and Long.Parse, so it must hold an
 			' integer or integer text.
 			Fill(dataSet, Long.Parse(fillDataParameters(0).Value.ToString))

@@ -131,9 +131,9 @@ Public Class ptSiteDataAdapter
     End Function
 
     Public Overridable Function Fill(ByVal dataSet As ptSiteDataSet) As Integer Implements IptSiteDataAdapter.Fill
-        If Not Me.fillDataParameters Is Nothing Then
+        If Not Me.fillDataParameters Is Nothing AndAlso Not Me.fillDataParameters(0).Value Is Nothing Then
             ' A SiteID parameter obtained from GetFillParameters restricts Fill to that one site.
-            ' Its Value must be set and parse as a Long.
+            ' Its Value, when set, must parse as a Long.
             Me.Fill(dataSet, Long.Parse((Me.fillDataParameters(0).Value.ToString)))
         Else
 

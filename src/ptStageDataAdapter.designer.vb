@@ -143,7 +143,7 @@ Public Class ptStageDataAdapter
     Public Overridable Overloads Function Fill(ByVal dataSet As ptStageDataSet) As Integer Implements IptStageDataAdapter.Fill
         
             
-        If Not fillDataParameters Is Nothing Then
+        If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
             Fill(dataSet, Long.Parse(fillDataParameters(0).Value.ToString()))
         Else
              Try

@@ -342,7 +342,7 @@ Public Class sAttachmentDataAdapter
     ''' </summary>
     Public Overridable Function Fill(ByVal dataSet As sAttachmentDataSet) As Int32 Implements IsAttachmentDataAdapter.Fill
 
-        If Not fillDataParameters Is Nothing Then
+        If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
             Fill(dataSet, Int32.Parse(fillDataParameters(0).Value.ToString))
         Else
             Throw New ArgumentException
@@ -355,7 +355,7 @@ Public Class sAttachmentDataAdapter
 
     Public Overridable Function FillPage(ByVal dataSet As sAttachmentDataSet, ByVal startRow As Int32, ByVal maxRows As Int32) As Int32 Implements IsAttachmentDataAdapter.FillPage
 
-        If Not fillDataParameters Is Nothing Then
+        If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
             FillPage(dataSet, Int32.Parse(fillDataParameters(0).Value.ToString), startRow, maxRows)
         Else
             Throw New ArgumentException

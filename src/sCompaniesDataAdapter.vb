@@ -335,7 +335,7 @@ Public Class sCompaniesDataAdapter
 
         ' Reuses the code and name cached by an earlier fill and throws ArgumentException when no
         ' parameters have been created yet.
-        If Not (fillDataParameters Is Nothing) Then
+        If Not (fillDataParameters Is Nothing) AndAlso Not (fillDataParameters(0).Value Is Nothing) Then
             Fill(dataSet, fillDataParameters(0).Value.ToString(), fillDataParameters(1).Value.ToString())
         Else
             Throw New ArgumentException()
@@ -346,7 +346,7 @@ Public Class sCompaniesDataAdapter
 	' Fill 2
     Public Overridable Function FillPage(ByVal dataSet As sCompaniesDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IsCompaniesDataAdapter.FillPage
 
-        If Not (fillDataParameters Is Nothing) Then
+        If Not (fillDataParameters Is Nothing) AndAlso Not (fillDataParameters(0).Value Is Nothing) Then
             FillPage(dataSet, fillDataParameters(0).Value.ToString(), fillDataParameters(1).Value.ToString(), startRow, maxRows)
         Else
             Throw New ArgumentException()

@@ -299,7 +299,7 @@ Return m_RecordCount
 
 
  Public Overridable Function Fill(ByVal dataSet As sLogonDataSet) As Integer Implements IsLogonDataAdapter.Fill
-   If (Not fillDataParameters Is Nothing) Then
+   If (Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing) Then
 	Fill(dataSet, fillDataParameters(0).Value.ToString(), fillDataParameters(1).Value.ToString(), Boolean.Parse(fillDataParameters(2).Value.ToString()))
    Else
      Throw New ArgumentException()
@@ -308,7 +308,7 @@ Return m_RecordCount
  End Function
 
  Public Overridable Function FillPage(ByVal dataSet As sLogonDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IsLogonDataAdapter.FillPage
-   If (Not fillDataParameters Is Nothing) Then
+   If (Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing) Then
 	FillPage(dataSet, fillDataParameters(0).Value.ToString(), fillDataParameters(1).Value.ToString(), Boolean.Parse(fillDataParameters(2).Value.ToString()), startRow, maxRows)
    Else
      Throw New ArgumentException()

@@ -280,7 +280,7 @@ Public Class vwAddressDataAdapter
    ' this method implements the above wrapper methods
    Public Overridable Function Fill(ByVal dataSet As vwAddressDataSet) As Integer Implements IvwAddressDataAdapter.Fill
 
-       If Not fillDataParameters Is Nothing Then
+       If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
 
            ' The company is taken from the parameter left by an earlier call. If the
            ' parameters were never built, ArgumentException is thrown instead.
@@ -298,7 +298,7 @@ Public Class vwAddressDataAdapter
    Public Overridable Function FillPage(ByVal dataSet As vwAddressDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwAddressDataAdapter.FillPage
 
 
-       If Not fillDataParameters Is Nothing Then
+       If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
 
            FillPage(dataSet, Integer.Parse(fillDataParameters(0).Value.ToString()), startRow, maxRows)
 

@@ -356,7 +356,7 @@ Public Class vwAddressTypesDataAdapter
 	''' and ToString on that throws.
 	''' </summary>
 	Public Overridable Function Fill(ByVal dataSet As vwAddressTypesDataSet) As Integer Implements IvwAddressTypesDataAdapter.Fill
-		If Not (fillDataParameters Is Nothing) Then
+		If Not (fillDataParameters Is Nothing) AndAlso Not (fillDataParameters(0).Value Is Nothing) Then
 			Fill(dataSet, fillDataParameters(0).Value.ToString(), Boolean.Parse(fillDataParameters(1).Value.ToString()))
 		Else
 			Throw New System.ArgumentException()
@@ -367,7 +367,7 @@ Public Class vwAddressTypesDataAdapter
 	End Function
 
 	Public Overridable Function FillPage(ByVal dataSet As vwAddressTypesDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwAddressTypesDataAdapter.FillPage
-		If Not (fillDataParameters Is Nothing) Then
+		If Not (fillDataParameters Is Nothing) AndAlso Not (fillDataParameters(0).Value Is Nothing) Then
 			FillPage(dataSet, fillDataParameters(0).Value.ToString(), Boolean.Parse(fillDataParameters(1).Value.ToString()), startRow, maxRows)
 
 		Else

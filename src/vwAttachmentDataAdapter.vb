@@ -296,7 +296,7 @@ Public Class vwAttachmentDataAdapter
     ''' the cached array it throws ArgumentException.
     ''' </summary>
     Public Overridable Overloads Function Fill(ByVal dataSet As vwAttachmentDataSet) As Integer Implements IvwAttachmentDataAdapter.Fill
-        If (Not Me.fillDataParameters Is Nothing) Then
+        If (Not Me.fillDataParameters Is Nothing AndAlso Not Me.fillDataParameters(0).Value Is Nothing) Then
             Return Me.Fill(dataSet, Int32.Parse(Me.fillDataParameters(0).Value.ToString()))
         End If
         Throw New ArgumentException()
@@ -308,7 +308,7 @@ Public Class vwAttachmentDataAdapter
     ''' ArgumentException.
     ''' </summary>
     Public Overridable Overloads Function FillPage(ByVal dataSet As vwAttachmentDataSet, startRow As Integer, maxRows As Integer) As Integer Implements IvwAttachmentDataAdapter.FillPage
-        If (Not Me.fillDataParameters Is Nothing) Then
+        If (Not Me.fillDataParameters Is Nothing AndAlso Not Me.fillDataParameters(0).Value Is Nothing) Then
             Return Me.FillPage(dataSet, Int32.Parse(Me.fillDataParameters(0).Value.ToString()), startRow, maxRows)
         End If
         Throw New ArgumentException()

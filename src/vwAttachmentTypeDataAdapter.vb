@@ -352,7 +352,7 @@ Public Class vwAttachmentTypeDataAdapter
 
     'REGION Fill method overloads
     Public Overridable Function Fill(ByVal dataSet As vwAttachmentTypeDataSet) As Integer Implements IvwAttachmentTypeDataAdapter.Fill
-        If Not fillDataParameters Is Nothing Then
+        If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
             ' This reuses the values kept from the previous parameterized call. Boolean.Parse
             ' accepts the "True" or "False" text produced by the stored Boolean.
             Me.Fill(dataSet, CType(fillDataParameters(0).Value.ToString(), String), Boolean.Parse(fillDataParameters(1).Value.ToString()))
@@ -363,7 +363,7 @@ Public Class vwAttachmentTypeDataAdapter
     End Function
 
 	Public Overridable Function FillPage(ByVal dataSet As vwAttachmentTypeDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwAttachmentTypeDataAdapter.FillPage
-		If Not fillDataParameters Is Nothing Then
+		If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
             Me.FillPage(dataSet, CType(fillDataParameters(0).Value.ToString(), String), Boolean.Parse(fillDataParameters(1).Value.ToString()), startRow, maxRows)
         Else
             Throw New ArgumentException()

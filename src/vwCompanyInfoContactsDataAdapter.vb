@@ -300,7 +300,7 @@ Public Class vwCompanyInfoContactsDataAdapter
     ByVal dataSet As vwCompanyInfoContactsDataSet) As Integer Implements IvwCompanyInfoContactsDataAdapter.Fill
         ' Requires an earlier call that set the parameter values: Fill, FillPage or
         ' GetRecordCount with explicit arguments.
-        If Not fillDataParameters Is Nothing Then
+        If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
             Fill(dataSet, Integer.Parse(fillDataParameters(0).Value.ToString), Boolean.Parse(fillDataParameters(1).Value.ToString))
         Else
 
@@ -314,7 +314,7 @@ Public Class vwCompanyInfoContactsDataAdapter
 
     Public Overridable Overloads Function FillPage( _
     ByVal dataSet As vwCompanyInfoContactsDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwCompanyInfoContactsDataAdapter.FillPage
-        If Not fillDataParameters Is Nothing Then
+        If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
             FillPage(dataSet, Integer.Parse(fillDataParameters(0).Value.ToString), Boolean.Parse(fillDataParameters(1).Value.ToString), startRow, maxRows)
         Else
 

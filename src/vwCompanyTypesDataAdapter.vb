@@ -544,9 +544,9 @@ Public Class vwCompanyTypesDataAdapter
     ''' <param name="dataSet">The strong typed vwCompanyTypesDataSet to fill</param>
     Public Overridable Function Fill(ByVal dataSet As vwCompanyTypesDataSet) As Integer Implements IvwCompanyTypesDataAdapter.Fill
         ' Both values must already be set, either by an earlier call with explicit arguments
-        ' or on the array from GetFillParameters. A Nothing value fails at ToString, and the
-        ' flag text must parse as True or False.
-        If (fillDataParameters IsNot Nothing) Then
+        ' or on the array from GetFillParameters; without the first one ArgumentException is
+        ' thrown. The flag text must parse as True or False.
+        If (fillDataParameters IsNot Nothing AndAlso fillDataParameters(0).Value IsNot Nothing) Then
             Fill(dataSet, fillDataParameters(0).Value.ToString(), Boolean.Parse(fillDataParameters(1).Value.ToString()))
         Else
             ' This is thrown when the fill parameters were never created.
@@ -567,7 +567,7 @@ Public Class vwCompanyTypesDataAdapter
     ''' <param name="maxRows">Maximum number of rows to be returned</param>
     Public Overridable Function FillPage(ByVal dataSet As vwCompanyTypesDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwCompanyTypesDataAdapter.FillPage
         ' The same stored-parameter rules as the one-argument Fill apply here.
-        If (fillDataParameters IsNot Nothing) Then
+        If (fillDataParameters IsNot Nothing AndAlso fillDataParameters(0).Value IsNot Nothing) Then
             FillPage(dataSet, fillDataParameters(0).Value.ToString(), Boolean.Parse(fillDataParameters(1).Value.ToString()), startRow, maxRows)
         Else
             Throw New ArgumentException()

@@ -408,7 +408,7 @@ Public Class vwConfigurationsDataAdapter
     ''' must also be set, since ToString is called on it.
     ''' </summary>
     Public Overridable Overloads Function Fill(ByVal dataSet As DeKlaritPatientTracking.vwConfigurationsDataSet) As Integer Implements IvwConfigurationsDataAdapter.Fill
-        If Not (Me.fillDataParameters Is Nothing) Then
+        If Not (Me.fillDataParameters Is Nothing) AndAlso Not (Me.fillDataParameters(0).Value Is Nothing) Then
             Me.Fill(dataSet, Me.fillDataParameters(0).Value.ToString(), _
                              Me.fillDataParameters(1).Value.ToString(), _
                              Me.fillDataParameters(2).Value.ToString())
@@ -423,7 +423,7 @@ Public Class vwConfigurationsDataAdapter
     ''' Same precondition as the parameterless Fill: stored filter values must exist.
     ''' </summary>
     Public Overridable Overloads Function FillPage(ByVal dataSet As DeKlaritPatientTracking.vwConfigurationsDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwConfigurationsDataAdapter.FillPage
-        If Not (Me.fillDataParameters Is Nothing) Then
+        If Not (Me.fillDataParameters Is Nothing) AndAlso Not (Me.fillDataParameters(0).Value Is Nothing) Then
             Me.FillPage(dataSet, Me.fillDataParameters(0).Value.ToString(), _
                                  Me.fillDataParameters(1).Value.ToString(), _
                                  Me.fillDataParameters(2).Value.ToString(), _

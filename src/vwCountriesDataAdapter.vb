@@ -353,7 +353,7 @@ Public Class vwCountriesDataAdapter
     Public Overridable Function Fill(ByVal dataSet As vwCountriesDataSet) As Integer Implements IvwCountriesDataAdapter.Fill
         ' There is no search text in this overload, so the parameters from GetFillParameters must
         ' exist. Otherwise ArgumentException is thrown.
-        If Not (fillDataParameters Is Nothing) Then
+        If Not (fillDataParameters Is Nothing) AndAlso Not (fillDataParameters(0).Value Is Nothing) Then
             Fill(dataSet, fillDataParameters(0).Value.ToString(), fillDataParameters(1).Value.ToString())
         Else
             Throw New ArgumentException()
@@ -364,7 +364,7 @@ Public Class vwCountriesDataAdapter
     ' FillPage - using fill parameters
     '
     Public Overridable Function FillPage(ByVal dataSet As vwCountriesDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwCountriesDataAdapter.FillPage
-        If Not (fillDataParameters Is Nothing) Then
+        If Not (fillDataParameters Is Nothing) AndAlso Not (fillDataParameters(0).Value Is Nothing) Then
             FillPage(dataSet, fillDataParameters(0).Value.ToString(), fillDataParameters(1).Value.ToString(), startRow, maxRows)
         Else
             Throw New ArgumentException()

@@ -437,7 +437,7 @@ Public Class vwDefaultsDataAdapter
     ByVal dataSet As vwDefaultsDataSet _
   ) As Integer Implements IvwDefaultsDataAdapter.Fill
 
-    If fillDataParameters Is Nothing Then
+    If fillDataParameters Is Nothing OrElse fillDataParameters(0).Value Is Nothing Then
       Throw New ArgumentException()
     Else
       Fill(dataSet, _
@@ -453,7 +453,7 @@ Public Class vwDefaultsDataAdapter
     ByVal startRow As Integer, ByVal maxRows As Integer _
   ) As Integer Implements IvwDefaultsDataAdapter.FillPage
 
-    If fillDataParameters Is Nothing Then
+    If fillDataParameters Is Nothing OrElse fillDataParameters(0).Value Is Nothing Then
       Throw New ArgumentException()
     Else
       FillPage(dataSet, _

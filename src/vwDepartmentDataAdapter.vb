@@ -268,10 +268,10 @@ Public Class vwDepartmentDataAdapter
     End Function
     Public Overridable Function Fill(ByVal dataSet As vwDepartmentDataSet) As Integer Implements IvwDepartmentDataAdapter.Fill
         ' Needs all three parameter values to have been set earlier, through a typed Fill or
-        ' through GetFillParameters. Without the array it throws ArgumentException, and a value
-        ' left as Nothing fails in ToString. The flag is read back by parsing its text, so that
+        ' through GetFillParameters. Without the array or its first value it throws
+        ' ArgumentException. The flag is read back by parsing its text, so that
         ' text must be "True" or "False".
-        If Not fillDataParameters Is Nothing Then
+        If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
             Fill(dataSet, fillDataParameters(0).Value.ToString(), fillDataParameters(1).Value.ToString(), _
                 Boolean.Parse(fillDataParameters(2).Value.ToString()))
         Else
@@ -281,7 +281,7 @@ Public Class vwDepartmentDataAdapter
     End Function
     Public Overridable Function FillPage(ByVal dataSet As vwDepartmentDataSet, _
         ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwDepartmentDataAdapter.FillPage
-        If Not fillDataParameters Is Nothing Then
+        If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
             FillPage(dataSet, fillDataParameters(0).Value.ToString(), fillDataParameters(1).Value.ToString(), _
                 Boolean.Parse(fillDataParameters(2).Value.ToString()), startRow, maxRows)
         Else

@@ -382,7 +382,7 @@ dataSet As vwHumidifierDataSet) As Int32 Implements IvwHumidifierDataAdapter.Fil
         ' Reuses the blnActive value left in the shared parameter by the last Fill, FillPage
         ' or GetRecordCount, or set by the caller through GetFillParameters. If the parameter
         ' array was never built, this throws ArgumentException.
-        If Not fillDataParameters Is Nothing Then
+        If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
             Fill(dataSet, Boolean.Parse(fillDataParameters(0).Value.ToString()))
         Else
             Throw New ArgumentException()
@@ -394,7 +394,7 @@ dataSet As vwHumidifierDataSet) As Int32 Implements IvwHumidifierDataAdapter.Fil
 dataSet As vwHumidifierDataSet,
 startRow As Integer,
 maxRows As Integer) As Int32 Implements IvwHumidifierDataAdapter.FillPage
-        If Not fillDataParameters Is Nothing Then
+        If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
             FillPage(dataSet, Boolean.Parse(fillDataParameters(0).Value.ToString()), startRow, maxRows)
         Else
             Throw New ArgumentException()

@@ -281,7 +281,7 @@ Public Class vwHumidifierByHumidifierNameDataAdapter
     ''' parameters exist yet.
     ''' </summary>
     Public Overridable Function Fill(ByVal dataSet As vwHumidifierByHumidifierNameDataSet) As Integer Implements IvwHumidifierByHumidifierNameDataAdapter.Fill
-        If (Not fillDataParameters Is Nothing) Then
+        If (Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing) Then
             Fill(dataSet, fillDataParameters(0).Value.ToString)
         Else
             Throw New ArgumentException
@@ -290,7 +290,7 @@ Public Class vwHumidifierByHumidifierNameDataAdapter
     End Function
 
     Public Overridable Function FillPage(ByVal dataSet As vwHumidifierByHumidifierNameDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwHumidifierByHumidifierNameDataAdapter.FillPage
-        If (Not fillDataParameters Is Nothing) Then
+        If (Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing) Then
             FillPage(dataSet, fillDataParameters(0).Value.ToString, startRow, maxRows)
         Else
             Throw New ArgumentException

@@ -391,7 +391,7 @@ Public Class vwLicensesDataAdapter
 
 	Public Overridable Overloads Function Fill(ByVal dataSet As vwLicensesDataSet) As Integer Implements IvwLicensesDataAdapter.Fill
 		' Needs a prior call that created the parameters; otherwise this throws ArgumentException.
-		If Not fillDataParameters Is Nothing Then
+		If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
 			Me.Fill(dataSet, fillDataParameters(0).Value.ToString(), fillDataParameters(1).Value.ToString())
 		Else
 			Throw New ArgumentException()
@@ -402,7 +402,7 @@ Public Class vwLicensesDataAdapter
 
 	Public Overridable Overloads Function FillPage(ByVal dataSet As vwLicensesDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwLicensesDataAdapter.FillPage
 		' Same requirement as the parameterless Fill: the parameters must already exist.
-		If Not fillDataParameters Is Nothing Then
+		If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
 			Me.FillPage(dataSet, fillDataParameters(0).Value.ToString(), fillDataParameters(1).Value.ToString(), startRow, maxRows)
 		Else
 			Throw New ArgumentException()

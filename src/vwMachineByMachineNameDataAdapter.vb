@@ -298,7 +298,7 @@ Private m_TopRowCount As Int32
 
         ' Reuses the name held in the cached fill parameter. This throws ArgumentException if
         ' no fill parameter array has been created yet.
-        If (Not (fillDataParameters) Is Nothing) Then
+        If (Not (fillDataParameters) Is Nothing AndAlso Not (fillDataParameters(0).Value) Is Nothing) Then
             Fill(dataSet, fillDataParameters(0).Value.ToString)
         Else
             Throw New ArgumentException()
@@ -311,7 +311,7 @@ Private m_TopRowCount As Int32
     ' -----------------------------------------------------------------
     Public Overridable Function FillPage(ByVal dataSet As vwMachineByMachineNameDataSet, ByVal startRow As Int32, ByVal maxRows As Int32) As Integer Implements IvwMachineByMachineNameDataAdapter.FillPage
 
-        If (Not (fillDataParameters) Is Nothing) Then
+        If (Not (fillDataParameters) Is Nothing AndAlso Not (fillDataParameters(0).Value) Is Nothing) Then
             FillPage(dataSet, fillDataParameters(0).Value.ToString, startRow, maxRows)
         Else
             Throw New ArgumentException()

@@ -309,7 +309,7 @@ Public Class vwMachineDataAdapter
 	End Function
 
 	Public Overridable Overloads Function Fill(ByVal dataSet As vwMachineDataSet) As Integer Implements IvwMachineDataAdapter.Fill
-		If Not (Me.fillDataParameters Is Nothing) Then
+		If Not (Me.fillDataParameters Is Nothing) AndAlso Not (Me.fillDataParameters(0).Value Is Nothing) Then
 			Me.Fill(dataSet, Boolean.Parse(Me.fillDataParameters(0).Value.ToString()))
 		Else
 			Throw New ArgumentException()
@@ -318,7 +318,7 @@ Public Class vwMachineDataAdapter
 	End Function
 
 	Public Overridable Overloads Function FillPage(ByVal dataSet As vwMachineDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwMachineDataAdapter.FillPage
-		If Not (Me.fillDataParameters Is Nothing) Then
+		If Not (Me.fillDataParameters Is Nothing) AndAlso Not (Me.fillDataParameters(0).Value Is Nothing) Then
 			Me.FillPage(dataSet, Boolean.Parse(Me.fillDataParameters(0).Value.ToString()), startRow, maxRows)
 		Else
 			Throw New ArgumentException()

@@ -278,7 +278,7 @@ End Function
 ''' parameter array exists yet, and a Nothing value fails on ToString.
 ''' </summary>
 Public Overridable Function Fill(ByVal dataSet As vwOutcomeByOutcomeNameDataSet) As Integer Implements IvwOutcomeByOutcomeNameDataAdapter.Fill
-	If Not fillDataParameters Is Nothing Then
+	If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
 		Fill(dataSet, fillDataParameters(0).Value.ToString())
 	Else
 		Throw (New ArgumentException())
@@ -287,7 +287,7 @@ Public Overridable Function Fill(ByVal dataSet As vwOutcomeByOutcomeNameDataSet)
 End Function
 
 Public Overloads Overridable Function FillPage(ByVal dataSet As vwOutcomeByOutcomeNameDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwOutcomeByOutcomeNameDataAdapter.FillPage
-	If Not fillDataParameters Is Nothing Then
+	If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
 		FillPage(dataSet, fillDataParameters(0).Value.ToString(), startRow, maxRows)
 	Else
 		Throw (New ArgumentException())

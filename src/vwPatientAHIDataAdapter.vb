@@ -383,7 +383,7 @@ Initialize()
     ''' into a Long through ToString and Long.Parse.
     ''' </summary>
     Public Overridable Overloads Function Fill(ByVal dataSet As vwPatientAHIDataSet) As Integer Implements IvwPatientAHIDataAdapter.Fill
-        If fillDataParameters Is Nothing Then
+        If fillDataParameters Is Nothing OrElse fillDataParameters(0).Value Is Nothing Then
             'throw exception - parameters set has not been define
             Throw New ArgumentException
         Else
@@ -397,7 +397,7 @@ Initialize()
     ''' parameter.
     ''' </summary>
     Public Overridable Overloads Function FillPage(ByVal dataSet As vwPatientAHIDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwPatientAHIDataAdapter.FillPage
-        If fillDataParameters Is Nothing Then
+        If fillDataParameters Is Nothing OrElse fillDataParameters(0).Value Is Nothing Then
             'throw exception - parameters set has not been define
             Throw New ArgumentException
         Else

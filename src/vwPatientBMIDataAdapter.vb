@@ -352,7 +352,7 @@ Public Class vwPatientBMIDataAdapter
     Public Overridable Function Fill(ByVal dataSet As vwPatientBMIDataSet) As Integer Implements IvwPatientBMIDataAdapter.Fill
         ' Reuses the patient ID held in the first fill parameter, and throws ArgumentException if
         ' none exists yet.
-        If Not (fillDataParameters Is Nothing) Then
+        If Not (fillDataParameters Is Nothing) AndAlso Not (fillDataParameters(0).Value Is Nothing) Then
             Fill(dataSet, Long.Parse(fillDataParameters(0).Value.ToString))
         Else
             Throw New System.ArgumentException()
@@ -364,7 +364,7 @@ Public Class vwPatientBMIDataAdapter
     ''' Generated from procedure
     '''</summary>
     Public Overridable Function FillPage(ByVal dataSet As vwPatientBMIDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwPatientBMIDataAdapter.FillPage
-        If Not (fillDataParameters Is Nothing) Then
+        If Not (fillDataParameters Is Nothing) AndAlso Not (fillDataParameters(0).Value Is Nothing) Then
             FillPage(dataSet, Long.Parse(fillDataParameters(0).Value.ToString), startRow, maxRows)
         Else
             Throw New System.ArgumentException()

@@ -267,7 +267,7 @@ Public Class vwPatientBerlinPosDataAdapter
     End Function
 
     Public Overridable Function Fill(ByVal dataSet As vwPatientBerlinPosDataSet) As Integer Implements IvwPatientBerlinPosDataAdapter.Fill
-        If Not fillDataParameters Is Nothing Then
+        If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
             Fill(dataSet, Int64.Parse(Me.fillDataParameters(0).Value.ToString))
         Else
             Throw New ArgumentException
@@ -276,7 +276,7 @@ Public Class vwPatientBerlinPosDataAdapter
     End Function
 
     Public Overridable Function FillPage(ByVal dataSet As vwPatientBerlinPosDataSet, ByVal startRow As Int32, ByVal maxRows As Int32) As Int32 Implements IvwPatientBerlinPosDataAdapter.FillPage
-        If Not fillDataParameters Is Nothing Then
+        If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
             FillPage(dataSet, Int64.Parse(Me.fillDataParameters(0).Value.ToString), startRow, maxRows)
         Else
             Throw New ArgumentException

@@ -357,7 +357,7 @@ Public Class vwPatientDataAdapter
 
     Public Overridable Function Fill(ByVal dataSet As vwPatientDataSet) As Integer Implements IvwPatientDataAdapter.Fill
 
-        If (Not fillDataParameters Is Nothing) Then
+        If (Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing) Then
             ' Values are read back as strings, and the flag round-trips through "True" or "False"
             ' via Boolean.Parse.
             Fill(dataSet, fillDataParameters(0).Value.ToString(), fillDataParameters(1).Value.ToString(), fillDataParameters(2).Value.ToString(), fillDataParameters(3).Value.ToString(), fillDataParameters(4).Value.ToString(), Boolean.Parse(fillDataParameters(5).Value.ToString()))
@@ -374,7 +374,7 @@ Public Class vwPatientDataAdapter
     Public Overridable Function FillPage(ByVal dataSet As vwPatientDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwPatientDataAdapter.FillPage
 
 
-        If (Not fillDataParameters Is Nothing) Then
+        If (Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing) Then
             FillPage(dataSet, fillDataParameters(0).Value.ToString(), fillDataParameters(1).Value.ToString(), fillDataParameters(2).Value.ToString(), fillDataParameters(3).Value.ToString(), fillDataParameters(4).Value.ToString(), Boolean.Parse(fillDataParameters(5).Value.ToString()), startRow, maxRows)
         Else
             Throw New ArgumentException()

@@ -364,7 +364,7 @@ End If
 End Function 
 
 Overridable Overloads Function Fill(ByVal dataSet As vwPatientESSDataSet) As Integer Implements IvwPatientESSDataAdapter.Fill
-If Not fillDataParameters Is Nothing Then
+If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
 ' Reuses the patient ID held in the fill parameters. If those parameters were
 ' never created, ArgumentException is thrown.
 Fill(dataSet, Long.Parse(fillDataParameters(0).Value.ToString()))
@@ -377,7 +377,7 @@ Return 0
 End Function 
 
 Overridable Overloads Function FillPage(ByVal dataSet As vwPatientESSDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwPatientESSDataAdapter.FillPage
-If Not fillDataParameters Is Nothing Then
+If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
 FillPage(dataSet, Long.Parse(fillDataParameters(0).Value.ToString()), startRow, maxRows)
 
 Else

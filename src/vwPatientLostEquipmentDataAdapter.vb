@@ -327,7 +327,7 @@ Public Class vwPatientLostEquipmentDataAdapter
 
         ' strongly typed Fill method. used by objects
         Public Overridable Function Fill(ByVal dataSet As vwPatientLostEquipmentDataSet ) As Integer Implements IvwPatientLostEquipmentDataAdapter.Fill
-            If Not fillDataParameters is nothing Then
+            If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
                 ' Reuses the date held in the fill parameters, round-tripped through its string
                 ' form and parsed with the current culture; if no date-taking call has built the
                 ' array, an ArgumentException is thrown.
@@ -340,7 +340,7 @@ Public Class vwPatientLostEquipmentDataAdapter
 
         ' strongly typed Fill page method. used by objects
         Public Overridable Function FillPage(ByVal dataSet As vwPatientLostEquipmentDataSet, ByVal startRow as Integer, ByVal maxRows as Integer) As Integer Implements IvwPatientLostEquipmentDataAdapter.FillPage
-            If Not fillDataParameters is nothing Then
+            If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
                 FillPage(dataSet, Date.Parse(fillDataParameters(0).Value.ToString), startRow, maxRows)
             Else
                 Throw New ArgumentException()

@@ -401,7 +401,7 @@ Public Class vwPatientStageByPatientIDDataAdapter
 
     Public Overridable Function Fill(ByVal dataSet As vwPatientStageByPatientIDDataSet) As Integer Implements IvwPatientStageByPatientIDDataAdapter.Fill
 
-        If Not fillDataParameters Is Nothing Then
+        If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
             Return Fill(dataSet, Int32.Parse(fillDataParameters(0).Value.ToString()))
         Else
             Throw New ArgumentException()
@@ -413,7 +413,7 @@ Public Class vwPatientStageByPatientIDDataAdapter
 
     Public Overridable Function FillPage(ByVal dataSet As vwPatientStageByPatientIDDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwPatientStageByPatientIDDataAdapter.FillPage
 
-        If Not fillDataParameters Is Nothing Then
+        If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
             FillPage(dataSet, Int32.Parse(fillDataParameters(0).Value.ToString()), startRow, maxRows)
         Else
             Throw New ArgumentException()

@@ -432,7 +432,7 @@ Public Class vwPatientTherapyInfoDataAdapter
     ''' GetFillParameters call.
     ''' </summary>
     Public Overridable Overloads Function Fill(ByVal dataSet As vwPatientTherapyInfoDataSet) As Integer Implements IvwPatientTherapyInfoDataAdapter.Fill
-        If Not Me.fillDataParameters Is Nothing Then
+        If Not Me.fillDataParameters Is Nothing AndAlso Not Me.fillDataParameters(0).Value Is Nothing Then
             Fill(dataSet, Int64.Parse(Me.fillDataParameters(0).Value.ToString))
         Else
             Throw New ArgumentException
@@ -446,7 +446,7 @@ Public Class vwPatientTherapyInfoDataAdapter
     ''' ArgumentException is thrown if there is none.
     ''' </summary>
     Public Overridable Overloads Function FillPage(ByVal dataSet As vwPatientTherapyInfoDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwPatientTherapyInfoDataAdapter.FillPage
-        If Not Me.fillDataParameters Is Nothing Then
+        If Not Me.fillDataParameters Is Nothing AndAlso Not Me.fillDataParameters(0).Value Is Nothing Then
             FillPage(dataSet, Int64.Parse(Me.fillDataParameters(0).Value.ToString), startRow, maxRows)
         Else
             Throw New ArgumentException

@@ -256,7 +256,7 @@ Public Class vwPostcodesDataAdapter
 	''' </summary>
 	Overridable Public Function Fill(dataSet As vwPostcodesDataSet) As Integer Implements IvwPostcodesDataAdapter.Fill
 		Dim strPostcodeNumber As String
-		If fillDataParameters IsNot Nothing Then
+		If fillDataParameters IsNot Nothing AndAlso fillDataParameters(0).Value IsNot Nothing Then
         	strPostcodeNumber = fillDataParameters(0).Value.ToString()
 			Fill(dataSet, strPostcodeNumber)
 		Else
@@ -267,7 +267,7 @@ Public Class vwPostcodesDataAdapter
 	
     Overridable Public Function FillPage(ByVal dataSet As vwPostcodesDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwPostcodesDataAdapter.FillPage
 		Dim strPostcodeNumber As String
-		If fillDataParameters IsNot Nothing Then
+		If fillDataParameters IsNot Nothing AndAlso fillDataParameters(0).Value IsNot Nothing Then
         	strPostcodeNumber = fillDataParameters(0).Value.ToString()
 			FillPage(dataSet, strPostcodeNumber, startRow, maxRows)
 		Else

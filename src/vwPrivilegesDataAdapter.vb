@@ -305,7 +305,7 @@ Public Class vwPrivilegesDataAdapter
     ''' parameters exist yet.
     ''' </summary>
     Public Overridable Function Fill(ByVal dataSet As DeKlaritPatientTracking.vwPrivilegesDataSet) As Integer Implements IvwPrivilegesDataAdapter.Fill
-        If Not (fillDataParameters Is Nothing) Then
+        If Not (fillDataParameters Is Nothing) AndAlso Not (fillDataParameters(0).Value Is Nothing) Then
             Fill(dataSet, fillDataParameters(0).Value.ToString())
         Else
             Throw New ArgumentException()
@@ -314,7 +314,7 @@ Public Class vwPrivilegesDataAdapter
     End Function
 
     Public Overridable Function FillPage(ByVal dataSet As DeKlaritPatientTracking.vwPrivilegesDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwPrivilegesDataAdapter.FillPage
-        If Not (fillDataParameters Is Nothing) Then
+        If Not (fillDataParameters Is Nothing) AndAlso Not (fillDataParameters(0).Value Is Nothing) Then
             FillPage(dataSet, fillDataParameters(0).Value.ToString(), startRow, maxRows)
         Else
             Throw New ArgumentException()

@@ -264,7 +264,7 @@ Public Class vwSiteDataAdapter
     ''' ArgumentException if no parameters exist yet, and both values must have been set.
     ''' </summary>
     Public Overridable Function Fill(ByVal dataSet As vwSiteDataSet) As Integer Implements IvwSiteDataAdapter.Fill
-        If fillDataParameters IsNot Nothing Then
+        If fillDataParameters IsNot Nothing AndAlso fillDataParameters(0).Value IsNot Nothing Then
             Me.Fill(dataSet, fillDataParameters(0).Value.ToString, Boolean.Parse(fillDataParameters(1).Value.ToString))
         Else
             Throw New ArgumentException
@@ -275,7 +275,7 @@ Public Class vwSiteDataAdapter
     ''' Same rule as Fill: the stored parameter values are reused and must already be set.
     ''' </summary>
     Public Overridable Function FillPage(ByVal dataSet As vwSiteDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwSiteDataAdapter.FillPage
-        If fillDataParameters IsNot Nothing Then
+        If fillDataParameters IsNot Nothing AndAlso fillDataParameters(0).Value IsNot Nothing Then
             Me.FillPage(dataSet, fillDataParameters(0).Value.ToString, Boolean.Parse(fillDataParameters(1).Value.ToString), startRow, maxRows)
         Else
             Throw New ArgumentException

@@ -387,10 +387,8 @@ Public Class vwStageByStageDescriptionDataAdapter
     Public Overridable Function Fill(ByVal dataSet As vwStageByStageDescriptionDataSet) As Integer Implements IvwStageByStageDescriptionDataAdapter.Fill
         ' We're using the parameters in the Command object (rather than passed in):
         '--------------------------------------------------------------------------
-        If (fillDataParameters IsNot Nothing) Then
-            ' Reuses the description stored in the first fill parameter. If the array exists but
-            ' no value was ever stored, Value is Nothing and ToString raises
-            ' NullReferenceException.
+        If (fillDataParameters IsNot Nothing AndAlso fillDataParameters(0).Value IsNot Nothing) Then
+            ' Reuses the description stored in the first fill parameter.
             Fill(dataSet, fillDataParameters(0).Value.ToString)
             ' Initialization is handled by that overloaded method call
         Else
@@ -402,7 +400,7 @@ Public Class vwStageByStageDescriptionDataAdapter
     Public Overridable Function FillPage(ByVal dataSet As vwStageByStageDescriptionDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwStageByStageDescriptionDataAdapter.FillPage
         ' We're using the parameters in the Command object (rather than passed in):
         '--------------------------------------------------------------------------
-        If (fillDataParameters IsNot Nothing) Then
+        If (fillDataParameters IsNot Nothing AndAlso fillDataParameters(0).Value IsNot Nothing) Then
             FillPage(dataSet, fillDataParameters(0).Value.ToString, startRow, maxRows)
             ' Initialization is handled by that overloaded method call
         Else

@@ -329,7 +329,7 @@ Public Class vwStageDataAdapter
 	''' is read through ToString. ArgumentException is thrown when no parameters exist.
 	''' </summary>
 	Public Overloads Overridable Function Fill(ByVal dataSet as vwStageDataSet) As Integer Implements IvwStageDataAdapter.Fill
-	  If Not (fillDataParameters Is Nothing) Then
+	  If Not (fillDataParameters Is Nothing) AndAlso Not (fillDataParameters(0).Value Is Nothing) Then
          Fill(dataSet, fillDataParameters(0).Value.ToString(), Boolean.Parse(fillDataParameters(1).Value.ToString()))
    	  else
         Throw New ArgumentException()
@@ -338,7 +338,7 @@ Public Class vwStageDataAdapter
 	End Function
 
 	Public Overloads Overridable Function FillPage(ByVal dataSet As vwStageDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwStageDataAdapter.FillPage
-  	  If Not (fillDataParameters Is Nothing) Then
+  	  If Not (fillDataParameters Is Nothing) AndAlso Not (fillDataParameters(0).Value Is Nothing) Then
          FillPage(dataSet, fillDataParameters(0).Value.ToString(), Boolean.Parse(fillDataParameters(1).Value.ToString()), startRow, maxRows)
    	  else
         Throw New ArgumentException()

@@ -268,7 +268,7 @@ Private daCurrentTransaction As IDbTransaction
      '/-------------------------------------------------------------------/ 
 	Public Overridable Overloads Function Fill(ByVal dataSet As vwStatusDataSet) As Integer Implements IvwStatusDataAdapter.Fill
 
-		If Not fillDataParameters Is Nothing Then
+		If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
 			' Reuses the search text from the last typed Fill. Throws ArgumentException if no
 			' search text was ever supplied.
 			Me.Fill(dataSet, fillDataParameters(0).Value.ToString())
@@ -282,7 +282,7 @@ Private daCurrentTransaction As IDbTransaction
   '/-------------------------------------------------------------------/ 
 	Public Overridable Overloads Function FillPage(ByVal dataSet As vwStatusDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwStatusDataAdapter.FillPage
 
-		If Not fillDataParameters Is Nothing Then
+		If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
 			Me.FillPage(dataSet, fillDataParameters(0).Value.ToString(), startRow, maxRows)
 		Else
 			Throw New ArgumentException()

@@ -231,7 +231,7 @@ Public Class vwSuburbsDataAdapter
     End Function
 
     Public Overridable Function Fill(ByVal dataSet As Global.DeKlaritPatientTracking.vwSuburbsDataSet) As Integer Implements IvwSuburbsDataAdapter.Fill
-        If (Not (Me.fillDataParameters) Is Nothing) Then
+        If (Not (Me.fillDataParameters) Is Nothing AndAlso Not (Me.fillDataParameters(0).Value) Is Nothing) Then
             Fill(dataSet, fillDataParameters(0).Value.ToString)
         Else
             Throw New System.ArgumentException
@@ -240,7 +240,7 @@ Public Class vwSuburbsDataAdapter
     End Function
 
     Public Overridable Function FillPage(ByVal dataSet As vwSuburbsDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwSuburbsDataAdapter.FillPage
-        If (Not (Me.fillDataParameters) Is Nothing) Then
+        If (Not (Me.fillDataParameters) Is Nothing AndAlso Not (Me.fillDataParameters(0).Value) Is Nothing) Then
             FillPage(dataSet, fillDataParameters(0).Value.ToString, startRow, maxRows)
         Else
             Throw New System.ArgumentException

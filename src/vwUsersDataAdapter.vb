@@ -394,7 +394,7 @@ Public Class vwUsersDataAdapter
 	End Function
 
 	Public Overridable Overloads Function Fill(ByVal dataSet As vwUsersDataSet) As Integer Implements IvwUsersDataAdapter.Fill
-		If (Me.fillDataParameters IsNot Nothing) Then
+		If (Me.fillDataParameters IsNot Nothing AndAlso Me.fillDataParameters(0).Value IsNot Nothing) Then
 			' The stored value is a Boolean, so ToString yields "True" or "False", which
 			' Boolean.Parse accepts.
 			Fill(dataSet, Me.fillDataParameters(0).Value.ToString(), Me.fillDataParameters(1).Value.ToString(), Boolean.Parse(Me.fillDataParameters(2).Value.ToString()))
@@ -408,7 +408,7 @@ Public Class vwUsersDataAdapter
 	End Function
 
 	Public Overridable Overloads Function FillPage(ByVal dataSet As vwUsersDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwUsersDataAdapter.FillPage
-		If (Me.fillDataParameters IsNot Nothing) Then
+		If (Me.fillDataParameters IsNot Nothing AndAlso Me.fillDataParameters(0).Value IsNot Nothing) Then
 			FillPage(dataSet, Me.fillDataParameters(0).Value.ToString(), Me.fillDataParameters(1).Value.ToString(), Boolean.Parse(Me.fillDataParameters(2).Value.ToString()), startRow, maxRows)
 		Else
 			Throw New ArgumentException

@@ -331,7 +331,7 @@ Public Class vwcContactsDataAdapter
     ' <summary>Fills the dataset using the request parameters.</summary>
     Public Overridable Function Fill(ByVal dataSet As vwcContactsDataSet) As Integer Implements IvwcContactsDataAdapter.Fill
         ' Uses the company id from an earlier call; with none set up, it throws ArgumentException.
-        If Not fillDataParameters Is Nothing Then
+        If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
             Fill(dataSet, Int64.Parse(fillDataParameters(0).Value.ToString))
         Else
             Throw New ArgumentException
@@ -341,7 +341,7 @@ Public Class vwcContactsDataAdapter
 
     ' <summary>Fills a page using the request parameters.</summary>
     Public Overridable Function FillPage(ByVal dataSet As vwcContactsDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwcContactsDataAdapter.FillPage
-        If Not fillDataParameters Is Nothing Then
+        If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
             FillPage(dataSet, Int64.Parse(fillDataParameters(0).Value.ToString), startRow, maxRows)
         Else
             Throw New ArgumentException

@@ -159,7 +159,7 @@ Public Class xAddressTypesDataAdapter
         ) As Integer Implements IxAddressTypesDataAdapter.Fill
 
     ' Try and fill the  data set parameters, which may fail if the data set definion contains pasaing parameters.
-    If fillDataParameters IsNot Nothing Then
+    If fillDataParameters IsNot Nothing AndAlso fillDataParameters(0).Value IsNot Nothing Then
 
       ' After GetFillParameters has been called, this overload loads only the record whose key is
       ' in the first parameter's Value. That Value must be set, because its text is parsed as a

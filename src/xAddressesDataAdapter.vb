@@ -482,8 +482,8 @@ Public Class xAddressesDataAdapter
   ''' ...</param>
   Public Overridable Function Fill(ByVal dataSet As xAddressesDataSet) As Integer Implements IxAddressesDataAdapter.Fill
     ' Once GetFillParameters has been called, this overload fills by the AddressID in that
-    ' parameter. Its Value must be set to a number first, or the parse throws.
-    If Not fillDataParameters Is Nothing Then
+    ' parameter, when its Value is set; that Value must be a number, or the parse throws.
+    If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
       Fill(dataSet, Long.Parse(fillDataParameters(0).Value.ToString()))
     Else
       Try

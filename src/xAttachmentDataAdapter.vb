@@ -140,8 +140,8 @@ Public Class xAttachmentDataAdapter
 
 	Overridable Overloads Function Fill(ByVal dataSet As xAttachmentDataSet) As Integer Implements IxAttachmentDataAdapter.Fill
 		' Once GetFillParameters has been called, this overload loads only the record whose id is
-		' in that parameter's Value instead of every row. That Value must be set before the call.
-		If Not (fillDataParameters Is Nothing) Then
+		' in that parameter's Value instead of every row, when that Value is set.
+		If Not (fillDataParameters Is Nothing) AndAlso Not (fillDataParameters(0).Value Is Nothing) Then
 			Fill(dataSet, long.Parse(fillDataParameters(0).Value.ToString()))
 		Else
 			Try

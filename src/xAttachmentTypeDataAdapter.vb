@@ -139,7 +139,7 @@ Public Class xAttachmentTypeDataAdapter
     End Function
 
     Public Overridable Overloads Function Fill(ByVal dataSet As xAttachmentTypeDataSet) As Integer Implements IxAttachmentTypeDataAdapter.Fill
-        If Not fillDataParameters Is Nothing Then
+        If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
             ' GetFillParameters creates this parameter, and the caller must set its Value to an ID
             ' before calling Fill. The value is parsed from its string form as Int64.
             Fill(dataSet, Int64.Parse(fillDataParameters(0).Value.ToString))

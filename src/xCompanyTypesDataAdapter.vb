@@ -143,9 +143,9 @@ Public Class xCompanyTypesDataAdapter
   End Function ' Fill
 
   Public Overridable Function Fill(ByVal dataSet As xCompanyTypesDataSet) As Integer Implements IxCompanyTypesDataAdapter.Fill
-      If Not fillDataParameters Is Nothing Then
-          ' Once GetFillParameters has been called, Fill loads only the row whose ID is in
-          ' parameter 0. Its Value must convert to text that parses as a Long, or this throws.
+      If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
+          ' Once GetFillParameters has been called and a value set, Fill loads only the row whose ID
+          ' is in parameter 0. Its Value must convert to text that parses as a Long, or this throws.
           Return Me.Fill(dataSet, Long.Parse(fillDataParameters(0).Value.ToString()))
       End If
       Try

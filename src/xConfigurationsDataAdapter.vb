@@ -87,9 +87,9 @@ End Function
 
 ' Fills a ConfigurationsDataSet
    Public Overridable Function Fill(ByVal dataSet As xConfigurationsDataSet) As Integer Implements IxConfigurationsDataAdapter.Fill
-	' After GetFillParameters, Fill loads only the key in the parameter's Value. That Value
-	' must be set first, because ToString is called on it.
-	If Not fillDataParameters is Nothing Then
+	' After GetFillParameters, Fill loads only the key in the parameter's Value, when it is
+	' set.
+	If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
 		Fill(dataSet,fillDataParameters(0).Value.ToString)      'this calls the primary-key Fill method
 	Else
 	Try

@@ -140,9 +140,9 @@ Public Class xContactsDataAdapter
 
 
 	Public Overridable Function Fill(ByVal dataSet As xContactsDataSet) As Integer Implements IxContactsDataAdapter.Fill
-		If Not fillDataParameters Is Nothing Then
-			' This branch runs only after GetFillParameters was called. The first parameter's
-			' Value must then hold a number, because a Nothing value or non-numeric text throws. A
+		If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
+			' This branch runs only after GetFillParameters was called and its first Value set. That
+			' Value must hold a number, because non-numeric text throws. A
 			' missing contact throws xContactsNotFoundException.
 			Fill(dataSet, Int64.Parse(fillDataParameters(0).Value.ToString()))
 		Else

@@ -288,8 +288,8 @@ Public Class xCountriesDataAdapter
 
         ' Once GetFillParameters has been called, Fill loads only the country whose ID is in
         ' that parameter's Value, and it throws xCountriesNotFoundException if that ID is
-        ' absent. The caller must set Value first: Nothing there makes ToString throw.
-        If Not fillDataParameters Is Nothing Then
+        ' absent. Without a Value every country is loaded.
+        If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
             ' Optimized path, if we've cached the data params
             Fill(dataSet, Long.Parse(fillDataParameters(0).Value.ToString()))
         Else

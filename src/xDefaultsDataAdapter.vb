@@ -112,9 +112,9 @@ Public Class xDefaultsDataAdapter
         Return 0
     End Function
     Public Overridable Function Fill(ByVal dataSet As xDefaultsDataSet) As Integer Implements IxDefaultsDataAdapter.Fill
-        ' Once GetFillParameters has been called, every Fill of a typed dataset loads by ID.
-        ' The parameter's Value must be set, because its text is parsed as a Long.
-        If (Not fillDataParameters Is Nothing) Then
+        ' Once GetFillParameters has been called and its Value set, every Fill of a typed dataset
+        ' loads by ID. Its text is parsed as a Long.
+        If (Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing) Then
             Fill(dataSet, Long.Parse(fillDataParameters(0).Value.ToString))
         Else
             Try

@@ -151,7 +151,7 @@ Public Class xErrorLoggingDataAdapter
     Public Overridable Function Fill(ByVal dataSet As xErrorLoggingDataSet) As Integer Implements IxErrorLoggingDataAdapter.Fill
         ' After GetFillParameters, Fill loads a single entry, so fillDataParameters(0).Value must
         ' hold a LogId first. An unknown LogId raises xErrorLoggingNotFoundException.
-        If Not (fillDataParameters Is Nothing) Then
+        If Not (fillDataParameters Is Nothing) AndAlso Not (fillDataParameters(0).Value Is Nothing) Then
             Me.Fill(dataSet, Long.Parse(fillDataParameters(0).Value.ToString()))
         Else
             Try

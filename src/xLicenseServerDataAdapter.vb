@@ -146,8 +146,8 @@ Public Class xLicenseServerDataAdapter
 
     Public Overridable Function Fill(ByVal dataSet As xLicenseServerDataSet) As Integer Implements IxLicenseServerDataAdapter.Fill
         ' Once GetFillParameters has created the parameters, this overload fills only the row
-        ' whose key is in the first parameter, instead of every row.
-        If ((Not (fillDataParameters) Is Nothing)) Then
+        ' whose key is in the first parameter, when it is set, instead of every row.
+        If ((Not (fillDataParameters) Is Nothing AndAlso Not (fillDataParameters(0).Value) Is Nothing)) Then
             Fill(dataSet, fillDataParameters(0).Value.ToString())
         Else
             Try

@@ -150,9 +150,9 @@ Public Class xLicensesDataAdapter
 	
 	Overridable Overloads Function Fill(ByVal dataSet as xLicensesDataSet) As Integer Implements IxLicensesDataAdapter.Fill
 		' Fill data by primary key if parameters are provided
-		If Not fillDataParameters Is Nothing Then
-			' Once GetFillParameters has created the parameter, Fill loads only the key in its
-			' Value and throws if that key is missing.
+		If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
+			' Once GetFillParameters has created the parameter and its Value is set, Fill loads only
+			' that key and throws if that key is missing.
 			Fill(dataSet, fillDataParameters(0).Value.ToString)
 		Else
 			' Get records

@@ -161,10 +161,10 @@ Public Class xPostcodesDataAdapter
 
   Public Overloads Overridable Function Fill(ByVal dataSet As xPostcodesDataSet) _
                                     As Int32 Implements IxPostcodesDataAdapter.Fill
-    ' After GetFillParameters has been called, Fill loads only the record whose PostcodeID is in
-    ' the first parameter, and throws xPostcodesNotFoundException if there is none. Otherwise
+    ' After GetFillParameters has been called and a value set, Fill loads only the record whose
+    ' PostcodeID is in the first parameter, and throws xPostcodesNotFoundException if there is none. Otherwise
     ' every row is loaded.
-    If fillDataParameters IsNot Nothing Then
+    If fillDataParameters IsNot Nothing AndAlso fillDataParameters(0).Value IsNot Nothing Then
       Fill(dataSet, Int64.Parse(fillDataParameters(0).Value.ToString()))
     Else
       Try

@@ -95,10 +95,10 @@ Public Class xPrivilegesDataAdapter
     End Function
 
     Public Overridable Function Fill(ByVal dataSet As xPrivilegesDataSet) As Integer Implements IxPrivilegesDataAdapter.Fill
-        ' Once GetFillParameters has been called, this overload loads the single privilege
-        ' whose ID is in parameter 0. The value must parse as a Long, and a missing row raises
+        ' Once GetFillParameters has been called and a value set, this overload loads the single
+        ' privilege whose ID is in parameter 0. The value must parse as a Long, and a missing row raises
         ' xPrivilegesNotFoundException.
-        If Not fillDataParameters Is Nothing Then
+        If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
             Fill(dataSet, Long.Parse(fillDataParameters(0).Value.ToString))
         Else
             Try

@@ -118,8 +118,8 @@ Public Class xSalutationDataAdapter
 
   Public Overridable Overloads Function Fill(ByVal dataSet As xSalutationDataSet) As Integer Implements IxSalutationDataAdapter.Fill
     ' After GetFillParameters has been called, Fill loads the single row whose SalutationID is
-    ' the parameter's Value. That Value must be set and parse as Long.
-    If (Not (fillDataParameters) Is Nothing) Then
+    ' the parameter's Value, when it is set. That Value must parse as Long.
+    If (Not (fillDataParameters) Is Nothing AndAlso Not (fillDataParameters(0).Value) Is Nothing) Then
       Fill(dataSet, Long.Parse(fillDataParameters(0).Value.ToString))
     Else
       Try

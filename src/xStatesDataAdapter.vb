@@ -160,9 +160,9 @@ Implements IDataAdapter, IxStatesDataAdapter
   ''' Fill will load the first page that has not been loaded yet
 	''' </SUMMARY>
 	Public Overridable Function Fill(ByVal dataSet As xStatesDataSet) As Integer Implements IxStatesDataAdapter.Fill
-    If Not fillDataParameters Is Nothing Then
+    If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
       ' After GetFillParameters, the caller's StateID value is parsed from its string form and one
-      ' state is loaded. That value must therefore be set to a number before Fill.
+      ' state is loaded, when that value is set. It must be a number.
       Fill(dataSet, Int64.Parse(fillDataParameters(0).Value.ToString))
     Else
       Try

@@ -107,9 +107,9 @@ Public Class xStatusDataAdapter
 
 	Public Overridable Function Fill(dataSet As xStatusDataSet) As Integer Implements IxStatusDataAdapter.Fill
 		' Once GetFillParameters has been called, this overload loads only the row whose StatusID
-		' is in parameter 0. The Value must be set to a number. A missing row throws
+		' is in parameter 0, when its Value is set. That Value must be a number. A missing row throws
 		' xStatusNotFoundException.
-		If fillDataParameters IsNot Nothing Then
+		If fillDataParameters IsNot Nothing AndAlso fillDataParameters(0).Value IsNot Nothing Then
 			Fill(dataSet, Long.Parse(fillDataParameters(0).Value.ToString()))
 			Return 0
 		End If

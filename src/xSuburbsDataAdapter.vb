@@ -140,9 +140,9 @@ Public Class xSuburbsDataAdapter
 
 	Overridable Function Fill(ByVal dataSet As xSuburbsDataSet) As Integer Implements IxSuburbsDataAdapter.Fill
 
-		' Once GetFillParameters has been called, Fill loads only the suburb whose key is in
-		' that parameter. Its value must parse as Int64.
-		If Not (fillDataParameters Is Nothing) Then
+		' Once GetFillParameters has been called and a value set, Fill loads only the suburb whose
+		' key is in that parameter. Its value must parse as Int64.
+		If Not (fillDataParameters Is Nothing) AndAlso Not (fillDataParameters(0).Value Is Nothing) Then
 			Fill(dataSet, Int64.Parse(fillDataParameters(0).Value.ToString))
 		Else
 			Try

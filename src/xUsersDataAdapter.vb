@@ -124,7 +124,7 @@ Public Class xUsersDataAdapter
     End Function
 
     Public Overridable Overloads Function Fill(ByVal dataSet As xUsersDataSet) As Integer Implements IxUsersDataAdapter.Fill
-        If (Not fillDataParameters Is Nothing) Then
+        If (Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing) Then
             Fill(dataSet, _
                  Long.Parse(fillDataParameters(0).Value.ToString))
         Else
