@@ -186,12 +186,11 @@ Public Class sAttachmentDataAdapter
 
 
     Private Sub SetFillParameters(ByVal intForeignID As Int32)
-        ' The value is written only when the array is created here. If the array already exists,
-        ' its current value is kept.
+        ' The array is created here on first use, and every call writes its value.
         If fillDataParameters Is Nothing Then
             GetFillParameters()
-            fillDataParameters(0).Value = intForeignID
         End If
+        fillDataParameters(0).Value = intForeignID
     End Sub
 
 

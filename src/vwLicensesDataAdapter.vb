@@ -207,17 +207,17 @@ Public Class vwLicensesDataAdapter
 	End Function
 
 	''' <summary>
-	''' Values are stored only when the array does not exist yet. Once it exists, later calls leave
-	''' the first values in place, and the parameterless Fill and FillPage reuse those.
+	''' The array is created on first use, and every call stores its values; the parameterless
+	''' Fill and FillPage reuse the latest ones.
 	''' </summary>
 	Private Sub SetFillParameters(ByVal strKey As String, ByVal strValue As String)
 		If fillDataParameters Is Nothing Then
 			' initialize array of parameters 
 			Me.GetFillParameters()
-			' assign passed parameters
-			fillDataParameters(0).Value = strKey
-			fillDataParameters(1).Value = strValue
 		End If
+		' assign passed parameters
+		fillDataParameters(0).Value = strKey
+		fillDataParameters(1).Value = strValue
 	End Sub
 
 

@@ -217,12 +217,11 @@ Public Class vwPatientLostEquipmentDataAdapter
             ' Data Access Block does not specify a dbtype for those types, so we can simple pass them
             ' as arguments.
             if fillDataParameters Is Nothing then
-                ' The date is stored only when the array is first built; once it exists, later
-                ' calls leave the earlier value in place, and that stored value is what the
-                ' dataset-only Fill and FillPage read back.
                 GetFillParameters()
-                fillDataParameters(0).Value=dCurrentDate
             End If
+            ' The latest date is stored, and that stored value is what the dataset-only Fill and
+            ' FillPage read back.
+            fillDataParameters(0).Value=dCurrentDate
         End Sub
 
         ' strongly typed Fill method. used by stored procs and other DA's

@@ -115,9 +115,9 @@ Public Class vwSiteDataAdapter
     Private Sub SetFillParameters(ByVal strSiteDescription As String, ByVal boolIsActive As Boolean)
         If fillDataParameters Is Nothing Then
             GetFillParameters()
-            fillDataParameters(0).Value = strSiteDescription
-            fillDataParameters(1).Value = boolIsActive
         End If
+        fillDataParameters(0).Value = strSiteDescription
+        fillDataParameters(1).Value = boolIsActive
     End Sub
     Private strSite As String
     Private boolIsA As Boolean

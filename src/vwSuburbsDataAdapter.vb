@@ -130,8 +130,8 @@ Public Class vwSuburbsDataAdapter
     Private Sub SetFillParameters(ByVal strSuburb As String)
         If (Me.fillDataParameters Is Nothing) Then
             Me.GetFillParameters()
-            Me.fillDataParameters(0).Value = CType(strSuburb, String)
         End If
+        Me.fillDataParameters(0).Value = CType(strSuburb, String)
     End Sub
 
     Public Overridable Function Fill(ByVal dataSet As vwSuburbsDataSet, ByVal strSuburb As String) As Integer Implements IvwSuburbsDataAdapter.Fill

@@ -218,16 +218,13 @@ Public Class vwUsersDataAdapter
 		If (Me.fillDataParameters Is Nothing) Then
 			' Get the array of parameters
 			Me.GetFillParameters()
-
-			' Values are stored only when the array does not exist yet. Later calls with other
-			' arguments leave the stored values unchanged, so the parameterless Fill and
-			' FillPage overloads replay the first criteria. The query itself uses the
-			' AV8/AV9/AV10 fields.
-			Me.fillDataParameters(0).Value = CObj(strName)
-			Me.fillDataParameters(1).Value = CObj(strDescription)
-			Me.fillDataParameters(2).Value = CObj(blnIsActive)
-
 		End If
+
+		' Every call stores its values, so the parameterless Fill and FillPage overloads replay
+		' the latest criteria. The query itself uses the AV8/AV9/AV10 fields.
+		Me.fillDataParameters(0).Value = CObj(strName)
+		Me.fillDataParameters(1).Value = CObj(strDescription)
+		Me.fillDataParameters(2).Value = CObj(blnIsActive)
 	End Sub
 
 	' ------------------
