@@ -337,7 +337,7 @@ Public Class vwAddressTypesDataAdapter
 	End Function
 
 	Public Overridable Function FillPage(ByVal dataSet As System.Data.DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwAddressTypesDataAdapter.FillPage
-		vwAddressTypesSet = CType(dataSet, vwAddressTypesDataSet)
+		vwAddressTypesSet = TryCast(dataSet, vwAddressTypesDataSet)
 		If Not (vwAddressTypesSet Is Nothing) Then
 			Return FillPage(vwAddressTypesSet, startRow, maxRows)
 		Else

@@ -265,11 +265,11 @@ Public Class vwAttachmentDataAdapter
 
 
     ''' <summary>
-    ''' Only a vwAttachmentDataSet is accepted. CType throws InvalidCastException for any other
-    ''' DataSet type.
+    ''' A DataSet of any other type than vwAttachmentDataSet is filled through a typed copy that
+    ''' is merged into it.
     ''' </summary>
     Public Overridable Overloads Function Fill(ByVal dataSet As System.Data.DataSet) As Integer Implements IDataAdapter.Fill, IvwAttachmentDataAdapter.Fill
-        vwAttachmentSet = CType(dataSet, vwAttachmentDataSet)
+        vwAttachmentSet = TryCast(dataSet, vwAttachmentDataSet)
         If vwAttachmentSet Is Nothing Then
             vwAttachmentSet = New vwAttachmentDataSet()
             Me.Fill(vwAttachmentSet)
@@ -280,7 +280,7 @@ Public Class vwAttachmentDataAdapter
     End Function
 
     Public Overridable Overloads Function FillPage(ByVal dataSet As System.Data.DataSet, startRow As Integer, maxRows As Integer) As Integer Implements IvwAttachmentDataAdapter.FillPage
-        vwAttachmentSet = CType(dataSet, vwAttachmentDataSet)
+        vwAttachmentSet = TryCast(dataSet, vwAttachmentDataSet)
         If vwAttachmentSet Is Nothing Then
             vwAttachmentSet = New vwAttachmentDataSet()
             Me.FillPage(vwAttachmentSet, startRow, maxRows)

@@ -374,10 +374,11 @@ Public Class vwConfigurationsDataAdapter
     End Function
 
     ''' <summary>
-    ''' CType throws InvalidCastException for a DataSet that is not a vwConfigurationsDataSet.
+    ''' A DataSet that is not a vwConfigurationsDataSet is filled through a typed copy that is
+    ''' merged into it.
     ''' </summary>
     Public Overridable Overloads Function Fill(ByVal dataSet As System.Data.DataSet) As Integer Implements System.Data.IDataAdapter.Fill, IvwConfigurationsDataAdapter.Fill
-        vwConfigurationsSet = CType(dataSet, DeKlaritPatientTracking.vwConfigurationsDataSet)
+        vwConfigurationsSet = TryCast(dataSet, DeKlaritPatientTracking.vwConfigurationsDataSet)
 
         If (Not vwConfigurationsSet Is Nothing) Then
             Return Me.Fill(vwConfigurationsSet)
@@ -390,7 +391,7 @@ Public Class vwConfigurationsDataAdapter
     End Function
 
     Public Overridable Overloads Function FillPage(ByVal dataSet As System.Data.DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwConfigurationsDataAdapter.FillPage
-        vwConfigurationsSet = CType(dataSet, DeKlaritPatientTracking.vwConfigurationsDataSet)
+        vwConfigurationsSet = TryCast(dataSet, DeKlaritPatientTracking.vwConfigurationsDataSet)
 
         If (Not vwConfigurationsSet Is Nothing) Then
             Return Me.FillPage(vwConfigurationsSet, startRow, maxRows)

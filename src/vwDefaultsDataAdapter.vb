@@ -234,6 +234,7 @@ Public Class vwDefaultsDataAdapter
     ByVal dataSet as vwDefaultsDataSet, _
     ByVal strKey as String _
   ) As Integer Implements IvwDefaultsDataAdapter.Fill
+    Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
     ' Initialize clears AV8strKey, so it must run before the key is stored below.
     Initialize()
@@ -264,7 +265,7 @@ Public Class vwDefaultsDataAdapter
 
       ' Return 0 to denote all results fetched.
       '
-    Return 0
+    Return dataSet.Tables(0).Rows.Count - rowsBefore
   End Function
 
   ''' <summary>
@@ -277,6 +278,7 @@ Public Class vwDefaultsDataAdapter
     ByVal startRow As Integer, _
     ByVal maxRows As Integer _
   ) As Integer Implements IvwDefaultsDataAdapter.FillPage
+    Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
     Initialize()
 
@@ -300,7 +302,7 @@ Public Class vwDefaultsDataAdapter
 
       ' Return 0 to denote all results fetched.
 
-    Return 0
+    Return dataSet.Tables(0).Rows.Count - rowsBefore
   End Function
 
   ''' <summary>
@@ -388,7 +390,7 @@ Public Class vwDefaultsDataAdapter
       ' class's property, there is no need for a new
       ' Fill() that returns a row count.
       '
-    vwDefaultsSet = dataSet
+    vwDefaultsSet = TryCast(dataSet, vwDefaultsDataSet)
 
     If Not vwDefaultsSet Is Nothing Then
       Return Fill(vwDefaultsSet)
@@ -410,7 +412,7 @@ Public Class vwDefaultsDataAdapter
       ' FillPage() that returns a row count.
       '
 
-    vwDefaultsSet = dataSet
+    vwDefaultsSet = TryCast(dataSet, vwDefaultsDataSet)
 
     If Not vwDefaultsSet Is Nothing Then
       Return FillPage(vwDefaultsSet, startRow, maxRows)
@@ -436,6 +438,7 @@ Public Class vwDefaultsDataAdapter
   Public Overridable Function [Fill]( _
     ByVal dataSet As vwDefaultsDataSet _
   ) As Integer Implements IvwDefaultsDataAdapter.Fill
+    Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
     If fillDataParameters Is Nothing OrElse fillDataParameters(0).Value Is Nothing Then
       Throw New ArgumentException()
@@ -445,13 +448,14 @@ Public Class vwDefaultsDataAdapter
       )
     End If
 
-    Return 0
+    Return dataSet.Tables(0).Rows.Count - rowsBefore
   End Function
 
   Public Overridable Function [FillPage]( _
     ByVal dataSet As vwDefaultsDataSet, _
     ByVal startRow As Integer, ByVal maxRows As Integer _
   ) As Integer Implements IvwDefaultsDataAdapter.FillPage
+    Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
     If fillDataParameters Is Nothing OrElse fillDataParameters(0).Value Is Nothing Then
       Throw New ArgumentException()
@@ -462,7 +466,7 @@ Public Class vwDefaultsDataAdapter
       )
     End If
 
-    Return 0
+    Return dataSet.Tables(0).Rows.Count - rowsBefore
   End Function
 
 #End Region ' End of "non-standard Fill methods"

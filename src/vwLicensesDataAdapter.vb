@@ -361,8 +361,8 @@ Public Class vwLicensesDataAdapter
 
 	Public Overridable Overloads Function Fill(ByVal dataSet As DataSet) As Integer Implements System.Data.IDataAdapter.Fill,
 				IvwLicensesDataAdapter.Fill
-		' CType throws InvalidCastException for a DataSet of another type.
-		vwLicensesSet = CType(dataSet, vwLicensesDataSet)
+		' A DataSet of another type is filled through a typed copy that is merged into it.
+		vwLicensesSet = TryCast(dataSet, vwLicensesDataSet)
 		If (Not vwLicensesSet Is Nothing) Then
 			Return Me.Fill(vwLicensesSet)
 		Else
@@ -378,7 +378,7 @@ Public Class vwLicensesDataAdapter
 	' the procedure defined with vwLicensesDataSet.
 
 	Public Overridable Overloads Function FillPage(ByVal dataSet As DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwLicensesDataAdapter.FillPage
-		vwLicensesSet = CType(dataSet, vwLicensesDataSet)
+		vwLicensesSet = TryCast(dataSet, vwLicensesDataSet)
 		If (Not vwLicensesSet Is Nothing) Then
 			Return Me.FillPage(vwLicensesSet, startRow, maxRows)
 		Else

@@ -300,7 +300,7 @@ Public Class vwPatientLostEquipmentDataAdapter
                                       
         ' IDataAdapter method
         Public Overridable Function Fill(ByVal dataSet As DataSet) As Integer Implements IDataAdapter.Fill, IvwPatientLostEquipmentDataAdapter.Fill
-            vwPatientLostEquipmentSet=CType(dataSet, vwPatientLostEquipmentDataSet)
+            vwPatientLostEquipmentSet=TryCast(dataSet, vwPatientLostEquipmentDataSet)
             If vwPatientLostEquipmentSet Is Nothing Then
                 vwPatientLostEquipmentSet =  new vwPatientLostEquipmentDataSet()
                 Fill(vwPatientLostEquipmentSet)
@@ -313,7 +313,7 @@ Public Class vwPatientLostEquipmentDataAdapter
 
         ' only fetches a data page
         Public Overridable Function FillPage(ByVal dataSet As DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwPatientLostEquipmentDataAdapter.FillPage
-            vwPatientLostEquipmentSet=CType(dataSet, vwPatientLostEquipmentDataSet)
+            vwPatientLostEquipmentSet=TryCast(dataSet, vwPatientLostEquipmentDataSet)
             If vwPatientLostEquipmentSet Is Nothing Then
                 vwPatientLostEquipmentSet =  new vwPatientLostEquipmentDataSet()
                 FillPage(vwPatientLostEquipmentSet, startRow, maxRows)

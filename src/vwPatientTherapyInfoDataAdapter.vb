@@ -397,11 +397,10 @@ Public Class vwPatientTherapyInfoDataAdapter
     End Function
 
     ''' <summary>
-    ''' Under Option Strict Off the argument is converted to the typed dataset here. A DataSet
-    ''' of another type fails with InvalidCastException.
+    ''' A DataSet of another type is filled through a typed copy that is merged into it.
     ''' </summary>
     Public Overridable Overloads Function Fill(ByVal dataSet As DataSet) As Integer Implements System.Data.IDataAdapter.Fill, IvwPatientTherapyInfoDataAdapter.Fill
-        vwPatientTherapyInfoSet = dataSet
+        vwPatientTherapyInfoSet = TryCast(dataSet, vwPatientTherapyInfoDataSet)
         If Not vwPatientTherapyInfoSet Is Nothing Then
             Return Fill(vwPatientTherapyInfoSet)
         Else
@@ -414,7 +413,7 @@ Public Class vwPatientTherapyInfoDataAdapter
     End Function
 
     Public Overridable Overloads Function FillPage(ByVal dataSet As DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwPatientTherapyInfoDataAdapter.FillPage
-        vwPatientTherapyInfoSet = dataSet
+        vwPatientTherapyInfoSet = TryCast(dataSet, vwPatientTherapyInfoDataSet)
         If Not vwPatientTherapyInfoSet Is Nothing Then
             Return FillPage(vwPatientTherapyInfoSet, startRow, maxRows)
         Else

@@ -276,7 +276,7 @@ Public Class vwSiteBySiteDescriptionDataAdapter
     End Function
 
 	Public Overridable Function FillPage(ByVal dataSet As DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwSiteBySiteDescriptionDataAdapter.FillPage
-        vwSiteBySiteDescriptionSet = CType(dataSet, vwSiteBySiteDescriptionDataSet)
+        vwSiteBySiteDescriptionSet = TryCast(dataSet, vwSiteBySiteDescriptionDataSet)
         If Not (vwSiteBySiteDescriptionSet Is Nothing) Then
             Return FillPage(vwSiteBySiteDescriptionSet, startRow, maxRows)
         Else

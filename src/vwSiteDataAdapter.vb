@@ -232,7 +232,7 @@ Public Class vwSiteDataAdapter
         Return m_RecordCount
     End Function
     Public Overridable Function Fill(ByVal dataSet As DataSet) As Integer
-        vwSiteSet = dataSet
+        vwSiteSet = TryCast(dataSet, vwSiteDataSet)
         If vwSiteSet IsNot Nothing Then
             Return Fill(vwSiteSet)
         Else
@@ -249,7 +249,7 @@ Public Class vwSiteDataAdapter
         Return Me.Fill(dataSet)
     End Function
     Public Overridable Function FillPage(ByVal dataSet As DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwSiteDataAdapter.FillPage
-        vwSiteSet = dataSet
+        vwSiteSet = TryCast(dataSet, vwSiteDataSet)
         If vwSiteSet IsNot Nothing Then
             Return FillPage(vwSiteSet, startRow, maxRows)
         Else

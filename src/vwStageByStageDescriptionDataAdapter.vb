@@ -374,7 +374,7 @@ Public Class vwStageByStageDescriptionDataAdapter
         End If
     End Function
     Public Overridable Function FillPage(ByVal dataSet As DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwStageByStageDescriptionDataAdapter.FillPage
-        vwStageByStageDescriptionSet = dataSet
+        vwStageByStageDescriptionSet = TryCast(dataSet, vwStageByStageDescriptionDataSet)
         If (vwStageByStageDescriptionSet IsNot Nothing) Then
             Return FillPage(vwStageByStageDescriptionSet, startRow, maxRows)
         Else

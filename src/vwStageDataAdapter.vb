@@ -312,7 +312,7 @@ Public Class vwStageDataAdapter
 	End Function
 
 	Public Overloads Overridable Function FillPage(ByVal dataSet As DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwStageDataAdapter.FillPage
-		vwStageSet = CType(dataSet, vwStageDataSet)
+		vwStageSet = TryCast(dataSet, vwStageDataSet)
 
 		If Not (vwStageSet Is Nothing) Then
 			Return FillPage(vwStageSet, startRow, maxRows)

@@ -207,7 +207,7 @@ Public Class vwSuburbsDataAdapter
     End Function
 
     Public Overridable Function Fill(ByVal dataSet As DataSet) As Integer Implements System.Data.IDataAdapter.Fill, IvwSuburbsDataAdapter.Fill
-        Me.vwSuburbsSet = CType(dataSet, vwSuburbsDataSet)
+        Me.vwSuburbsSet = TryCast(dataSet, vwSuburbsDataSet)
         If (Me.vwSuburbsSet IsNot Nothing) Then
             Return Me.Fill(Me.vwSuburbsSet)
         Else
@@ -219,7 +219,7 @@ Public Class vwSuburbsDataAdapter
     End Function
 
     Public Overridable Function FillPage(ByVal dataSet As DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwSuburbsDataAdapter.FillPage
-        Me.vwSuburbsSet = CType(dataSet, vwSuburbsDataSet)
+        Me.vwSuburbsSet = TryCast(dataSet, vwSuburbsDataSet)
         If (Me.vwSuburbsSet IsNot Nothing) Then
             Return Me.FillPage(Me.vwSuburbsSet, startRow, maxRows)
         Else

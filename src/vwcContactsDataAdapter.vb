@@ -294,8 +294,8 @@ Public Class vwcContactsDataAdapter
 
     ''' <summary>Fills the DataSet with values from the database.</summary>
     Public Overridable Function Fill(ByVal dataSet As System.Data.DataSet) As Integer
-        ' DirectCast throws InvalidCastException for any other DataSet type.
-        vwcContactsSet = DirectCast(dataSet, vwcContactsDataSet)
+        ' Any other DataSet type is filled through a typed copy that is merged into it.
+        vwcContactsSet = TryCast(dataSet, vwcContactsDataSet)
         If (Not vwcContactsSet Is Nothing) Then
             Return Fill(vwcContactsSet)
         Else
@@ -317,7 +317,7 @@ Public Class vwcContactsDataAdapter
 
     ''' <summary>Fills a page of the DataSet with values from the database.</summary>
     Public Overridable Function FillPage(ByVal dataSet As System.Data.DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwcContactsDataAdapter.FillPage
-        vwcContactsSet = DirectCast(dataSet, vwcContactsDataSet)
+        vwcContactsSet = TryCast(dataSet, vwcContactsDataSet)
         If (Not vwcContactsSet Is Nothing) Then
             Return FillPage(vwcContactsSet, startRow, maxRows)
         Else

@@ -257,7 +257,7 @@ Private resourceManagerTables As System.Resources.ResourceManager
 	End Function
 
 	Public Overridable Function FillPage(ByVal dataSet As System.Data.DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwcSuburbsDataAdapter.FillPage
-		vwcSuburbsSet = dataSet
+		vwcSuburbsSet = TryCast(dataSet, vwcSuburbsDataSet)
 		If Not vwcSuburbsSet Is Nothing Then
 			Return (FillPage(vwcSuburbsSet, startRow, maxRows))   ' Fill Page  Multiple Tables
 		End If

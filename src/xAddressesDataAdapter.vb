@@ -979,8 +979,8 @@ Public Class xAddressesDataAdapter
   End Function
 
   Public Overridable Function Fill(ByVal dataSet As DataSet) As Integer Implements System.Data.IDataAdapter.Fill, IxAddressesDataAdapter.Fill
-    ' CType throws InvalidCastException for a DataSet that is not an xAddressesDataSet.
-    xAddressesSet = CType(dataSet, xAddressesDataSet)
+    ' A DataSet that is not an xAddressesDataSet is filled through a typed copy merged into it.
+    xAddressesSet = TryCast(dataSet, xAddressesDataSet)
     If Not xAddressesSet Is Nothing Then
       Return Fill(CType(xAddressesSet, xAddressesDataSet))
     Else

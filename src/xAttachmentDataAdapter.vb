@@ -243,7 +243,7 @@ Public Class xAttachmentDataAdapter
 	
 	Public Overridable Overloads Function Fill(ByVal dataSet As DataSet) As Integer Implements IDataAdapter.Fill,
 		IxAttachmentDataAdapter.Fill
-		xAttachmentSet = CType(dataSet, xAttachmentDataSet)
+		xAttachmentSet = TryCast(dataSet, xAttachmentDataSet)
 		If Not xAttachmentSet Is Nothing Then
 			Return Fill(xAttachmentSet)
 		Else
