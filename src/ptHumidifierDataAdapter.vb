@@ -331,7 +331,7 @@ Public Class ptHumidifierDataAdapter
        Implements System.Data.IDataAdapter.Update, _
                   IptHumidifierDataAdapter.Update
         InitializeMembers()
-        ptHumidifierSet = DirectCast(dataSet, ptHumidifierDataSet)
+        ptHumidifierSet = TryCast(dataSet, ptHumidifierDataSet)
         ' The connection joins the transaction from the Transaction property, or the one
         ' Initialize took from the thread slot, when either is set.
         connDefault = dsDefault.GetReadWriteConnection(Me.daCurrentTransaction)
@@ -368,6 +368,7 @@ Public Class ptHumidifierDataAdapter
                 Cleanup()
             End Try
         Else
+            Cleanup()
             Throw New ArgumentException(resourceManager.GetString("nulldset"))
         End If
         Return 0

@@ -215,7 +215,7 @@ Public Class ptMachineDataAdapter
     Public Overloads Overridable Function Update(ByVal dataSet As DataSet) As Integer Implements System.Data.IDataAdapter.Update, IptMachineDataAdapter.Update
         'setup
         InitializeMembers()
-        ptMachineSet = dataSet
+        ptMachineSet = TryCast(dataSet, ptMachineDataSet)
         ' When Transaction is set, the connection works within that transaction.
         connDefault = dsDefault.GetReadWriteConnection(daCurrentTransaction)
         If Not ptMachineSet Is Nothing Then
@@ -248,6 +248,7 @@ Public Class ptMachineDataAdapter
                 Cleanup()
             End Try
         Else
+            Cleanup()
             Throw New ArgumentException(resourceManager.GetString("nulldset"))
         End If
         Return 0

@@ -276,7 +276,7 @@ Public Class ptOutcomeDataAdapter : Implements System.Data.IDataAdapter, IptOutc
 
         Me.InitializeMembers()
 
-        ptOutcomeSet = dataSet
+        ptOutcomeSet = TryCast(dataSet, ptOutcomeDataSet)
 
         connDefault = dsDefault.GetReadWriteConnection(daCurrentTransaction)
 

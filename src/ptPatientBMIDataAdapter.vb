@@ -361,7 +361,7 @@ Public Class ptPatientBMIDataAdapter
 	'<param name="dataSet"> The <c>DataSet</c> to be updated</param>
     Public Overridable Overloads Function Update(ByVal dataSet As System.Data.DataSet) As System.Int32 Implements System.Data.IDataAdapter.Update, IptPatientBMIDataAdapter.Update
         InitializeMembers()
-        ptPatientBMISet = dataSet
+        ptPatientBMISet = TryCast(dataSet, ptPatientBMIDataSet)
         Me.connDefault = dsDefault.GetReadWriteConnection(daCurrentTransaction)
         If Not (ptPatientBMISet Is Nothing) Then
             Dim row As ptPatientBMIDataSet.ptPatientBMIRow
@@ -396,6 +396,7 @@ Public Class ptPatientBMIDataAdapter
                 Cleanup()
             End Try
         Else
+            Cleanup()
             Throw New ArgumentException(resourceManager.GetString("nulldset"))
         End If
         Return 0

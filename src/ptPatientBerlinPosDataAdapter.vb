@@ -518,9 +518,9 @@ Public Class ptPatientBerlinPosDataAdapter
 
 
 		InitializeMembers()
-		' CType of a DataSet that is not ptPatientBerlinPosDataSet throws InvalidCastException
-		' here. Nothing passes through and is rejected below with ArgumentException.
-		Me.ptPatientBerlinPosSet = CType(dataSet, ptPatientBerlinPosDataSet)
+		' A DataSet that is not a ptPatientBerlinPosDataSet, or Nothing, is rejected below with
+		' ArgumentException.
+		Me.ptPatientBerlinPosSet = TryCast(dataSet, ptPatientBerlinPosDataSet)
 
 		' daCurrentTransaction may have been filled by Initialize from the thread's named slot
 		' during InitializeMembers above, so it must run first.
@@ -566,6 +566,7 @@ Public Class ptPatientBerlinPosDataAdapter
 				Me.Cleanup()
 			End Try
 		Else
+			Cleanup()
 			Throw New ArgumentException(Me.resourceManager.GetString("nulldset"))
 		End If
 		Return 0

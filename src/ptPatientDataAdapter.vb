@@ -459,9 +459,8 @@ Public Class ptPatientDataAdapter
     Public Overridable Function Update(ByVal dataSet As DataSet) As Integer Implements System.Data.IDataAdapter.Update, IptPatientDataAdapter.Update
 
         Me.InitializeMembers()
-        ' A DataSet of another type fails this cast with InvalidCastException. Only Nothing
-        ' reaches the ArgumentException below.
-        Me.ptPatientSet = CType(dataSet, ptPatientDataSet)
+        ' A DataSet of another type, or Nothing, reaches the ArgumentException below.
+        Me.ptPatientSet = TryCast(dataSet, ptPatientDataSet)
         ' InitializeMembers runs first so that Initialize has already looked up a thread
         ' transaction before the read-write connection is requested.
         Me.connDefault = Me.dsDefault.GetReadWriteConnection(daCurrentTransaction)
@@ -506,6 +505,7 @@ Public Class ptPatientDataAdapter
                 Me.Cleanup()
             End Try
         Else
+            Cleanup()
             Throw New ArgumentException(resourceManager.GetString("nulldset"))
         End If
         Return 0

@@ -355,9 +355,8 @@ Public Class ptPatientESSDataAdapter
         'Initialize
         InitializeMembers()
 
-        ' A DataSet of another type fails this cast with an exception; Nothing leads to the
-        ' ArgumentException below.
-        ptPatientESSSet = CType(dataSet, ptPatientESSDataSet)
+        ' A DataSet of another type, or Nothing, leads to the ArgumentException below.
+        ptPatientESSSet = TryCast(dataSet, ptPatientESSDataSet)
         ' Uses the transaction set through Transaction or the one found in the thread's
         ' DeklaritTransaction slot.
         connDefault = dsDefault.GetReadWriteConnection(daCurrentTransaction)
@@ -392,6 +391,7 @@ Public Class ptPatientESSDataAdapter
                 Cleanup()
             End Try
         Else
+            Cleanup()
             Throw New ArgumentException(resourceManager.GetString("nulldset"))
         End If
 

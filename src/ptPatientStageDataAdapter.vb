@@ -403,7 +403,7 @@ Public Class ptPatientStageDataAdapter
 
    Public Overridable Function Update(ByVal dataSet As DataSet) As Integer Implements IptPatientStageDataAdapter.Update, IDataAdapter.Update
       InitializeMembers()
-      Me.ptPatientStageSet = CType(dataSet, ptPatientStageDataSet)
+      Me.ptPatientStageSet = TryCast(dataSet, ptPatientStageDataSet)
       ' The connection joins daCurrentTransaction when one is set, either through Transaction or
       ' from the thread slot read in Initialize.
       connDefault = dsDefault.GetReadWriteConnection(daCurrentTransaction)
@@ -439,6 +439,7 @@ Public Class ptPatientStageDataAdapter
             Cleanup()
          End Try
       Else
+         Cleanup()
          Throw New ArgumentException(resourceManager.GetString("nulldset"))
       End If
       Return 0

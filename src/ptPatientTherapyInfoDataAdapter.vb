@@ -701,10 +701,9 @@ Public Class ptPatientTherapyInfoDataAdapter
 		Call InitializeMembers()
 
 
-		' CType throws InvalidCastException for a DataSet that is not a
-		' ptPatientTherapyInfoDataSet; a Nothing argument passes and reaches the
+		' A DataSet that is not a ptPatientTherapyInfoDataSet, or Nothing, reaches the
 		' ArgumentException below.
-		Me.ptPatientTherapyInfoSet = CType(dataSet, ptPatientTherapyInfoDataSet)
+		Me.ptPatientTherapyInfoSet = TryCast(dataSet, ptPatientTherapyInfoDataSet)
 
 		' The caller's transaction, or the one picked from the thread slot in Initialize, is
 		' passed so the writes join it.
@@ -769,7 +768,8 @@ Public Class ptPatientTherapyInfoDataAdapter
 				Call Me.Cleanup()
 			End Try
 		Else
-			' A Nothing dataset raises ArgumentException with the "nulldset" message.
+			' Nothing or another DataSet type raises ArgumentException with the "nulldset" message.
+			Cleanup()
 			Throw New ArgumentException(resourceManager.GetString("nulldset"))
 		End If
 		Return 0

@@ -291,7 +291,7 @@ Public Class ptSiteDataAdapter
     Public Overridable Function Update(ByVal dataSet As DataSet) As Integer Implements IDataAdapter.Update, IptSiteDataAdapter.Update
 
         InitializeMembers()
-        ptSiteSet = CType(dataSet, ptSiteDataSet)
+        ptSiteSet = TryCast(dataSet, ptSiteDataSet)
         ' The read-write connection uses the caller's or the thread's transaction when one exists.
         connDefault = dsDefault.GetReadWriteConnection(Transaction)
 
@@ -331,6 +331,7 @@ Public Class ptSiteDataAdapter
             End Try
         Else
 
+            Cleanup()
             Throw New ArgumentException(resourceManager.GetString("nulldset"))
 
         End If

@@ -273,7 +273,7 @@ Public Class ptStageDataAdapter
     Public Overridable Overloads Function Update(ByVal dataSet As DataSet) As Integer Implements System.Data.IDataAdapter.Update, IptStageDataAdapter.Update
 
         InitializeMembers()
-        ptStageSet = dataSet
+        ptStageSet = TryCast(dataSet, ptStageDataSet)
 
         connDefault = dsDefault.GetReadWriteConnection(daCurrentTransaction)
 
@@ -314,6 +314,7 @@ Public Class ptStageDataAdapter
                 Cleanup()
             End Try
         Else
+            Cleanup()
             Throw New ArgumentException(resourceManager.GetString("nulldset"))
         End If
 

@@ -325,9 +325,8 @@ Public Class xAddressTypesDataAdapter
   Public Overridable Overloads Function Update(ByVal dataSet As DataSet) As Integer Implements IDataAdapter.Update, IxAddressTypesDataAdapter.Update
 
     InitializeMembers()
-    ' CType throws for a DataSet of another type, so only Nothing reaches the ArgumentException
-    ' below.
-    Me.xAddressTypesSet = CType(dataSet, xAddressTypesDataSet)
+    ' A DataSet of another type, or Nothing, reaches the ArgumentException below.
+    Me.xAddressTypesSet = TryCast(dataSet, xAddressTypesDataSet)
 
     ' Get the read/write connection
     connDefault = dsDefault.GetReadWriteConnection(Me.daCurrentTransaction)
@@ -376,6 +375,7 @@ Public Class xAddressTypesDataAdapter
         Cleanup()
       End Try
     Else
+      Cleanup()
       Throw New ArgumentException(Me.resourceManager.GetString("nulldset"))
     End If
 

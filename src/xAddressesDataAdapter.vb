@@ -1050,7 +1050,7 @@ Public Class xAddressesDataAdapter
 
   Public Overridable Function Update(ByVal dataSet As DataSet) As Integer Implements IDataAdapter.Update, IxAddressesDataAdapter.Update
     InitializeMembers()
-    xAddressesSet = CType(dataSet, xAddressesDataSet)
+    xAddressesSet = TryCast(dataSet, xAddressesDataSet)
     ' Passing daCurrentTransaction lets this save join a transaction the caller already holds.
     connDefault = dsDefault.GetReadWriteConnection(Me.daCurrentTransaction)
     Dim Ixaddresses As xAddressesDataSet.xAddressesRow
@@ -1093,6 +1093,7 @@ Public Class xAddressesDataAdapter
     Else
       ' Reached only when dataSet is Nothing; a DataSet of another type already fails in the
       ' CType above.
+      Cleanup()
       Throw New System.ArgumentException(resourceManager.GetString("nulldset"))
     End If
     Return 0

@@ -308,7 +308,7 @@ Public Class xAttachmentDataAdapter
 	Public Overridable Overloads Function Update(ByVal dataSet As DataSet) As Integer Implements IDataAdapter.Update, 
 		IxAttachmentDataAdapter.Update
 		InitializeMembers()
-		xAttachmentSet = CType(dataSet, xAttachmentDataSet)
+		xAttachmentSet = TryCast(dataSet, xAttachmentDataSet)
 		' The write connection joins daCurrentTransaction when one is set.
 		connDefault = dsDefault.GetReadWriteConnection(daCurrentTransaction)
 		If Not xAttachmentSet Is Nothing Then
@@ -341,8 +341,7 @@ Public Class xAttachmentDataAdapter
 				Cleanup()
 			End Try
 		Else
-			' This is reached only when the dataset is Nothing, because CType throws for any other
-			' DataSet type.
+			' Reached when the dataset is Nothing or of another DataSet type.
 			Cleanup()
 			Throw new ArgumentException(resourceManager.GetString("nulldset"))
 		End If

@@ -371,7 +371,7 @@ Public Class xCompaniesDataAdapter
 
 
         ' Initialize the dataset
-        Me.xCompaniesSet = DirectCast(dataSet, xCompaniesDataSet)
+        Me.xCompaniesSet = TryCast(dataSet, xCompaniesDataSet)
 
         Me.connDefault = Me.dsDefault.GetReadWriteConnection(daCurrentTransaction)
         If (Not Me.xCompaniesSet Is Nothing) Then
@@ -418,6 +418,7 @@ Public Class xCompaniesDataAdapter
         Else
             ' Reached when Nothing is passed. A dataset of another type fails the DirectCast
             ' above instead.
+            Cleanup()
             Throw New ArgumentException(Me.resourceManager.GetString("nulldset"))
         End If
 

@@ -259,7 +259,7 @@ Public Class xCompanyTypesDataAdapter
 
   Public Overridable Function Update(ByVal dataSet As DataSet) As Integer Implements System.Data.IDataAdapter.Update, IxCompanyTypesDataAdapter.Update
       Me.InitializeMembers()
-      Me.xCompanyTypesSet = CType(dataSet, xCompanyTypesDataSet)
+      Me.xCompanyTypesSet = TryCast(dataSet, xCompanyTypesDataSet)
       ' The connection joins the transaction set on this adapter or found in the thread's data
       ' slot.
       connDefault = dsDefault.GetReadWriteConnection(Me.daCurrentTransaction)
@@ -296,6 +296,7 @@ Public Class xCompanyTypesDataAdapter
               Me.Cleanup()
           End Try
       Else
+          Cleanup()
           Throw New ArgumentException(resourceManager.GetString("nulldset"))
       End If
       Return 0

@@ -195,9 +195,8 @@ End Function
    ' Updates the XconfigurationsDataSet using the given data adapator
    Public Overridable Function Update(ByVal dataSet As DataSet) As Integer Implements IDataAdapter.Update, IxConfigurationsDataAdapter.Update
 	InitializeMembers()
-   	' A DataSet of another type fails this cast. Only Nothing reaches the ArgumentException
-   	' below.
-   	xConfigurationsSet = CType(dataSet, xConfigurationsDataSet)
+   	' A DataSet of another type, or Nothing, reaches the ArgumentException below.
+   	xConfigurationsSet = TryCast(dataSet, xConfigurationsDataSet)
 	' Uses the transaction given through Transaction, or the one picked up from the thread
 	' slot in Initialize.
 	connDefault = dsDefault.GetReadWriteConnection(daCurrentTransaction)
@@ -234,6 +233,7 @@ End Function
 			Cleanup()
 		End Try
 	Else
+		Cleanup()
 		Throw New ArgumentException(resourceManager.GetString("nulldset"))
 	End If
 	Return 0

@@ -446,7 +446,7 @@ Public Class xContactsDataAdapter
 
 	Public Overridable Function Update(ByVal dataSet As DataSet) As Integer Implements IDataAdapter.Update, IxContactsDataAdapter.Update
 		InitializeMembers()
-		xContactsSet = CType(dataSet, xContactsDataSet)
+		xContactsSet = TryCast(dataSet, xContactsDataSet)
 		connDefault = dsDefault.GetReadWriteConnection(daCurrentTransaction)
 		If Not (xContactsSet Is Nothing) Then
 			Try
@@ -484,6 +484,7 @@ Public Class xContactsDataAdapter
 				Cleanup()
 			End Try
 		Else
+			Cleanup()
 			Throw New ArgumentException(resourceManager.GetString("nulldset"))
 		End If
 

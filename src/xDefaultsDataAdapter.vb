@@ -223,7 +223,7 @@ Public Class xDefaultsDataAdapter
 #Region "Update Methods"
     Public Overridable Function Update(ByVal dataSet As DataSet) As Integer Implements IDataAdapter.Update, IxDefaultsDataAdapter.Update
         InitializeMembers()
-        xDefaultsSet = CType(dataSet, xDefaultsDataSet)
+        xDefaultsSet = TryCast(dataSet, xDefaultsDataSet)
         connDefault = CType(dsDefault.GetReadWriteConnection(daCurrentTransaction), Deklarit.Data.ReadWriteConnection)
         If Not (xDefaultsSet Is Nothing) Then
             ' All changed rows are written in one transaction. Any exception, including one
@@ -260,6 +260,7 @@ Public Class xDefaultsDataAdapter
             End Try
         Else
             ' A null dataset is rejected with ArgumentException before any row is written.
+            Cleanup()
             Throw New ArgumentException(resourceManager.GetString("nulldset"))
         End If
         Return 0

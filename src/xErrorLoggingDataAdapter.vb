@@ -362,7 +362,7 @@ Public Class xErrorLoggingDataAdapter
 
         Me.InitializeMembers()
 
-        xErrorLoggingSet = CType(dataSet, xErrorLoggingDataSet)
+        xErrorLoggingSet = TryCast(dataSet, xErrorLoggingDataSet)
 
         ' The connection joins daCurrentTransaction. Initialize fills that from the thread's
         ' transaction slot when no transaction was set.
@@ -419,6 +419,7 @@ Public Class xErrorLoggingDataAdapter
                 Cleanup()
             End Try
         Else
+            Cleanup()
             Throw New ArgumentException(resourceManager.GetString("nulldset"))
         End If
 

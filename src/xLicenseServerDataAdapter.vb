@@ -299,7 +299,7 @@ Public Class xLicenseServerDataAdapter
 
         Dim rowCount As Integer
         InitializeMembers()
-        xLicenseServerSet = CType(dataSet, xLicenseServerDataSet)
+        xLicenseServerSet = TryCast(dataSet, xLicenseServerDataSet)
         ' Uses the transaction set through the Transaction property or taken from the thread slot
         ' in Initialize.
         connDefault = dsDefault.GetReadWriteConnection(daCurrentTransaction)
@@ -338,6 +338,7 @@ Public Class xLicenseServerDataAdapter
             End Try
 
         Else
+            Cleanup()
             Throw New ArgumentException(resourceManager.GetString("nulldset"))
         End If
 

@@ -273,7 +273,7 @@ Public Class xLicensesDataAdapter
 		' Update the records from the dataset
 		Dim row As xLicensesDataSet.xLicensesRow
 		InitializeMembers
-		xLicensesSet = CType(dataSet, xLicensesDataSet)
+		xLicensesSet = TryCast(dataSet, xLicensesDataSet)
 		' If Transaction was set, the connection works inside that transaction.
 		connDefault = dsDefault.GetReadWriteConnection(daCurrentTransaction)
 		If Not (xLicensesSet Is Nothing) Then
@@ -311,6 +311,7 @@ Public Class xLicensesDataAdapter
 				Cleanup
 			End Try
 		Else
+			Cleanup()
 			Throw New ArgumentException(resManager.GetString("nulldset"))
 		End If
 		Return 0

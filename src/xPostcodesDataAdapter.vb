@@ -313,9 +313,8 @@ End Function
     '-- Initialize data members? --'
     InitializeMembers()
 
-    ' CType throws for a DataSet of another type, so the Nothing check below only covers a null
-    ' argument.
-    xPostcodesSet = CType(dataSet, xPostcodesDataSet)
+    ' A DataSet of another type, like a null argument, is rejected by the Nothing check below.
+    xPostcodesSet = TryCast(dataSet, xPostcodesDataSet)
     connDefault = dsDefault.GetReadWriteConnection(daCurrentTransaction)
 
     If (Not xPostcodesSet Is Nothing) Then
@@ -359,6 +358,7 @@ End Function
       End Try
 
     Else
+      Cleanup()
       Throw New System.ArgumentException(resourceManager.GetString("nulldset"))
     End If
 

@@ -214,7 +214,7 @@ Public Class xPrivilegesDataAdapter
     Public Overridable Function Update(ByVal dataSet As System.Data.DataSet) As Integer Implements System.Data.IDataAdapter.Update, IxPrivilegesDataAdapter.Update
         InitializeMembers()
         Try
-            xPrivilegesSet = DirectCast(dataSet, xPrivilegesDataSet)
+            xPrivilegesSet = TryCast(dataSet, xPrivilegesDataSet)
             ' The connection joins daCurrentTransaction, which may come from the thread's
             ' transaction slot (see Initialize).
             connDefault = dsDefault.GetReadWriteConnection(daCurrentTransaction)

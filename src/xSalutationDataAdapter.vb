@@ -230,7 +230,7 @@ Public Class xSalutationDataAdapter
 
   Public Overridable Function Update(ByVal dataSet As DataSet) As Integer Implements IDataAdapter.Update, IxSalutationDataAdapter.Update
     InitializeMembers()
-    xSalutationSet = CType(dataSet, xSalutationDataSet)
+    xSalutationSet = TryCast(dataSet, xSalutationDataSet)
     ' Opens the connection on the transaction chosen in Initialize, if there is one.
     connDefault = dsDefault.GetReadWriteConnection(daCurrentTransaction)
     Dim row As xSalutationDataSet.xSalutationRow
@@ -274,6 +274,7 @@ Public Class xSalutationDataAdapter
         Cleanup()
       End Try
     Else
+      Cleanup()
       Throw New ArgumentException(resourceManager.GetString("nulldset"))
     End If
     Return 0

@@ -275,9 +275,8 @@ Implements IDataAdapter, IxStatesDataAdapter
 
 	Public Overridable Overloads Function Update(ByVal dataSet As System.Data.DataSet) As Integer Implements System.Data.IDataAdapter.Update, IxStatesDataAdapter.Update
 		InitializeMembers()
-		' A dataset of another type fails this cast. Nothing falls through to the
-		' ArgumentException below.
-		xStatesSet = CType(dataSet, xStatesDataSet)
+		' A dataset of another type, or Nothing, falls through to the ArgumentException below.
+		xStatesSet = TryCast(dataSet, xStatesDataSet)
 		connDefault = dsDefault.GetReadWriteConnection(Me.Transaction)
 		If (Not xStatesSet Is Nothing) Then
 			Try
@@ -307,6 +306,7 @@ Implements IDataAdapter, IxStatesDataAdapter
 				Cleanup()
 			End Try
 		Else
+			Cleanup()
 			Throw New ArgumentException(resourceManager.GetString("nulldset"))
 		End If
 		Return 0

@@ -270,7 +270,7 @@ Public Class xSuburbsDataAdapter
 	Overridable Function Update(ByVal dataSet As DataSet) As Integer Implements System.Data.IDataAdapter.Update, IxSuburbsDataAdapter.Update
 
 		InitializeMembers()
-		xSuburbsSet = CType(dataSet, xSuburbsDataSet)
+		xSuburbsSet = TryCast(dataSet, xSuburbsDataSet)
 
 		' Uses the transaction set on the adapter or found on the thread slot, so this save
 		' can join an outer transaction.
@@ -309,6 +309,7 @@ Public Class xSuburbsDataAdapter
 				Cleanup()
 			End Try
 		Else
+			Cleanup()
 			Throw New ArgumentException(resourceManager.GetString("nulldset"))
 		End If
 		Return 0

@@ -305,7 +305,7 @@ Public Class xUsersDataAdapter
     Public Overridable Function Update(ByVal dataSet As DataSet) As Integer Implements IDataAdapter.Update, IxUsersDataAdapter.Update
         Dim row As xUsersDataSet.xUsersRow
         InitializeMembers()
-        xUsersSet = CType(dataSet, xUsersDataSet)
+        xUsersSet = TryCast(dataSet, xUsersDataSet)
 
         connDefault = dsDefault.GetReadWriteConnection(daCurrentTransaction)
 
@@ -344,6 +344,7 @@ Public Class xUsersDataAdapter
             End Try
 
         Else
+            Cleanup()
             Throw New ArgumentException(resourceManager.GetString("nulldset"))
         End If
 
