@@ -358,9 +358,9 @@ Public Class ptHumidifierDataAdapter
                     End If
                 Next
 
-                dataSet.AcceptChanges()
-
                 connDefault.Commit()
+
+                dataSet.AcceptChanges()
             Catch ex As Exception
                 connDefault.Rollback()
                 Throw ex

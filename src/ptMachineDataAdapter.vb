@@ -238,8 +238,8 @@ Public Class ptMachineDataAdapter
                         End If
                     End If
                 Next
-                dataSet.AcceptChanges()
                 connDefault.Commit()
+                dataSet.AcceptChanges()
             Catch e As System.Exception
                 connDefault.Rollback()
                 Throw e

@@ -307,8 +307,8 @@ Public Class ptOutcomeDataAdapter : Implements System.Data.IDataAdapter, IptOutc
                 Next
                 ' AcceptChanges runs only after every row succeeded. After a rollback the dataset
                 ' still holds its pending changes.
-                dataSet.AcceptChanges()
                 connDefault.Commit()
+                dataSet.AcceptChanges()
             Catch ex As System.Exception
                 connDefault.Rollback()
                 Throw ex

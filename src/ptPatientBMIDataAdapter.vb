@@ -387,8 +387,8 @@ Public Class ptPatientBMIDataAdapter
                 Next
                 ' Runs only after every row was written. It drops deleted rows from the DataSet
                 ' and marks the rest Unchanged.
-                dataSet.AcceptChanges()
                 connDefault.Commit()
+                dataSet.AcceptChanges()
             Catch ex As Exception
                 connDefault.Rollback()
                 Throw ex

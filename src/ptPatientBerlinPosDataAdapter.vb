@@ -555,9 +555,9 @@ Public Class ptPatientBerlinPosDataAdapter
 					End If
 				Next currentRow
 
-				dataSet.AcceptChanges()
-
 				Me.connDefault.Commit()
+
+				dataSet.AcceptChanges()
 
 			Catch ex As Exception
 				Me.connDefault.Rollback()

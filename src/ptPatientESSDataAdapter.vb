@@ -382,8 +382,8 @@ Public Class ptPatientESSDataAdapter
                     End If
                 Next
 
-                dataSet.AcceptChanges()
                 connDefault.Commit()
+                dataSet.AcceptChanges()
             Catch ex As Exception
                 connDefault.Rollback()
                 Throw ex

@@ -430,8 +430,8 @@ Public Class ptPatientStageDataAdapter
                End If
             Next
 
-            dataSet.AcceptChanges()
             connDefault.Commit()
+            dataSet.AcceptChanges()
          Catch e As Exception
             connDefault.Rollback()
             Throw e

@@ -318,8 +318,8 @@ Public Class ptSiteDataAdapter
                 ' AcceptChanges runs only after every changed row has been written. If any row
                 ' throws, the whole transaction rolls back and the dataset keeps its pending
                 ' changes, so Update can be called again.
-                dataSet.AcceptChanges()
                 connDefault.Commit()
+                dataSet.AcceptChanges()
             Catch ex As Exception
                 ' Any failure in the loop, including concurrency, lock or delete errors, undoes
                 ' every row already written in this call.

@@ -304,8 +304,8 @@ Public Class ptStageDataAdapter
                     End If
                 Next
 
-                dataSet.AcceptChanges()
                 connDefault.Commit()
+                dataSet.AcceptChanges()
 
             Catch ex
                 connDefault.Rollback()

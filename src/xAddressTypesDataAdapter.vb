@@ -363,9 +363,9 @@ Public Class xAddressTypesDataAdapter
         Next
 
         ' The data set was succesfully updated so accept changes to the data set.
-        dataSet.AcceptChanges()
-
         connDefault.Commit()
+
+        dataSet.AcceptChanges()
 
       Catch exception As System.Exception
         connDefault.Rollback()

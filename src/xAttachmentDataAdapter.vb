@@ -332,8 +332,8 @@ Public Class xAttachmentDataAdapter
 				Next 
 				' Changes are accepted only after every row has been written. Any exception in the
 				' loop rolls back the whole batch and rethrows before AcceptChanges is reached.
-				dataSet.AcceptChanges()
 				connDefault.Commit()
+				dataSet.AcceptChanges()
 			Catch ex as Exception
 				connDefault.Rollback()
 				Throw ex

@@ -271,8 +271,8 @@ Public Class xAttachmentTypeDataAdapter
                 Next
                 ' Reached only when no row failed. On failure the row states are kept, so the
                 ' caller can still see which rows were pending.
-                dataSet.AcceptChanges()
                 connDefault.Commit()
+                dataSet.AcceptChanges()
             Catch ex As System.Exception
                 connDefault.Rollback()
                 Throw ex

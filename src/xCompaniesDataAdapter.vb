@@ -402,9 +402,9 @@ Public Class xCompaniesDataAdapter
                 Next
 
                 ' This code will set the RowState to DataRowState.Unchanged
-                dataSet.AcceptChanges()
-
                 Me.connDefault.Commit()
+
+                dataSet.AcceptChanges()
             Catch ex As Exception
                 ' Any exception, including one thrown by an xCompaniesUpdating or
                 ' xCompaniesUpdated handler, undoes the whole batch before it is rethrown.

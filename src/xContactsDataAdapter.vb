@@ -474,9 +474,9 @@ Public Class xContactsDataAdapter
 
 					End If
 				Next
-				' AcceptChanges runs only after every changed row was written, and before Commit.
-				dataSet.AcceptChanges()
+				' AcceptChanges runs only after every changed row was written and committed.
 				connDefault.Commit()
+				dataSet.AcceptChanges()
 			Catch Ex As Exception
 				connDefault.Rollback()
 				Throw Ex

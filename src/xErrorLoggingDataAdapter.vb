@@ -409,9 +409,9 @@ Public Class xErrorLoggingDataAdapter
 
                 ' Reached only when every changed row succeeded, so the dataset keeps its pending
                 ' changes on failure.
-                dataSet.AcceptChanges()
-
                 connDefault.Commit()
+
+                dataSet.AcceptChanges()
             Catch ex As Exception
                 connDefault.Rollback()
                 Throw ex

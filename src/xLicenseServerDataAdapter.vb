@@ -328,8 +328,8 @@ Public Class xLicenseServerDataAdapter
                     End If
                 Next
                 ' AcceptChanges runs only after every row has been written.
-                dataSet.AcceptChanges()
                 connDefault.Commit()
+                dataSet.AcceptChanges()
             Catch e As Exception
                 connDefault.Rollback()
                 Throw e

@@ -243,8 +243,8 @@ Public Class xPrivilegesDataAdapter
                 Next
                 ' Changes are accepted only after every changed row has been written. Any
                 ' exception rolls back the whole batch and is rethrown.
-                dataSet.AcceptChanges()
                 connDefault.Commit()
+                dataSet.AcceptChanges()
             Catch ex As Exception
                 connDefault.Rollback()
                 Throw ex

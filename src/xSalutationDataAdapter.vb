@@ -264,8 +264,8 @@ Public Class xSalutationDataAdapter
         End Try
         ' AcceptChanges runs only after every row succeeded. On failure the rollback leaves the
         ' row states pending, so the same dataset can be saved again.
-        dataSet.AcceptChanges()
         connDefault.Commit()
+        dataSet.AcceptChanges()
       Catch caughtException As Exception
         updateError = caughtException
         connDefault.Rollback()

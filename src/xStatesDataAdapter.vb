@@ -297,8 +297,8 @@ Implements IDataAdapter, IxStatesDataAdapter
 				Next
 				' Rows are accepted only after every changed row has been written. Any exception
 				' rolls back all writes and is rethrown.
-				dataSet.AcceptChanges()
 				connDefault.Commit()
+				dataSet.AcceptChanges()
 			Catch ex As Exception
 				connDefault.Rollback()
 				Throw ex

@@ -296,10 +296,10 @@ Public Class xSuburbsDataAdapter
 						End If
 					End If
 				Next
-				' Changes are accepted before commit, so the row states are cleared only when
-				' every row was written. A failure leaves them pending for a retry.
-				dataSet.AcceptChanges()
+				' Changes are accepted after the commit, so the row states are cleared only when
+				' every row was written and committed. A failure leaves them pending for a retry.
 				connDefault.Commit()
+				dataSet.AcceptChanges()
 			Catch ex As Exception
 				' Any failure, including one raised by an event handler, undoes every row
 				' written in this call.

@@ -332,9 +332,9 @@ Public Class xUsersDataAdapter
                     End If
                 Next
 
-                dataSet.AcceptChanges()
-
                 connDefault.Commit()
+
+                dataSet.AcceptChanges()
 
             Catch ex As Exception
                 connDefault.Rollback()
