@@ -550,6 +550,10 @@ Public Class ptPatientBMIDataAdapter
         If (cmd34.ForeignKeyError) Then
             Me.CheckIntegrityErrorsPtpatientbmi()
         End If
+        If (cmd34.DupKey) Then
+            cur34.Close()
+            Throw New Deklarit.DuplicateKeyException(resourceManager.GetString("noupdate"))
+        End If
         OnptPatientBMIUpdated(New ptPatientBMIEventArgs(rowptPatientBMI, System.Data.StatementType.Insert))
         EndLevelPtpatientbmi()
     End Sub

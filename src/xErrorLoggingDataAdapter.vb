@@ -644,6 +644,11 @@ Public Class xErrorLoggingDataAdapter
             CheckIntegrityErrorsXerrorlogging()
         End If
 
+        If cmdInsert.DupKey Then
+            dataReader.Close()
+            Throw New Deklarit.DuplicateKeyException(resourceManager.GetString("noupdate"))
+        End If
+
         ' Raised after the statement but before Commit, so a handler that throws still rolls the
         ' change back.
         OnxErrorLoggingUpdated(New xErrorLoggingEventArgs(rowxErrorLogging, StatementType.Insert))
