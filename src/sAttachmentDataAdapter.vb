@@ -249,7 +249,7 @@ Public Class sAttachmentDataAdapter
 
 
     ''' <summary>
-    ''' Counts every attachment of the ID. Filter is not applied to this count.
+    ''' Counts the attachments of the ID that Filter lets through.
     ''' </summary>
     Public Overridable Function GetRecordCount(ByVal intForeignID As Int32) As Int32 Implements IsAttachmentDataAdapter.GetRecordCount
 
@@ -268,10 +268,10 @@ Public Class sAttachmentDataAdapter
         ' Uses its own connection; Transaction is not used for the count.
         connxAttachmentSelect1 = dsDefault.GetReadOnlyConnection()
 
-        Dim WhereStringCount As String = " WHERE T1.[ForeignID] = @intForeignID"
+        Dim WhereStringCount As String = " WHERE " & filterString & "  TM1.[ForeignID] = @intForeignID"
 
         scmdbuf = "SELECT COUNT(*) FROM (" & _
-                "[xAttachment] T1 INNER JOIN [xAttachmentType] T2 ON T2.[AttachmentTypeID] = T1.[AttachmentTypeID]" & _
+                "[xAttachment] TM1 INNER JOIN [xAttachmentType] T2 ON T2.[AttachmentTypeID] = TM1.[AttachmentTypeID]" & _
                 ")" & WhereStringCount & "  "
         cmxAttachmentSelect1 = connxAttachmentSelect1.GetCommand(scmdbuf, False)
         ' The parameter is added only when the command has none, so a command that already carries

@@ -242,8 +242,8 @@ Private Function GetInternalRecordCount(ByVal strName As String, ByVal strPasswo
 connxUsersSelect1 = dsDefault.GetReadOnlyConnection()
 
 
-Dim whereString As String = " WHERE (T1.[UserName] = @strName) AND (T1.[UserPassword] = @strPassword) AND (T1.[UserIsActive] = @blnIsActive)"
-scmdbuf = "SELECT COUNT(*) FROM ([xUsers] T1 INNER JOIN [xPrivileges] T2 ON T2.[PrivilegeID] = T1.[PrivilegeID])" & whereString & "  "
+Dim whereString As String = " WHERE " & filterString & "  (TM1.[UserName] = @strName) AND (TM1.[UserPassword] = @strPassword) AND (TM1.[UserIsActive] = @blnIsActive)"
+scmdbuf = "SELECT COUNT(*) FROM ([xUsers] TM1 INNER JOIN [xPrivileges] T2 ON T2.[PrivilegeID] = TM1.[PrivilegeID])" & whereString & "  "
 
 cmxUsersSelect1 = connxUsersSelect1.GetCommand(scmdbuf, False)
 

@@ -215,8 +215,8 @@ Public Class vwAddressDataAdapter
 
        ' The count always opens its own read-only connection, even when Transaction is set.
        connxAddressesSelect1 = dsDefault.GetReadOnlyConnection
-       Dim whereCondition As String = " WHERE T1.[CompanyID] = @intCompanyID"
-       scmdbuf = "SELECT COUNT(*) FROM ((((([xAddresses] T1 INNER JOIN [xSuburbs] T2 ON T2.[SuburbID] = T1.[SuburbID]) INNER JOIN [xStates] T3 ON T3.[StateID] = T1.[StateID]) INNER JOIN [xPostcodes] T4 ON T4.[PostcodeID] = T1.[PostcodeID]) INNER JOIN [xCountries] T5 ON T5.[CountryID] = T1.[CountryID]) INNER JOIN [xAddressTypes] T6 ON T6.[AddressTypeID] = T1.[AddressTypeID])" + whereCondition + "  "
+       Dim whereCondition As String = " WHERE " & filterString & "  TM1.[CompanyID] = @intCompanyID"
+       scmdbuf = "SELECT COUNT(*) FROM ((((([xAddresses] TM1 INNER JOIN [xSuburbs] T2 ON T2.[SuburbID] = TM1.[SuburbID]) INNER JOIN [xStates] T3 ON T3.[StateID] = TM1.[StateID]) INNER JOIN [xPostcodes] T4 ON T4.[PostcodeID] = TM1.[PostcodeID]) INNER JOIN [xCountries] T5 ON T5.[CountryID] = TM1.[CountryID]) INNER JOIN [xAddressTypes] T6 ON T6.[AddressTypeID] = TM1.[AddressTypeID])" + whereCondition + "  "
        cmxAddressesSelect1 = connxAddressesSelect1.GetCommand(scmdbuf, False)
        ' The parameter is added only when the command has none, so SetParameter(0) refers to
        ' @intCompanyID.

@@ -274,18 +274,18 @@ Public Class vwAddressTypesDataAdapter
 	End Function
 
 	''' <summary>
-	''' The count applies only the name and active conditions. The Filter property is not part
-	''' of this WHERE clause.
+	''' The count applies the name and active conditions and the Filter property, as the data
+	''' query does.
 	''' </summary>
 	Private Function GetInternalRecordCount(ByVal strAddressType As String, ByVal blnIsActive As Boolean) As Integer
 
 		connxAddressTypesSelect1 = dsDefault.GetReadOnlyConnection()
 
-		Dim wc As String = " WHERE ([AddressTypeName] like '%' + @strAddressType + '%') AND ([AddressTypeShow] = @blnIsActive)"
+		Dim wc As String = " WHERE " & filterString & "  (TM1.[AddressTypeName] like '%' + @strAddressType + '%') AND (TM1.[AddressTypeShow] = @blnIsActive)"
 
 
 		scmdbuf = "SELECT COUNT(*)" & _
-		 " FROM [xAddressTypes]" & _
+		 " FROM [xAddressTypes] TM1" & _
 		 wc & "  "
 
 

@@ -237,9 +237,9 @@ Public Class vwAttachmentDataAdapter
     Private Function GetInternalRecordCount(ByVal intAttachmentID As Integer) As Integer
         connxAttachmentSelect1 = dsDefault.GetReadOnlyConnection()
 
-        Dim swhereCount As String = " WHERE [AttachmentID] = @intAttachmentID"
+        Dim swhereCount As String = " WHERE " + Me.filterString + "  TM1.[AttachmentID] = @intAttachmentID"
 
-        Me.scmdbuf = "SELECT COUNT(*) FROM [xAttachment]" + swhereCount + "  "
+        Me.scmdbuf = "SELECT COUNT(*) FROM [xAttachment] TM1" + swhereCount + "  "
 
         cmxAttachmentSelect1 = connxAttachmentSelect1.GetCommand(scmdbuf, False)
 

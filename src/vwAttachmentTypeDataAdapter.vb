@@ -279,10 +279,10 @@ Public Class vwAttachmentTypeDataAdapter
         Dim sWhere As String
         ' Both the count and the select match the fragment anywhere in the description and require
         ' an exact active flag.
-        sWhere = " WHERE ([AttachmentTypeDescription] like '%' + @strAttachmentTypeDescription + '%') AND ([AttachmentTypeIsActive] = @blnIsActive)"
+        sWhere = " WHERE " & filterString & "  (TM1.[AttachmentTypeDescription] like '%' + @strAttachmentTypeDescription + '%') AND (TM1.[AttachmentTypeIsActive] = @blnIsActive)"
         ' Set the query string
         scmdbuf = "SELECT COUNT(*) " & _
-            "FROM [xAttachmentType]" & sWhere & "  "
+            "FROM [xAttachmentType] TM1" & sWhere & "  "
         ' Create Command object
         Me.cmxAttachmentTypeSelect1 = connxAttachmentTypeSelect1.GetCommand(scmdbuf, False)
         ' Add MultiSelect objects

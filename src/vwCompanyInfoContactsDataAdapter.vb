@@ -224,7 +224,7 @@ Public Class vwCompanyInfoContactsDataAdapter
 
     ''' <summary>
     ''' Stores the arguments for later parameterless Fill calls. The count always opens its own
-    ''' read-only connection, even when Transaction is set, and does not apply Filter.
+    ''' read-only connection, even when Transaction is set, and applies Filter.
     ''' </summary>
     Public Overridable Overloads Function GetRecordCount(ByVal intCompanyID As System.Int32, ByVal blnActive As System.Boolean) As Integer Implements IvwCompanyInfoContactsDataAdapter.GetRecordCount
         Try
@@ -239,8 +239,8 @@ Public Class vwCompanyInfoContactsDataAdapter
     Dim m_TopRowCount As Integer
     Private Overloads Function GetInternalRecordCount(ByVal intCompanyID As System.Int32, ByVal blnActive As System.Boolean) As Integer
         connxContactsSelect1 = dsDefault.GetReadOnlyConnection
-        Dim queryString As String = " WHERE (T1.[CompanyID] = @intCompanyID) AND (T1.[ContactIsActive] = @blnActive)"
-        scmdbuf = "SELECT COUNT(*) FROM ([xContacts] T1 INNER JOIN [xSalutation] T2 ON T2.[SalutationID] = T1.[SalutationID])" + queryString + "  "
+        Dim queryString As String = " WHERE " + filterString + "  (TM1.[CompanyID] = @intCompanyID) AND (TM1.[ContactIsActive] = @blnActive)"
+        scmdbuf = "SELECT COUNT(*) FROM ([xContacts] TM1 INNER JOIN [xSalutation] T2 ON T2.[SalutationID] = TM1.[SalutationID])" + queryString + "  "
 
         cmxContactsSelect1 = connxContactsSelect1.GetCommand(scmdbuf, False)
         ' Parameters are added only when the command has none, so they are never added twice.
@@ -534,8 +534,8 @@ Public Class vwCompanyInfoContactsDataAdapter
                     sWhereSep = " AND "
                 End If
                 Dim intRecordCount As Integer
-                ' This count applies only the company and active-flag conditions. Filter is
-                ' not applied, so with a Filter set the clamp works from the unfiltered total.
+                ' This count applies the company and active-flag conditions and Filter, so the
+                ' clamp works from the same rows the query returns.
                 intRecordCount = GetInternalRecordCount(AV8intComp, AV9blnActi)
                 ' Clamps the page to the rows that exist. With 25 matching rows, startRow 20
                 ' and maxRows 10: 25 >= 30 fails and 25 >= 20 holds, so 25 - 20 = 5 rows. If

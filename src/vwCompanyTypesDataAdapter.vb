@@ -455,8 +455,8 @@ Public Class vwCompanyTypesDataAdapter
         connxCompanyTypesSelect1 = dsDefault.GetReadOnlyConnection()
         ' Only the name and visibility conditions apply here; neither Filter nor Order takes
         ' part in the count.
-        Dim countWhereString As String = " WHERE ([CompanyTypeName] like '%' + @strCompanyType + '%') AND ([CompanyTypeShow] = @blnShow)"
-        scmdbuf = "SELECT COUNT(*) FROM [xCompanyTypes]" & countWhereString & "  "
+        Dim countWhereString As String = " WHERE " & filterString & " " & " (TM1.[CompanyTypeName] like '%' + @strCompanyType + '%') AND (TM1.[CompanyTypeShow] = @blnShow)"
+        scmdbuf = "SELECT COUNT(*) FROM [xCompanyTypes] TM1" & countWhereString & "  "
         cmxCompanyTypesSelect1 = connxCompanyTypesSelect1.GetCommand(scmdbuf, False)
 
         ' Parameters are added only when the command has none. SetParameter below addresses

@@ -336,11 +336,11 @@ Public Class vwConfigurationsDataAdapter
 
     Private Function GetInternalRecordCount(ByVal strKey As String, ByVal strValue As String, ByVal strPC As String) As Int32
         connxConfigurationsSelect1 = dsDefault.GetReadOnlyConnection()
-        ' The count applies only the three LIKE conditions; the Filter property text is not
-        ' part of this WHERE.
-        Dim WhereString As String = " WHERE ([ConfigurationKey] like '%' + @strKey + '%') AND ([ConfigurationValue] like '%' + @strValue + '%') AND ([ConfigurationPC] like '%' + @strPC + '%')"
+        ' The count applies the three LIKE conditions and the Filter property text, as the data
+        ' query does.
+        Dim WhereString As String = " WHERE " & filterString & "  (TM1.[ConfigurationKey] like '%' + @strKey + '%') AND (TM1.[ConfigurationValue] like '%' + @strValue + '%') AND (TM1.[ConfigurationPC] like '%' + @strPC + '%')"
 
-        scmdbuf = "SELECT COUNT(*) FROM [xConfigurations]" & WhereString & "  "
+        scmdbuf = "SELECT COUNT(*) FROM [xConfigurations] TM1" & WhereString & "  "
         cmxConfigurationsSelect1 = connxConfigurationsSelect1.GetCommand(scmdbuf, False)
         If (cmxConfigurationsSelect1.IDbCommand.Parameters.Count = 0) Then
             cmxConfigurationsSelect1.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@strKey", DbType.AnsiString, 50))

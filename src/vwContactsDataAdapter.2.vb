@@ -144,8 +144,8 @@ Partial Public Class vwContactsDataAdapter
 
         Dim sWhere As String
 
-        sWhere = " WHERE (T1.[ContactCode] like '%' + @strCode + '%') AND (T1.[ContactFirstName] like '%' + @strFirstName + '%') AND (T1.[ContactLastName] like '%' + @strLastName + '%')"
-        scmdbuf = "SELECT COUNT(*) FROM ([xContacts] T1" & " INNER JOIN [xSalutation] T2 ON T2.[SalutationID] = T1.[SalutationID])" & sWhere & "  "
+        sWhere = " WHERE " & filterString & "  " & "(TM1.[ContactCode] like '%' + @strCode + '%') AND (TM1.[ContactFirstName] like '%' + @strFirstName + '%') AND (TM1.[ContactLastName] like '%' + @strLastName + '%')"
+        scmdbuf = "SELECT COUNT(*) FROM ([xContacts] TM1" & " INNER JOIN [xSalutation] T2 ON T2.[SalutationID] = TM1.[SalutationID])" & sWhere & "  "
 
         cmxContactsSelect1 = connxContactsSelect1.GetCommand(scmdbuf, False)
 

@@ -280,7 +280,7 @@ Public Class vwCountriesDataAdapter
     Public Overridable Function GetRecordCount(ByVal strCode AS String ,  ByVal strName AS String ) As Integer Implements IvwCountriesDataAdapter.GetRecordCount
         Try
             SetFillParameters(strCode, strName)
-            ' The count applies only the code and name conditions, not Filter. Inside a
+            ' The count applies the code and name conditions and Filter. Inside a
             ' transaction it runs on the transaction's connection.
             Return GetInternalRecordCount(strCode, strName)
         Finally
@@ -293,8 +293,8 @@ Public Class vwCountriesDataAdapter
         Else
             connxCountriesSelect1 = dsDefault.GetReadOnlyConnection()
         End If
-        Dim xWhere as String = " WHERE ([CountryCode] like '%' + @strCode + '%') AND ([CountryName] like '%' + @strName + '%')"
-        scmdbuf = "SELECT COUNT(*) FROM [xCountries]" + xWhere + "  "
+        Dim xWhere as String = " WHERE " + filterString + "  (TM1.[CountryCode] like '%' + @strCode + '%') AND (TM1.[CountryName] like '%' + @strName + '%')"
+        scmdbuf = "SELECT COUNT(*) FROM [xCountries] TM1" + xWhere + "  "
         cmxCountriesSelect1 = connxCountriesSelect1.GetCommand(scmdbuf, False)
         If (cmxCountriesSelect1.IDbCommand.Parameters.Count = 0) Then
             cmxCountriesSelect1.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@strCode", DbType.AnsiString, 50))

@@ -306,8 +306,8 @@ Public Class vwDefaultsDataAdapter
   End Function
 
   ''' <summary>
-  ''' The count is taken on its own read-only connection with only the key condition, so Filter
-  ''' and Transaction do not change it.
+  ''' The count is taken on its own read-only connection with the key condition and Filter;
+  ''' Transaction does not change it.
   ''' </summary>
   Public Overridable Function [GetRecordCount](ByVal strKey as String) _
     As Integer Implements IvwDefaultsDataAdapter.GetRecordCount
@@ -335,8 +335,8 @@ Public Class vwDefaultsDataAdapter
 
     ' The key is matched anywhere inside DefaultKey, and trailing spaces in the key are dropped
     ' first.
-    whereString  = " WHERE [DefaultKey] like '%' + @strKey + '%'"
-    scmdbuf = "SELECT COUNT(*) FROM [xDefaults]" + whereString + "  "
+    whereString  = " WHERE " + filterString + "  TM1.[DefaultKey] like '%' + @strKey + '%'"
+    scmdbuf = "SELECT COUNT(*) FROM [xDefaults] TM1" + whereString + "  "
 
     cmxDefaultsSelect1 = connxDefaultsSelect1.GetCommand(scmdbuf, False)
 

@@ -316,8 +316,8 @@ blnActive As Boolean) As Int32
 
         connptHumidifierSelect1 = dsDefault.GetReadOnlyConnection
         Dim sWhereString As String
-        sWhereString = " WHERE [HumidifierActive] = @blnActive"
-        scmdbuf = "SELECT COUNT(*) FROM [ptHumidifier]" + sWhereString + "  "
+        sWhereString = " WHERE " & filterString & "  TM1.[HumidifierActive] = @blnActive"
+        scmdbuf = "SELECT COUNT(*) FROM [ptHumidifier] TM1" + sWhereString + "  "
 
         cmptHumidifierSelect1 = connptHumidifierSelect1.GetCommand(scmdbuf, False)
         If cmptHumidifierSelect1.IDbCommand.Parameters.Count = 0 Then

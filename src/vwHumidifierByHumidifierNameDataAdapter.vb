@@ -216,8 +216,8 @@ Public Class vwHumidifierByHumidifierNameDataAdapter
     End Function
 
     ''' <summary>
-    ''' Counts active rows with this name. The count ignores Filter and Transaction, so it can
-    ''' differ from what Fill loads under a filter.
+    ''' Counts active rows with this name that Filter lets through. The count ignores
+    ''' Transaction.
     ''' </summary>
     Public Overridable Function GetRecordCount(ByVal strHumidifierName As String) As Integer Implements IvwHumidifierByHumidifierNameDataAdapter.GetRecordCount
         Dim result As Integer
@@ -232,9 +232,9 @@ Public Class vwHumidifierByHumidifierNameDataAdapter
 
     Private Function GetInternalRecordCount(ByVal strHumidifierName As String) As Integer
         connptHumidifierSelect1 = dsDefault.GetReadOnlyConnection()
-        ' Uses the same conditions as the data query, without the filter and the TM1 alias.
-        Dim sCondStr0 As String = " WHERE ([HumidifierActive] = 1) AND ([HumidifierName] = @strHumidifierName)"
-        scmdbuf = "SELECT COUNT(*) FROM [ptHumidifier]" + sCondStr0 + "  "
+        ' Uses the same conditions as the data query, filter included.
+        Dim sCondStr0 As String = " WHERE " + filterString + "  (TM1.[HumidifierActive] = 1) AND (TM1.[HumidifierName] = @strHumidifierName)"
+        scmdbuf = "SELECT COUNT(*) FROM [ptHumidifier] TM1" + sCondStr0 + "  "
         cmptHumidifierSelect1 = connptHumidifierSelect1.GetCommand(scmdbuf, False)
         ' The parameter is added only when the command has none, so a command that already carries
         ' it does not get a second one.

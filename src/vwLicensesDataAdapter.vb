@@ -311,13 +311,13 @@ Public Class vwLicensesDataAdapter
 		' Always opens its own read-only connection and ignores Transaction.
 		connxLicensesSelect1 = dsDefault.GetReadOnlyConnection()
 
-		' Filter is not applied to the count; only the two LIKE conditions are.
-		Dim whereConditions As String = " WHERE ([LicenseKey] like '%' + @strKey + '%') AND ([LicenseValue] like '%' + @strValue + '%')"
+		' Filter and the two LIKE conditions are applied to the count, as to the data query.
+		Dim whereConditions As String = " WHERE " & filterString & "  (TM1.[LicenseKey] like '%' + @strKey + '%') AND (TM1.[LicenseValue] like '%' + @strValue + '%')"
 
 		'---------------------------
 		' Build Command String
 		'---------------------------
-		scmdbuf = "SELECT COUNT(*) FROM [xLicenses]" & whereConditions & "  "
+		scmdbuf = "SELECT COUNT(*) FROM [xLicenses] TM1" & whereConditions & "  "
 
 		'---------------------------
 		'Forward cursor (fast, non-scrollable, forward only, read-only)

@@ -215,7 +215,7 @@ End Function
     Public Overridable Function GetRecordCount(ByVal strMachineName As String) As Integer Implements IvwMachineByMachineNameDataAdapter.GetRecordCount
         Try
             SetFillParameters(strMachineName)
-            ' The count comes from the name passed here. Filter plays no part in it.
+            ' The count comes from the name passed here and from Filter.
             Return GetInternalRecordCount(strMachineName)
         Finally
             Cleanup()
@@ -236,9 +236,9 @@ Private m_TopRowCount As Int32
 
 
         connptMachineSelect1 = dsDefault.GetReadOnlyConnection()
-        ' Only the active flag and the name limit the count. Filter is not applied here.
-        Dim sWhere As String = " WHERE ([MachineActive] = 1) AND ([MachineName] = @strMachineName)"
-        scmdbuf = "SELECT COUNT(*) FROM [ptMachine]" & sWhere & "  "
+        ' The active flag, the name and Filter limit the count.
+        Dim sWhere As String = " WHERE " + filterString + "  (TM1.[MachineActive] = 1) AND (TM1.[MachineName] = @strMachineName)"
+        scmdbuf = "SELECT COUNT(*) FROM [ptMachine] TM1" & sWhere & "  "
         cmptMachineSelect1 = connptMachineSelect1.GetCommand(scmdbuf, False)
         ' @strMachineName is added only when the command has no parameters yet, so it is never
         ' added twice.

@@ -195,8 +195,7 @@ Public Overloads Overridable Function FillPage(ByVal dataSet As vwOutcomeByOutco
 End Function
 
 ''' <summary>
-''' Counts by name only. Filter is not applied, so with a filter set this can exceed the rows
-''' Fill returns.
+''' Counts by name and Filter, the rows Fill returns.
 ''' </summary>
 Public Overridable Function  GetRecordCount(ByVal strOutcomeName As String)  As Integer Implements IvwOutcomeByOutcomeNameDataAdapter.GetRecordCount
 	Try
@@ -214,11 +213,11 @@ Private Function  GetInternalRecordCount(ByVal strOutcomeName As String)  As Int
 
 	connptOutcomeSelect1 = dsDefault.GetReadOnlyConnection()
 
-	Dim sWhere as String = " WHERE ([OutcomeIsActive] = 1) AND ([OutcomeDescription] = @strOutcomeName)"
+	Dim sWhere as String = " WHERE " + filterString + "  (TM1.[OutcomeIsActive] = 1) AND (TM1.[OutcomeDescription] = @strOutcomeName)"
 
 
 
-	scmdbuf = "SELECT COUNT(*) FROM [ptOutcome]" + sWhere + "  "
+	scmdbuf = "SELECT COUNT(*) FROM [ptOutcome] TM1" + sWhere + "  "
 	cmptOutcomeSelect1 = connptOutcomeSelect1.GetCommand(scmdbuf, False)
 	' Adds the parameter only when the command has none, so a command that already holds it
 	' doesn't get a second copy.

@@ -268,9 +268,9 @@ Public Class vwOutcomeDataAdapter
 
 		Private Function GetInternalRecordCount(ByVal boolIsActive As Boolean) As Integer
 			connptOutcomeSelect1 = dsDefault.GetReadOnlyConnection()
-			' The count applies only the active flag and ignores Filter.
-			Dim strWhere As String = " WHERE [OutcomeIsActive] = @boolIsActive"  
-			scmdbuf = "SELECT COUNT(*) FROM [ptOutcome]" + strWhere + "  "
+			' The count applies the active flag and Filter.
+			Dim strWhere As String = " WHERE " + filterString + "  TM1.[OutcomeIsActive] = @boolIsActive"
+			scmdbuf = "SELECT COUNT(*) FROM [ptOutcome] TM1" + strWhere + "  "
 			
 			cmptOutcomeSelect1 = connptOutcomeSelect1.GetCommand(scmdbuf, False)
 			If (cmptOutcomeSelect1.IDbCommand.Parameters.Count = 0) Then
@@ -382,7 +382,7 @@ Public Class vwOutcomeDataAdapter
 		       	 	recordCount = GetInternalRecordCount(Me.AV8boolIsA)
 		          	' For example, with 25 matching rows, startRow 20 and maxRows 10 give 5, and
 		          	' startRow 30 gives 0. The SQL still uses TOP maxRows. This count only decides
-		          	' whether to query at all, and it ignores Filter.
+		          	' whether to query at all, and it applies Filter.
 		          	m_TopRowCount = IIf(recordCount >= (startRow + maxRows), maxRows, IIf(recordCount >= startRow, recordCount - startRow, 0))
 		         	If m_TopRowCount = 0 Then
 		        	    Exit Sub

@@ -298,7 +298,7 @@ Initialize()
     End Function
 
     ''' <summary>
-    ''' Counts every row for the patient. Filter is not applied to the count.
+    ''' Counts the patient's rows that Filter lets through.
     ''' </summary>
     Public Overridable Overloads Function GetRecordCount(ByVal longPatientID As Long) As Integer Implements IvwPatientAHIDataAdapter.GetRecordCount
         Dim internalCount As Integer
@@ -319,9 +319,9 @@ Initialize()
 
         ' Conditions WHERE LIMIT TO ROWS
         connptPatientAHISelect1 = dsDefault.GetReadOnlyConnection
-        Dim sWhereStr As String = " WHERE [PatientID] = @longPatientID"
+        Dim sWhereStr As String = " WHERE " & Me.filterString & "  TM1.[PatientID] = @longPatientID"
 
-        scmdbuf = "SELECT COUNT(*) FROM [ptPatientAHI]" & sWhereStr & "  "
+        scmdbuf = "SELECT COUNT(*) FROM [ptPatientAHI] TM1" & sWhereStr & "  "
         cmptPatientAHISelect1 = connptPatientAHISelect1.GetCommand(scmdbuf, False)
         ' Adds the parameter only when the command has none, so a command that already carries it
         ' doesn't get a second one.
@@ -459,7 +459,7 @@ Initialize()
                 'Now set m_TopRowCount 
                 m_TopRowCount = CInt(IIf(rcnt >= (startRow + maxRows), CInt(maxRows), IIf(rcnt >= (startRow), CInt((rcnt - startRow)), CInt(0))))
                 ' For example, with 25 matching rows, startRow 20 and maxRows 10, the page holds 5
-                ' rows. With startRow 30 it holds 0 and no query runs. The count ignores Filter.
+                ' rows. With startRow 30 it holds 0 and no query runs. The count applies Filter.
                 If CInt(m_TopRowCount) = 0 Then
                     Exit Sub
                 End If

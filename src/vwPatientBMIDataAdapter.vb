@@ -275,7 +275,7 @@ Public Class vwPatientBMIDataAdapter
     End Function
 
     ''' <summary>
-    ''' The count matches on PatientID only; Filter is not applied and no transaction is used.
+    ''' The count matches on PatientID and Filter; no transaction is used.
     ''' </summary>
     Public Overridable Function GetRecordCount(ByVal longPatientID As Long) As Integer Implements IvwPatientBMIDataAdapter.GetRecordCount
         Dim result As Integer
@@ -290,8 +290,8 @@ Public Class vwPatientBMIDataAdapter
 
     Private Function GetInternalRecordCount(ByVal longPatientID As Long) As Integer
         connptPatientBMISelect1 = dsDefault.GetReadOnlyConnection()
-        Dim sWhere As String = " WHERE [PatientID] = @longPatientID"
-        scmdbuf = "SELECT COUNT(*) FROM [ptPatientBMI]" & sWhere & "  "
+        Dim sWhere As String = " WHERE " & filterString & "  TM1.[PatientID] = @longPatientID"
+        scmdbuf = "SELECT COUNT(*) FROM [ptPatientBMI] TM1" & sWhere & "  "
         cmptPatientBMISelect1 = connptPatientBMISelect1.GetCommand(scmdbuf, False)
         ' The parameter is added only when the command has none, so a command that already carries
         ' it does not get a second one.

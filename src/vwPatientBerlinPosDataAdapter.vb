@@ -217,8 +217,8 @@ Public Class vwPatientBerlinPosDataAdapter
         connptPatientBerlinPosSelect1 = dsDefault.GetReadOnlyConnection
 
         Dim sWhere As String
-        sWhere = " WHERE [PatientID] = @longPatientID"
-        scmdbuf = "SELECT COUNT(*) FROM [ptPatientBerlinPos]" & sWhere & "  "
+        sWhere = " WHERE " & filterString & "  TM1.[PatientID] = @longPatientID"
+        scmdbuf = "SELECT COUNT(*) FROM [ptPatientBerlinPos] TM1" & sWhere & "  "
         cmptPatientBerlinPosSelect1 = connptPatientBerlinPosSelect1.GetCommand(scmdbuf, False)
 
         If cmptPatientBerlinPosSelect1.IDbCommand.Parameters.Count = 0 Then

@@ -304,9 +304,9 @@ connptPatientESSSelect1 = dsDefault.GetReadOnlyConnection()
 
 Dim attributeWhereString As String
 
-' The count applies only the patient condition, never the Filter string.
-attributeWhereString = " WHERE [PatientID] = @longPatientID"
-scmdbuf = "SELECT COUNT(*) FROM [ptPatientESS]" + attributeWhereString + "  " 
+' The count applies the patient condition and the Filter string.
+attributeWhereString = " WHERE " + filterString + "  TM1.[PatientID] = @longPatientID"
+scmdbuf = "SELECT COUNT(*) FROM [ptPatientESS] TM1" + attributeWhereString + "  " 
 
 cmptPatientESSSelect1 = connptPatientESSSelect1.GetCommand(scmdbuf, False)
 ' The parameter is added only when the command has none, so a command that already
@@ -431,8 +431,8 @@ Else
 	End If 
 	iRows = GetInternalRecordCount(AV8longPat)
 	' Number of rows left on the page. With 25 rows, startRow 20 and maxRows 10
-	' the result is 5; with startRow 30 it is 0. The count covers all of the
-	' patient's rows and ignores Filter.
+	' the result is 5; with startRow 30 it is 0. The count covers the patient's
+	' rows that Filter lets through.
 	m_TopRowCount = IIf(iRows >= startRow + maxRows, maxRows, IIf(iRows >= startRow, iRows - startRow, 0))
 
 	If m_TopRowCount = 0 Then

@@ -274,10 +274,10 @@ Public Class vwPatientLostEquipmentDataAdapter
         Private Function GetInternalRecordCount(ByVal dCurrentDate As Date) As Integer
             connptPatientTherapyInfoSelect1 = dsDefault.GetReadOnlyConnection()
             Dim CondGeneric As String
-            CondGeneric = " WHERE T1.[PatientTherapyEquipmentDueDate] < @dCurrentDate"
+            CondGeneric = " WHERE " +  filterString + "  TM1.[PatientTherapyEquipmentDueDate] < @dCurrentDate"
             ' Uses the same joins and due-date test as the row query, so therapy rows without a
             ' matching machine or patient are left out of the count as well.
-            scmdbuf = "SELECT COUNT(*) FROM (([ptPatientTherapyInfo] T1 INNER JOIN [ptMachine] T2 ON T2.[MachineID] = T1.[MachineID]) INNER JOIN [ptPatient] T3 ON T3.[PatientID] = T1.[PatientID])" + CondGeneric + "  "
+            scmdbuf = "SELECT COUNT(*) FROM (([ptPatientTherapyInfo] TM1 INNER JOIN [ptMachine] T2 ON T2.[MachineID] = TM1.[MachineID]) INNER JOIN [ptPatient] T3 ON T3.[PatientID] = TM1.[PatientID])" + CondGeneric + "  "
             cmptPatientTherapyInfoSelect1 = connptPatientTherapyInfoSelect1.GetCommand(scmdbuf, false)
             ' The parameter is added only when the command has none, so index 0 is always the
             ' date.

@@ -313,8 +313,8 @@ Public Class vwPatientStageByPatientIDDataAdapter
         Dim sWhere As String
 
         connptPatientStageSelect1 = dsDefault.GetReadOnlyConnection()
-        sWhere = " WHERE T1.[PatientID] = @longPatientID"
-        scmdbuf = "SELECT COUNT(*) FROM (([ptPatientStage] T1 INNER JOIN [ptOutcome] T2 ON T2.[OutcomeID] = T1.[OutcomeID]) INNER JOIN [ptStage] T3 ON T3.[StageID] = T1.[StageID])" + sWhere + "  "
+        sWhere = " WHERE " + filterString + "  TM1.[PatientID] = @longPatientID"
+        scmdbuf = "SELECT COUNT(*) FROM (([ptPatientStage] TM1 INNER JOIN [ptOutcome] T2 ON T2.[OutcomeID] = TM1.[OutcomeID]) INNER JOIN [ptStage] T3 ON T3.[StageID] = TM1.[StageID])" + sWhere + "  "
         cmptPatientStageSelect1 = connptPatientStageSelect1.GetCommand(scmdbuf, False)
 
         If cmptPatientStageSelect1.IDbCommand.Parameters.Count = 0 Then

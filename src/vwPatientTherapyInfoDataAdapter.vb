@@ -360,7 +360,7 @@ Public Class vwPatientTherapyInfoDataAdapter
     End Function
 
     ''' <summary>
-    ''' Counts all rows of the patient and ignores Filter. It does not call Initialize and does
+    ''' Counts the rows of the patient that Filter lets through. It does not call Initialize and does
     ''' not use Transaction.
     ''' </summary>
     Public Overridable Function GetRecordCount(ByVal longPatientID As Int64) As Integer Implements IvwPatientTherapyInfoDataAdapter.GetRecordCount
@@ -374,8 +374,8 @@ Public Class vwPatientTherapyInfoDataAdapter
 
     Private Function GetInternalRecordCount(ByVal longPatientID As Int64) As Integer
         connptPatientTherapyInfoSelect1 = dsDefault.GetReadOnlyConnection()
-        Dim sWhere As String = " WHERE [PatientID] = @longPatientID"
-        scmdbuf = "SELECT COUNT(*) FROM [ptPatientTherapyInfo]" & sWhere & "  "
+        Dim sWhere As String = " WHERE " & filterString & "  TM1.[PatientID] = @longPatientID"
+        scmdbuf = "SELECT COUNT(*) FROM [ptPatientTherapyInfo] TM1" & sWhere & "  "
         cmptPatientTherapyInfoSelect1 = connptPatientTherapyInfoSelect1.GetCommand(scmdbuf, False)
         If cmptPatientTherapyInfoSelect1.IDbCommand.Parameters.Count = 0 Then
             cmptPatientTherapyInfoSelect1.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@longPatientID", DbType.Int64))

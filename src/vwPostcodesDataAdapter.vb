@@ -198,8 +198,8 @@ Public Class vwPostcodesDataAdapter
     	' compute count of all qualifying rows
 
 		connxPostcodesSelect1 = dsDefault.GetReadOnlyConnection()
-		Dim m_QueryString as string = " WHERE [PostcodeNumber] like '' + @strPostcodeNumber + '%'"
-		scmdbuf = "SELECT COUNT(*) FROM [xPostcodes]" + m_QueryString + "  " 
+		Dim m_QueryString as string = " WHERE " & filterString & "  TM1.[PostcodeNumber] like '' + @strPostcodeNumber + '%'"
+		scmdbuf = "SELECT COUNT(*) FROM [xPostcodes] TM1" + m_QueryString + "  " 
 		cmxPostcodesSelect1 = connxPostcodesSelect1.GetCommand(scmdbuf, false)
 
 		If cmxPostcodesSelect1.IDbCommand.Parameters.Count = 0 Then

@@ -226,8 +226,7 @@ Public Class vwPrivilegesDataAdapter
     End Function
 
     ''' <summary>
-    ''' The count uses only the description. Filter is not applied, so it can differ from the rows
-    ''' FillPage returns.
+    ''' The count uses the description and Filter, as FillPage does.
     ''' </summary>
     Public Overridable Function GetRecordCount(ByVal strDescription As String) As Integer Implements DeKlaritPatientTracking.IvwPrivilegesDataAdapter.GetRecordCount
         Dim retVal As Integer
@@ -248,8 +247,8 @@ Public Class vwPrivilegesDataAdapter
 
         connxPrivilegesSelect1 = dsDefault.GetReadOnlyConnection()
         Dim condition As String
-        condition = " WHERE [PrivilegeDescription] like '%' + @strDescription + '%'"
-        scmdbuf = "SELECT COUNT(*) FROM [xPrivileges]" & condition & "  "
+        condition = " WHERE " & filterString & "  TM1.[PrivilegeDescription] like '%' + @strDescription + '%'"
+        scmdbuf = "SELECT COUNT(*) FROM [xPrivileges] TM1" & condition & "  "
 
         cmxPrivilegesSelect1 = connxPrivilegesSelect1.GetCommand(scmdbuf, False)
 

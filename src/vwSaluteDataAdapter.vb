@@ -209,7 +209,7 @@ Public Class vwSaluteDataAdapter
     End Function
 
     ''' <summary>
-    ''' Counts only the name match. Filter is not applied to this count.
+    ''' Counts the name matches that Filter lets through.
     ''' </summary>
     Public Overridable Function GetRecordCount(ByVal strSalute As String) As Integer Implements IvwSaluteDataAdapter.GetRecordCount
         Try
@@ -226,9 +226,9 @@ Public Class vwSaluteDataAdapter
 
         ' The parameter already ends in '%' padding, so the pattern matches any name that
         ' contains the right-trimmed search text.
-        Dim sWhereString2 As String = " WHERE [SalutationName] like '%' + @strSalute + '%'"
+        Dim sWhereString2 As String = " WHERE " & filterString & "  TM1.[SalutationName] like '%' + @strSalute + '%'"
 
-        scmdbuf = "SELECT COUNT(*) FROM [xSalutation]" & sWhereString2 & "  "
+        scmdbuf = "SELECT COUNT(*) FROM [xSalutation] TM1" & sWhereString2 & "  "
         cmxSalutationSelect1 = connxSalutationSelect1.GetCommand(scmdbuf, False)
 
         ' The parameter is added only when the command has none, so a command that already

@@ -234,10 +234,10 @@ Public Class vwSiteBySiteDescriptionDataAdapter
     Private Function GetInternalRecordCount(ByVal strSiteDescription As String) As Integer
 		connptSiteSelect1 = dsDefault.GetReadOnlyConnection()
 
-		' Same conditions as the select but without filterString, so a Filter does not change the
-		' count that paging relies on.
-		Dim whereString As String = " WHERE ([SiteIsActive] = 1) AND ([SiteDescription] = @strSiteDescription)"
-        scmdbuf = "SELECT COUNT(*) FROM [ptSite]" & whereString & "  "
+		' Same conditions as the select, filterString included, so the count that paging relies on
+		' matches its rows.
+		Dim whereString As String = " WHERE " & filterString & "  (TM1.[SiteIsActive] = 1) AND (TM1.[SiteDescription] = @strSiteDescription)"
+        scmdbuf = "SELECT COUNT(*) FROM [ptSite] TM1" & whereString & "  "
 		cmptSiteSelect1 = connptSiteSelect1.GetCommand(scmdbuf, False)
 		If cmptSiteSelect1.IDbCommand.Parameters.Count = 0 Then
 			cmptSiteSelect1.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@strSiteDescription", DbType.AnsiString, 50))

@@ -200,9 +200,9 @@ Public Class vwSiteDataAdapter
     ''' </summary>
     Private Function GetInternalRecordCount(ByVal strSiteDescription As String, ByVal boolIsActive As Boolean) As Integer
         connptSiteSelect1 = dsDefault.GetReadOnlyConnection()
-        Dim whereString As String = " WHERE ([SiteDescription] like '%' + @strSiteDescription + '%') AND ([SiteIsActive] = @boolIsActive)"
+        Dim whereString As String = " WHERE " + filterString + "  (TM1.[SiteDescription] like '%' + @strSiteDescription + '%') AND (TM1.[SiteIsActive] = @boolIsActive)"
 
-        scmdbuf = "SELECT COUNT(*) FROM [ptSite]" + whereString + "  "
+        scmdbuf = "SELECT COUNT(*) FROM [ptSite] TM1" + whereString + "  "
         cmptSiteSelect1 = connptSiteSelect1.GetCommand(scmdbuf, False)
         ' Parameters are added only when the command has none. Position 0 is the description
         ' and 1 is the flag, as SetParameter below expects.

@@ -331,10 +331,9 @@ Public Class vwStageByStageDescriptionDataAdapter
     Private Overloads Function GetInternalRecordCount _
     (ByVal strStageDescription As String) As Integer
         connptStageSelect1 = dsDefault.GetReadOnlyConnection
-        ' The count uses only the active flag and the description. Filter and Order have no effect
-        ' on it.
-        Dim whereString As String = " WHERE ([StageIsActive] = 1) AND ([StageDescription] = @strStageDescription)"
-        scmdbuf = "SELECT COUNT(*) FROM [ptStage]" _
+        ' The count uses the active flag, the description and Filter. Order has no effect on it.
+        Dim whereString As String = " WHERE " + Me.filterString + "  (TM1.[StageIsActive] = 1) AND (TM1.[StageDescription] = @strStageDescription)"
+        scmdbuf = "SELECT COUNT(*) FROM [ptStage] TM1" _
            + whereString + "  "
         cmptStageSelect1 = connptStageSelect1.GetCommand(scmdbuf, False)
         If cmptStageSelect1.IDbCommand.Parameters.Count = 0 Then
@@ -453,7 +452,7 @@ Public Class vwStageByStageDescriptionDataAdapter
                     sWhereSep = " AND "
                 End If
                 ' The total comes from a separate COUNT query on its own connection. That query
-                ' applies only the active flag and the description, never Filter.
+                ' applies the active flag, the description and Filter.
                 iTotal = GetInternalRecordCount(AV8strStag)
                 ' The number of rows that actually fall inside the page. With 25 matches, startRow
                 ' 20 and maxRows 10, 25 >= 30 fails and 25 >= 20 holds, so 5 rows are fetched.

@@ -264,12 +264,11 @@ Public Class vwStageDataAdapter
     Private Function   GetInternalRecordCount (ByVal strStageDescription as String, ByVal boolIsActive as Boolean) As Integer
         connptStageSelect1 = dsDefault.GetReadOnlyConnection()
 
-        ' This count applies only the description and active conditions; the Filter text is not
-        ' part of it. It always opens its own read-only connection rather than the current
+        ' This count applies the description and active conditions and the Filter text. It always opens its own read-only connection rather than the current
         ' transaction.
-        Dim sFilter As String = " WHERE ([StageDescription] like '%' + @strStageDescription + '%') AND ([StageIsActive] = @boolIsActive)"
+        Dim sFilter As String = " WHERE " + filterString + "  (TM1.[StageDescription] like '%' + @strStageDescription + '%') AND (TM1.[StageIsActive] = @boolIsActive)"
 
-        scmdbuf = "SELECT COUNT(*) FROM " & "[ptStage]" & sFilter & "  "
+        scmdbuf = "SELECT COUNT(*) FROM " & "[ptStage] TM1" & sFilter & "  "
 
         cmptStageSelect1 = connptStageSelect1.GetCommand(scmdbuf, False)
 

@@ -346,8 +346,8 @@ Public Class vwStatesDataAdapter
 
         connxStatesSelect1 = dsDefault.GetReadOnlyConnection()
         Dim filterStringCount As String
-        filterStringCount = " WHERE [StateName] like '%' + @strName + '%'"
-        scmdbuf = "SELECT COUNT(*) FROM [xStates]" + filterStringCount + "  "
+        filterStringCount = " WHERE " & filterString & "  TM1.[StateName] like '%' + @strName + '%'"
+        scmdbuf = "SELECT COUNT(*) FROM [xStates] TM1" + filterStringCount + "  "
         cmxStatesSelect1 = connxStatesSelect1.GetCommand(scmdbuf, False)
         If cmxStatesSelect1.IDbCommand.Parameters.Count = 0 Then
             cmxStatesSelect1.IDbCommand.Parameters.Add(dsDefault.GetDbParameter("@strName", DbType.AnsiString, 50))

@@ -182,9 +182,9 @@ Public Class vwSuburbsDataAdapter
     Private Function GetInternalRecordCount(ByVal strSuburb As String) As Integer
 
         connxSuburbsSelect1 = Me.dsDefault.GetReadOnlyConnection
-        Dim strFilterSelect = " WHERE [SuburbName] like '%' + @strSuburb + '%'"
+        Dim strFilterSelect = " WHERE " & filterString & "  " & "TM1.[SuburbName] like '%' + @strSuburb + '%'"
 
-        scmdbuf = "SELECT COUNT(*) FROM [xSuburbs]" & strFilterSelect & "  "
+        scmdbuf = "SELECT COUNT(*) FROM [xSuburbs] TM1" & strFilterSelect & "  "
         cmxSuburbsSelect1 = connxSuburbsSelect1.GetCommand(scmdbuf, False)
 
         If cmxSuburbsSelect1.IDbCommand.Parameters.Count = 0 Then

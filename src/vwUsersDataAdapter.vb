@@ -312,10 +312,10 @@ Public Class vwUsersDataAdapter
 		Dim sWhereString As String
 		' Uses alias T1, not TM1. attributeNames and filterString refer to TM1, so neither the
 		' order nor the filter can be appended to this statement.
-		sWhereString = " WHERE (T1.[UserName] like '%' + @strName + '%') AND (T2.[PrivilegeDescription] like '%' + @strDescription + '%') AND (T1.[UserIsActive] = @blnIsActive)"
+		sWhereString = " WHERE " + filterString + "  (TM1.[UserName] like '%' + @strName + '%') AND (T2.[PrivilegeDescription] like '%' + @strDescription + '%') AND (TM1.[UserIsActive] = @blnIsActive)"
 
 		' Command
-		scmdbuf = "SELECT COUNT(*) FROM ([xUsers] T1 INNER JOIN [xPrivileges] T2 ON T2.[PrivilegeID] = T1.[PrivilegeID])" + sWhereString + "  "
+		scmdbuf = "SELECT COUNT(*) FROM ([xUsers] TM1 INNER JOIN [xPrivileges] T2 ON T2.[PrivilegeID] = TM1.[PrivilegeID])" + sWhereString + "  "
 
 		' Get the command
 		cmxUsersSelect1 = connxUsersSelect1.GetCommand(scmdbuf, False)

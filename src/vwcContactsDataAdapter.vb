@@ -266,8 +266,8 @@ Public Class vwcContactsDataAdapter
         'cursor connxContactsSelect1
 
         connxContactsSelect1 = dsDefault.GetReadOnlyConnection()
-        Dim cadWhereCount As String = " WHERE [CompanyID] = @intCompanyID"
-        scmdbuf = "SELECT COUNT(*) FROM [xContacts]" & cadWhereCount & "  "
+        Dim cadWhereCount As String = " WHERE " & filterString & "  TM1.[CompanyID] = @intCompanyID"
+        scmdbuf = "SELECT COUNT(*) FROM [xContacts] TM1" & cadWhereCount & "  "
         cmxContactsSelect1 = connxContactsSelect1.GetCommand(scmdbuf, False)
 
         ' Adds @intCompanyID only when the command has no parameters, so a command that already
@@ -386,7 +386,7 @@ Public Class vwcContactsDataAdapter
                 Else
                     sWhereSep = " AND "
                 End If
-                ' The count applies only the company test, not Filter, and uses the same company
+                ' The count applies the company test and Filter, and uses the same company
                 ' id as the main query.
                 recordCount = GetInternalRecordCount(AV8intComp)
                 ' Rows left for this page. Example: with 25 rows, startRow 20 and maxRows 10 give

@@ -201,8 +201,8 @@ Private resourceManagerTables As System.Resources.ResourceManager
 	Public Overridable Function GetRecordCount(ByVal strSuburb As String) As Integer Implements IvwcSuburbsDataAdapter.GetRecordCount
 		Try
 			SetFillParameters(strSuburb)
-			' Runs without Initialize, so the transaction and the current Filter are not applied
-			' to this count.
+			' Runs without Initialize, so the transaction is not applied to this count; the current
+			' Filter is.
 			Return GetInternalRecordCount(strSuburb)
 		Finally
 			Cleanup()
@@ -213,9 +213,9 @@ Private resourceManagerTables As System.Resources.ResourceManager
 
 		connxSuburbsSelect1 = dsDefault.GetReadOnlyConnection
 		' Get the WHERE statement
-		Dim whereCommand As String = " WHERE [SuburbName] like '' + @strSuburb + ''"
+		Dim whereCommand As String = " WHERE " & filterString & "  TM1.[SuburbName] like '' + @strSuburb + ''"
 
-		scmdbuf = "SELECT COUNT(*) FROM [xSuburbs]" & whereCommand & "  "
+		scmdbuf = "SELECT COUNT(*) FROM [xSuburbs] TM1" & whereCommand & "  "
 		cmxSuburbsSelect1 = connxSuburbsSelect1.GetCommand(scmdbuf, False)
 
 		If cmxSuburbsSelect1.IDbCommand.Parameters.Count = 0 Then
