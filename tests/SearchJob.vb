@@ -1,7 +1,7 @@
 ''' <summary>
 ''' The job every search shares, called by name as a program written against its interface would:
 ''' Fill, FillPage past the first row and GetRecordCount with the same filter arguments, the
-''' reader's Open with them, and the Filter property narrowing the Fill.
+''' reader's Open with them, and the Filter property narrowing the Fill and the count.
 ''' </summary>
 Public Module SearchJob
 
@@ -23,6 +23,7 @@ Public Module SearchJob
         Dim filtered As DataSet = newSet()
         CallByName(adapter, "Fill", CallType.Method, New Object() {filtered}.Concat(arguments).ToArray())
         Assert.Equal(expected.Skip(1), EditableJob.Column(filtered.Tables(table), field))
+        Assert.Equal(expected.Length - 1, CInt(CallByName(adapter, "GetRecordCount", CallType.Method, arguments)))
     End Sub
 
 End Module
