@@ -265,8 +265,12 @@ Public Class sAttachmentDataAdapter
 
     Private Function GetInternalRecordCount(ByVal intForeignID As Int32) As Int32
 
-        ' Uses its own connection; Transaction is not used for the count.
-        connxAttachmentSelect1 = dsDefault.GetReadOnlyConnection()
+        ' Inside a transaction the count runs on the transaction's connection.
+        If Not (daCurrentTransaction Is Nothing) Then
+            connxAttachmentSelect1 = dsDefault.GetReadOnlyExternalConnection(daCurrentTransaction.Connection, daCurrentTransaction)
+        Else
+            connxAttachmentSelect1 = dsDefault.GetReadOnlyConnection()
+        End If
 
         Dim WhereStringCount As String = " WHERE " & filterString & "  TM1.[ForeignID] = @intForeignID"
 

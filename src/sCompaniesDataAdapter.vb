@@ -250,7 +250,11 @@ Public Class sCompaniesDataAdapter
     Private Function GetInternalRecordCount(ByVal strCode As String, ByVal strName As String) As Integer
 
         ' Initialization for Default Connection
-        connxCompaniesSelect1 = dsDefault.GetReadOnlyConnection()
+        If Not (daCurrentTransaction Is Nothing) Then
+            connxCompaniesSelect1 = dsDefault.GetReadOnlyExternalConnection(daCurrentTransaction.Connection, daCurrentTransaction)
+        Else
+            connxCompaniesSelect1 = dsDefault.GetReadOnlyConnection()
+        End If
 
         ' Build command string
         Dim where As String = " WHERE " & filterString & "  (TM1.[CompanyCode] = @strCode) AND (TM1.[CompanyName] = @strName)"

@@ -239,7 +239,11 @@ AV10blnIsA = blnIsActive
  '-------------------------------------------------------------------------------------------
 Private Function GetInternalRecordCount(ByVal strName As String, ByVal strPassword As String, ByVal blnIsActive As Boolean) As Integer
 
-connxUsersSelect1 = dsDefault.GetReadOnlyConnection()
+If Not daCurrentTransaction Is Nothing Then
+  connxUsersSelect1 = dsDefault.GetReadOnlyExternalConnection(daCurrentTransaction.Connection, daCurrentTransaction)
+Else
+  connxUsersSelect1 = dsDefault.GetReadOnlyConnection()
+End If
 
 
 Dim whereString As String = " WHERE " & filterString & "  (TM1.[UserName] = @strName) AND (TM1.[UserPassword] = @strPassword) AND (TM1.[UserIsActive] = @blnIsActive)"

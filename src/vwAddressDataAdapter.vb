@@ -213,8 +213,12 @@ Public Class vwAddressDataAdapter
 
    Private Function GetInternalRecordCount(ByVal intCompanyID As Integer) As Integer
 
-       ' The count always opens its own read-only connection, even when Transaction is set.
-       connxAddressesSelect1 = dsDefault.GetReadOnlyConnection
+       ' Inside a transaction the count runs on the transaction's connection, as the data query does.
+       If Not daCurrentTransaction Is Nothing Then
+           connxAddressesSelect1 = dsDefault.GetReadOnlyExternalConnection(daCurrentTransaction.Connection, daCurrentTransaction)
+       Else
+           connxAddressesSelect1 = dsDefault.GetReadOnlyConnection()
+       End If
        Dim whereCondition As String = " WHERE " & filterString & "  TM1.[CompanyID] = @intCompanyID"
        scmdbuf = "SELECT COUNT(*) FROM ((((([xAddresses] TM1 INNER JOIN [xSuburbs] T2 ON T2.[SuburbID] = TM1.[SuburbID]) INNER JOIN [xStates] T3 ON T3.[StateID] = TM1.[StateID]) INNER JOIN [xPostcodes] T4 ON T4.[PostcodeID] = TM1.[PostcodeID]) INNER JOIN [xCountries] T5 ON T5.[CountryID] = TM1.[CountryID]) INNER JOIN [xAddressTypes] T6 ON T6.[AddressTypeID] = TM1.[AddressTypeID])" + whereCondition + "  "
        cmxAddressesSelect1 = connxAddressesSelect1.GetCommand(scmdbuf, False)

@@ -279,7 +279,12 @@ Public Class vwAddressTypesDataAdapter
 	''' </summary>
 	Private Function GetInternalRecordCount(ByVal strAddressType As String, ByVal blnIsActive As Boolean) As Integer
 
-		connxAddressTypesSelect1 = dsDefault.GetReadOnlyConnection()
+		If Not daCurrentTransaction Is Nothing Then
+			connxAddressTypesSelect1 = dsDefault.GetReadOnlyExternalConnection(daCurrentTransaction.Connection, daCurrentTransaction)
+		Else
+			connxAddressTypesSelect1 = dsDefault.GetReadOnlyConnection()
+		
+		End If
 
 		Dim wc As String = " WHERE " & filterString & "  (TM1.[AddressTypeName] like '%' + @strAddressType + '%') AND (TM1.[AddressTypeShow] = @blnIsActive)"
 

@@ -235,7 +235,11 @@ Public Class vwAttachmentDataAdapter
     ''' The result is also kept in m_RecordCount.
     ''' </summary>
     Private Function GetInternalRecordCount(ByVal intAttachmentID As Integer) As Integer
-        connxAttachmentSelect1 = dsDefault.GetReadOnlyConnection()
+        If (Not Me.daCurrentTransaction Is Nothing) Then
+            connxAttachmentSelect1 = dsDefault.GetReadOnlyExternalConnection(Me.daCurrentTransaction.Connection, Me.daCurrentTransaction)
+        Else
+            connxAttachmentSelect1 = dsDefault.GetReadOnlyConnection()
+        End If
 
         Dim swhereCount As String = " WHERE " + Me.filterString + "  TM1.[AttachmentID] = @intAttachmentID"
 
@@ -347,7 +351,7 @@ Public Class vwAttachmentDataAdapter
                     Me.sWhereSep = " AND "
                 End If
 
-                ' The count query opens and closes its own connection, separate from
+                ' The count query opens and closes its own connection, on the same transaction as
                 ' connxAttachmentSelect2.
                 Count8 = GetInternalRecordCount(AV8intAtta)
                 ' Deklarit number of rows to fetch

@@ -274,7 +274,11 @@ Public Class vwAttachmentTypeDataAdapter
 	Private Function GetInternalRecordCount(ByVal strAttachmentTypeDescription As String, ByVal blnIsActive As Boolean) As Integer
         ''REGION GetInternalRecordCount
         ' Create Connection object
-        Me.connxAttachmentTypeSelect1 = dsDefault.GetReadOnlyConnection
+        If Not Me.daCurrentTransaction Is Nothing Then
+            Me.connxAttachmentTypeSelect1 = dsDefault.GetReadOnlyExternalConnection(Me.daCurrentTransaction.Connection, Me.daCurrentTransaction)
+        Else
+            Me.connxAttachmentTypeSelect1 = dsDefault.GetReadOnlyConnection
+        End If
         ' Place the where clause into its string
         Dim sWhere As String
         ' Both the count and the select match the fragment anywhere in the description and require

@@ -223,8 +223,8 @@ Public Class vwCompanyInfoContactsDataAdapter
     End Function
 
     ''' <summary>
-    ''' Stores the arguments for later parameterless Fill calls. The count always opens its own
-    ''' read-only connection, even when Transaction is set, and applies Filter.
+    ''' Stores the arguments for later parameterless Fill calls. The count runs inside Transaction
+    ''' when one is set, and applies Filter.
     ''' </summary>
     Public Overridable Overloads Function GetRecordCount(ByVal intCompanyID As System.Int32, ByVal blnActive As System.Boolean) As Integer Implements IvwCompanyInfoContactsDataAdapter.GetRecordCount
         Try
@@ -238,7 +238,11 @@ Public Class vwCompanyInfoContactsDataAdapter
     Dim m_RecordCount As Integer
     Dim m_TopRowCount As Integer
     Private Overloads Function GetInternalRecordCount(ByVal intCompanyID As System.Int32, ByVal blnActive As System.Boolean) As Integer
-        connxContactsSelect1 = dsDefault.GetReadOnlyConnection
+        If Not (daCurrentTransaction Is Nothing) Then
+            connxContactsSelect1 = dsDefault.GetReadOnlyExternalConnection(daCurrentTransaction.Connection, daCurrentTransaction)
+        Else
+            connxContactsSelect1 = dsDefault.GetReadOnlyConnection
+        End If
         Dim queryString As String = " WHERE " + filterString + "  (TM1.[CompanyID] = @intCompanyID) AND (TM1.[ContactIsActive] = @blnActive)"
         scmdbuf = "SELECT COUNT(*) FROM ([xContacts] TM1 INNER JOIN [xSalutation] T2 ON T2.[SalutationID] = TM1.[SalutationID])" + queryString + "  "
 

@@ -451,8 +451,12 @@ Public Class vwCompanyTypesDataAdapter
 
     Private Function GetInternalRecordCount(ByVal strCompanyType As String, ByVal blnShow As Boolean) As Integer
 
-        ' The count always opens its own read-only connection, even when a transaction is set.
-        connxCompanyTypesSelect1 = dsDefault.GetReadOnlyConnection()
+        ' Inside a transaction the count runs on the transaction's connection, as the data query does.
+        If daCurrentTransaction IsNot Nothing Then
+            connxCompanyTypesSelect1 = dsDefault.GetReadOnlyExternalConnection(daCurrentTransaction.Connection, daCurrentTransaction)
+        Else
+            connxCompanyTypesSelect1 = dsDefault.GetReadOnlyConnection()
+        End If
         ' Only the name and visibility conditions apply here; neither Filter nor Order takes
         ' part in the count.
         Dim countWhereString As String = " WHERE " & filterString & " " & " (TM1.[CompanyTypeName] like '%' + @strCompanyType + '%') AND (TM1.[CompanyTypeShow] = @blnShow)"

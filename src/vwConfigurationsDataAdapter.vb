@@ -335,7 +335,11 @@ Public Class vwConfigurationsDataAdapter
     End Function
 
     Private Function GetInternalRecordCount(ByVal strKey As String, ByVal strValue As String, ByVal strPC As String) As Int32
-        connxConfigurationsSelect1 = dsDefault.GetReadOnlyConnection()
+        If Not (Me.daCurrentTransaction Is Nothing) Then
+            connxConfigurationsSelect1 = dsDefault.GetReadOnlyExternalConnection(Me.daCurrentTransaction.Connection, Me.daCurrentTransaction)
+        Else
+            connxConfigurationsSelect1 = dsDefault.GetReadOnlyConnection()
+        End If
         ' The count applies the three LIKE conditions and the Filter property text, as the data
         ' query does.
         Dim WhereString As String = " WHERE " & filterString & "  (TM1.[ConfigurationKey] like '%' + @strKey + '%') AND (TM1.[ConfigurationValue] like '%' + @strValue + '%') AND (TM1.[ConfigurationPC] like '%' + @strPC + '%')"

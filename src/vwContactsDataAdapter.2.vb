@@ -140,7 +140,11 @@ Partial Public Class vwContactsDataAdapter
     End Function
 
     Private Function GetInternalRecordCount(ByVal strCode As String, ByVal strFirstName As String, ByVal strLastName As String) As Integer
-        connxContactsSelect1 = dsDefault.GetReadOnlyConnection()
+        If Not (daCurrentTransaction Is Nothing) Then
+            connxContactsSelect1 = dsDefault.GetReadOnlyExternalConnection(daCurrentTransaction.Connection, daCurrentTransaction)
+        Else
+            connxContactsSelect1 = dsDefault.GetReadOnlyConnection()
+        End If
 
         Dim sWhere As String
 

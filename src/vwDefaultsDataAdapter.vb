@@ -306,8 +306,7 @@ Public Class vwDefaultsDataAdapter
   End Function
 
   ''' <summary>
-  ''' The count is taken on its own read-only connection with the key condition and Filter;
-  ''' Transaction does not change it.
+  ''' The count is taken with the key condition and Filter, inside Transaction when one is set.
   ''' </summary>
   Public Overridable Function [GetRecordCount](ByVal strKey as String) _
     As Integer Implements IvwDefaultsDataAdapter.GetRecordCount
@@ -331,7 +330,11 @@ Public Class vwDefaultsDataAdapter
 
     Dim whereString As String
 
-    connxDefaultsSelect1 = dsDefault.GetReadOnlyConnection()
+    if  not daCurrentTransaction Is Nothing then
+      connxDefaultsSelect1 = dsDefault.GetReadOnlyExternalConnection(daCurrentTransaction.Connection, daCurrentTransaction)
+    else
+      connxDefaultsSelect1 = dsDefault.GetReadOnlyConnection()
+    end if
 
     ' The key is matched anywhere inside DefaultKey, and trailing spaces in the key are dropped
     ' first.

@@ -314,7 +314,13 @@ maxRows As Integer) As Int32 Implements IvwHumidifierDataAdapter.FillPage
     Private Function GetInternalRecordCount(
 blnActive As Boolean) As Int32
 
-        connptHumidifierSelect1 = dsDefault.GetReadOnlyConnection
+        If daCurrentTransaction IsNot Nothing Then
+            connptHumidifierSelect1 = dsDefault.GetReadOnlyExternalConnection(
+        daCurrentTransaction.Connection,
+        daCurrentTransaction)
+        Else
+            connptHumidifierSelect1 = dsDefault.GetReadOnlyConnection
+        End If
         Dim sWhereString As String
         sWhereString = " WHERE " & filterString & "  TM1.[HumidifierActive] = @blnActive"
         scmdbuf = "SELECT COUNT(*) FROM [ptHumidifier] TM1" + sWhereString + "  "

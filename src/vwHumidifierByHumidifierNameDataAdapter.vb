@@ -216,8 +216,8 @@ Public Class vwHumidifierByHumidifierNameDataAdapter
     End Function
 
     ''' <summary>
-    ''' Counts active rows with this name that Filter lets through. The count ignores
-    ''' Transaction.
+    ''' Counts active rows with this name that Filter lets through, inside Transaction when one
+    ''' is set.
     ''' </summary>
     Public Overridable Function GetRecordCount(ByVal strHumidifierName As String) As Integer Implements IvwHumidifierByHumidifierNameDataAdapter.GetRecordCount
         Dim result As Integer
@@ -231,7 +231,11 @@ Public Class vwHumidifierByHumidifierNameDataAdapter
     End Function
 
     Private Function GetInternalRecordCount(ByVal strHumidifierName As String) As Integer
-        connptHumidifierSelect1 = dsDefault.GetReadOnlyConnection()
+        If Not (daCurrentTransaction Is Nothing) Then
+            connptHumidifierSelect1 = dsDefault.GetReadOnlyExternalConnection(daCurrentTransaction.Connection, daCurrentTransaction)
+        Else
+            connptHumidifierSelect1 = dsDefault.GetReadOnlyConnection
+        End If
         ' Uses the same conditions as the data query, filter included.
         Dim sCondStr0 As String = " WHERE " + filterString + "  (TM1.[HumidifierActive] = 1) AND (TM1.[HumidifierName] = @strHumidifierName)"
         scmdbuf = "SELECT COUNT(*) FROM [ptHumidifier] TM1" + sCondStr0 + "  "

@@ -309,7 +309,11 @@ Public Class vwLicensesDataAdapter
 
 	Private Function GetInternalRecordCount(ByVal strKey As String, ByVal strValue As String) As Integer
 		' Always opens its own read-only connection and ignores Transaction.
-		connxLicensesSelect1 = dsDefault.GetReadOnlyConnection()
+		If daCurrentTransaction Is Nothing Then
+			connxLicensesSelect1 = dsDefault.GetReadOnlyConnection()
+		Else
+			connxLicensesSelect1 = dsDefault.GetReadOnlyExternalConnection(daCurrentTransaction.Connection, daCurrentTransaction)
+		End If
 
 		' Filter and the two LIKE conditions are applied to the count, as to the data query.
 		Dim whereConditions As String = " WHERE " & filterString & "  (TM1.[LicenseKey] like '%' + @strKey + '%') AND (TM1.[LicenseValue] like '%' + @strValue + '%')"

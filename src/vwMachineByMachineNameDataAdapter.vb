@@ -228,14 +228,18 @@ End Function
     Private m_RecordCount As Int32
 Private m_TopRowCount As Int32
     ''' <summary>
-    ''' Counts the active ptMachine rows with the given name on a separate read-only connection,
-    ''' and ignores Transaction. A NULL count is returned as 0. Paging in executePrivate calls
+    ''' Counts the active ptMachine rows with the given name, inside Transaction when one is
+    ''' set. A NULL count is returned as 0. Paging in executePrivate calls
     ''' this to size the last page.
     ''' </summary>
     Private Function GetInternalRecordCount(ByVal strMachineName As String) As Integer
 
 
-        connptMachineSelect1 = dsDefault.GetReadOnlyConnection()
+        If Not daCurrentTransaction Is Nothing Then
+            connptMachineSelect1 = dsDefault.GetReadOnlyExternalConnection(daCurrentTransaction.Connection, daCurrentTransaction)
+        Else
+            connptMachineSelect1 = dsDefault.GetReadOnlyConnection()
+        End If
         ' The active flag, the name and Filter limit the count.
         Dim sWhere As String = " WHERE " + filterString + "  (TM1.[MachineActive] = 1) AND (TM1.[MachineName] = @strMachineName)"
         scmdbuf = "SELECT COUNT(*) FROM [ptMachine] TM1" & sWhere & "  "

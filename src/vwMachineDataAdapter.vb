@@ -258,7 +258,11 @@ Public Class vwMachineDataAdapter
 	End Function
 
 	Private Function GetInternalRecordCount(ByVal active As Boolean) As Integer
-		connptMachineSelect1 = dsDefault.GetReadOnlyConnection()
+		If Not (daCurrentTransaction Is Nothing) Then
+			connptMachineSelect1 = dsDefault.GetReadOnlyExternalConnection(daCurrentTransaction.Connection, daCurrentTransaction)
+		Else
+			connptMachineSelect1 = dsDefault.GetReadOnlyConnection()
+		End If
 		Dim wbuf As String = " WHERE " & filterString & "  TM1.[MachineActive] = @Active"
 		scmdbuf = "SELECT COUNT(*) FROM [ptMachine] TM1" & wbuf & "  "
 		cmptMachineSelect1 = connptMachineSelect1.GetCommand(scmdbuf, False)

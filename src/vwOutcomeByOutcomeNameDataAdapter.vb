@@ -211,7 +211,12 @@ End Function
 Private Function  GetInternalRecordCount(ByVal strOutcomeName As String)  As Integer
 
 
-	connptOutcomeSelect1 = dsDefault.GetReadOnlyConnection()
+	If Not (daCurrentTransaction Is Nothing) Then
+		connptOutcomeSelect1 = _
+			dsDefault.GetReadOnlyExternalConnection(daCurrentTransaction.Connection(), daCurrentTransaction)
+	Else
+		connptOutcomeSelect1 = dsDefault.GetReadOnlyConnection()
+	End if
 
 	Dim sWhere as String = " WHERE " + filterString + "  (TM1.[OutcomeIsActive] = 1) AND (TM1.[OutcomeDescription] = @strOutcomeName)"
 

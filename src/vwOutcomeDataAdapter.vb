@@ -267,7 +267,11 @@ Public Class vwOutcomeDataAdapter
 		End Function
 
 		Private Function GetInternalRecordCount(ByVal boolIsActive As Boolean) As Integer
-			connptOutcomeSelect1 = dsDefault.GetReadOnlyConnection()
+			If Not (daCurrentTransaction Is Nothing) Then
+				connptOutcomeSelect1 = dsDefault.GetReadOnlyExternalConnection (daCurrentTransaction.Connection, daCurrentTransaction)
+			Else
+				connptOutcomeSelect1 = dsDefault.GetReadOnlyConnection()
+			End If
 			' The count applies the active flag and Filter.
 			Dim strWhere As String = " WHERE " + filterString + "  TM1.[OutcomeIsActive] = @boolIsActive"
 			scmdbuf = "SELECT COUNT(*) FROM [ptOutcome] TM1" + strWhere + "  "

@@ -318,7 +318,11 @@ Initialize()
     Private Function GetInternalRecordCount(ByVal longPatientID As Long) As Integer
 
         ' Conditions WHERE LIMIT TO ROWS
-        connptPatientAHISelect1 = dsDefault.GetReadOnlyConnection
+        If Not daCurrentTransaction Is Nothing Then
+            connptPatientAHISelect1 = dsDefault.GetReadOnlyExternalConnection(daCurrentTransaction.Connection, daCurrentTransaction)
+        Else
+            connptPatientAHISelect1 = dsDefault.GetReadOnlyConnection
+        End If
         Dim sWhereStr As String = " WHERE " & Me.filterString & "  TM1.[PatientID] = @longPatientID"
 
         scmdbuf = "SELECT COUNT(*) FROM [ptPatientAHI] TM1" & sWhereStr & "  "

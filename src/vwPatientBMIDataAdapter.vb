@@ -275,7 +275,7 @@ Public Class vwPatientBMIDataAdapter
     End Function
 
     ''' <summary>
-    ''' The count matches on PatientID and Filter; no transaction is used.
+    ''' The count matches on PatientID and Filter, inside Transaction when one is set.
     ''' </summary>
     Public Overridable Function GetRecordCount(ByVal longPatientID As Long) As Integer Implements IvwPatientBMIDataAdapter.GetRecordCount
         Dim result As Integer
@@ -289,7 +289,11 @@ Public Class vwPatientBMIDataAdapter
     End Function
 
     Private Function GetInternalRecordCount(ByVal longPatientID As Long) As Integer
-        connptPatientBMISelect1 = dsDefault.GetReadOnlyConnection()
+        If Not (daCurrentTransaction Is Nothing) Then
+            connptPatientBMISelect1 = dsDefault.GetReadOnlyExternalConnection(daCurrentTransaction.Connection, daCurrentTransaction)
+        Else
+            connptPatientBMISelect1 = dsDefault.GetReadOnlyConnection()
+        End If
         Dim sWhere As String = " WHERE " & filterString & "  TM1.[PatientID] = @longPatientID"
         scmdbuf = "SELECT COUNT(*) FROM [ptPatientBMI] TM1" & sWhere & "  "
         cmptPatientBMISelect1 = connptPatientBMISelect1.GetCommand(scmdbuf, False)

@@ -214,7 +214,11 @@ Public Class vwPatientBerlinPosDataAdapter
     End Function
 
     Private Function GetInternalRecordCount(ByVal longPatientID As Int64) As Integer
-        connptPatientBerlinPosSelect1 = dsDefault.GetReadOnlyConnection
+        If Not daCurrentTransaction Is Nothing Then
+            connptPatientBerlinPosSelect1 = dsDefault.GetReadOnlyExternalConnection(daCurrentTransaction.Connection, daCurrentTransaction)
+        Else
+            connptPatientBerlinPosSelect1 = dsDefault.GetReadOnlyConnection
+        End If
 
         Dim sWhere As String
         sWhere = " WHERE " & filterString & "  TM1.[PatientID] = @longPatientID"

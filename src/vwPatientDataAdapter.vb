@@ -262,7 +262,11 @@ Public Class vwPatientDataAdapter
     Private Function GetInternalRecordCount(ByVal strFirstName As String, ByVal strLastName As String, ByVal strStage As String, ByVal strOutcome As String, ByVal strSite As String, ByVal blnPatientIsActive As Boolean) As Integer
 
         ' Initialize the Select command.
-        connptPatientSelect1 = dsDefault.GetReadOnlyConnection()
+        If (Not Me.daCurrentTransaction Is Nothing) Then
+            connptPatientSelect1 = dsDefault.GetReadOnlyExternalConnection(Me.daCurrentTransaction.Connection, Me.daCurrentTransaction)
+        Else
+            connptPatientSelect1 = dsDefault.GetReadOnlyConnection()
+        End If
 
         Dim strWhere As String
         ' LIKE never matches NULL. Even a blank search term leaves out rows whose first name, last

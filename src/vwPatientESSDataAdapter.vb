@@ -300,7 +300,11 @@ End Function
 
 
 Private Function GetInternalRecordCount(ByVal longPatientID As Long) As Integer
+If daCurrentTransaction Is Nothing Then
 connptPatientESSSelect1 = dsDefault.GetReadOnlyConnection()
+Else
+connptPatientESSSelect1 = dsDefault.GetReadOnlyExternalConnection(daCurrentTransaction.Connection, daCurrentTransaction)
+End If
 
 Dim attributeWhereString As String
 

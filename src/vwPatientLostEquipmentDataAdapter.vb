@@ -272,7 +272,11 @@ Public Class vwPatientLostEquipmentDataAdapter
 
         'method useful during normal fill operations for those adapter having paging enabled.
         Private Function GetInternalRecordCount(ByVal dCurrentDate As Date) As Integer
-            connptPatientTherapyInfoSelect1 = dsDefault.GetReadOnlyConnection()
+            If Not daCurrentTransaction Is Nothing Then 
+                connptPatientTherapyInfoSelect1 = dsDefault.GetReadOnlyExternalConnection(daCurrentTransaction.Connection, daCurrentTransaction)
+            Else
+                connptPatientTherapyInfoSelect1 = dsDefault.GetReadOnlyConnection()
+            End If
             Dim CondGeneric As String
             CondGeneric = " WHERE " +  filterString + "  TM1.[PatientTherapyEquipmentDueDate] < @dCurrentDate"
             ' Uses the same joins and due-date test as the row query, so therapy rows without a

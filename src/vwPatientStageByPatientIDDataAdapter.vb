@@ -312,7 +312,11 @@ Public Class vwPatientStageByPatientIDDataAdapter
 
         Dim sWhere As String
 
-        connptPatientStageSelect1 = dsDefault.GetReadOnlyConnection()
+        If Not (Me.daCurrentTransaction Is Nothing) Then
+            connptPatientStageSelect1 = dsDefault.GetReadOnlyExternalConnection(Me.daCurrentTransaction.Connection, Me.daCurrentTransaction)
+        Else
+            connptPatientStageSelect1 = dsDefault.GetReadOnlyConnection()
+        End If
         sWhere = " WHERE " + filterString + "  TM1.[PatientID] = @longPatientID"
         scmdbuf = "SELECT COUNT(*) FROM (([ptPatientStage] TM1 INNER JOIN [ptOutcome] T2 ON T2.[OutcomeID] = TM1.[OutcomeID]) INNER JOIN [ptStage] T3 ON T3.[StageID] = TM1.[StageID])" + sWhere + "  "
         cmptPatientStageSelect1 = connptPatientStageSelect1.GetCommand(scmdbuf, False)

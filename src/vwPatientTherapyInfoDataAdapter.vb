@@ -360,8 +360,8 @@ Public Class vwPatientTherapyInfoDataAdapter
     End Function
 
     ''' <summary>
-    ''' Counts the rows of the patient that Filter lets through. It does not call Initialize and does
-    ''' not use Transaction.
+    ''' Counts the rows of the patient that Filter lets through. It does not call Initialize; a
+    ''' Transaction already set is used.
     ''' </summary>
     Public Overridable Function GetRecordCount(ByVal longPatientID As Int64) As Integer Implements IvwPatientTherapyInfoDataAdapter.GetRecordCount
         Try
@@ -373,7 +373,11 @@ Public Class vwPatientTherapyInfoDataAdapter
     End Function
 
     Private Function GetInternalRecordCount(ByVal longPatientID As Int64) As Integer
-        connptPatientTherapyInfoSelect1 = dsDefault.GetReadOnlyConnection()
+        If Not daCurrentTransaction Is Nothing Then
+            connptPatientTherapyInfoSelect1 = dsDefault.GetReadOnlyExternalConnection(daCurrentTransaction.Connection, daCurrentTransaction)
+        Else
+            connptPatientTherapyInfoSelect1 = dsDefault.GetReadOnlyConnection()
+        End If
         Dim sWhere As String = " WHERE " & filterString & "  TM1.[PatientID] = @longPatientID"
         scmdbuf = "SELECT COUNT(*) FROM [ptPatientTherapyInfo] TM1" & sWhere & "  "
         cmptPatientTherapyInfoSelect1 = connptPatientTherapyInfoSelect1.GetCommand(scmdbuf, False)
@@ -494,8 +498,8 @@ m_WhereString & "" & orderString & ""
                 End If
 
                 Dim recCount As Integer
-                ' This count uses only the patient condition on its own connection. It applies
-                ' neither Filter nor the current transaction.
+                ' This count uses the patient condition and Filter, inside the current
+                ' transaction.
                 recCount = GetInternalRecordCount(AV8longPat)
                 ' Decides whether a page exists at all. The SQL below still uses maxRows, not
                 ' this value. With recCount 25, startRow 20 and maxRows 10: 25 < 30 but 25 >=

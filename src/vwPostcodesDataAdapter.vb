@@ -197,7 +197,11 @@ Public Class vwPostcodesDataAdapter
 	Private Function GetInternalRecordCount(strPostcodeNumber As String) as Integer
     	' compute count of all qualifying rows
 
-		connxPostcodesSelect1 = dsDefault.GetReadOnlyConnection()
+		If daCurrentTransaction IsNot Nothing Then
+			connxPostcodesSelect1 = dsDefault.GetReadOnlyExternalConnection(daCurrentTransaction.Connection, daCurrentTransaction)
+		Else
+			connxPostcodesSelect1 = dsDefault.GetReadOnlyConnection()
+		End If
 		Dim m_QueryString as string = " WHERE " & filterString & "  TM1.[PostcodeNumber] like '' + @strPostcodeNumber + '%'"
 		scmdbuf = "SELECT COUNT(*) FROM [xPostcodes] TM1" + m_QueryString + "  " 
 		cmxPostcodesSelect1 = connxPostcodesSelect1.GetCommand(scmdbuf, false)

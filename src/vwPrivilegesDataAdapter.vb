@@ -241,11 +241,15 @@ Public Class vwPrivilegesDataAdapter
 
 
     ''' <summary>
-    ''' Always opens its own read-only connection, outside any current Transaction.
+    ''' Opens a read-only connection, inside the current Transaction when one is set.
     ''' </summary>
     Private Function GetInternalRecordCount(ByVal strDescription As String) As Integer
 
-        connxPrivilegesSelect1 = dsDefault.GetReadOnlyConnection()
+        If Not (daCurrentTransaction Is Nothing) Then
+            connxPrivilegesSelect1 = dsDefault.GetReadOnlyExternalConnection(daCurrentTransaction.Connection, daCurrentTransaction)
+        Else
+            connxPrivilegesSelect1 = dsDefault.GetReadOnlyConnection()
+        End If
         Dim condition As String
         condition = " WHERE " & filterString & "  TM1.[PrivilegeDescription] like '%' + @strDescription + '%'"
         scmdbuf = "SELECT COUNT(*) FROM [xPrivileges] TM1" & condition & "  "

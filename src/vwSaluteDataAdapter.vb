@@ -222,7 +222,11 @@ Public Class vwSaluteDataAdapter
 
     Private Function GetInternalRecordCount(ByVal strSalute As String) As Integer
 
-        connxSalutationSelect1 = dsDefault.GetReadOnlyConnection
+        If Not (daCurrentTransaction Is Nothing) Then
+            connxSalutationSelect1 = dsDefault.GetReadOnlyExternalConnection(daCurrentTransaction.Connection, daCurrentTransaction)
+        Else
+            connxSalutationSelect1 = dsDefault.GetReadOnlyConnection
+        End If
 
         ' The parameter already ends in '%' padding, so the pattern matches any name that
         ' contains the right-trimmed search text.

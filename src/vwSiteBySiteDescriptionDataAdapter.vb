@@ -232,7 +232,11 @@ Public Class vwSiteBySiteDescriptionDataAdapter
     End Function
 
     Private Function GetInternalRecordCount(ByVal strSiteDescription As String) As Integer
-		connptSiteSelect1 = dsDefault.GetReadOnlyConnection()
+		If Not (daCurrentTransaction Is Nothing) Then
+		    connptSiteSelect1 = dsDefault.GetReadOnlyExternalConnection(daCurrentTransaction.Connection, daCurrentTransaction)
+		Else
+		    connptSiteSelect1 = dsDefault.GetReadOnlyConnection()
+		End If
 
 		' Same conditions as the select, filterString included, so the count that paging relies on
 		' matches its rows.

@@ -199,7 +199,11 @@ Public Class vwSiteDataAdapter
     ''' Filter text.
     ''' </summary>
     Private Function GetInternalRecordCount(ByVal strSiteDescription As String, ByVal boolIsActive As Boolean) As Integer
-        connptSiteSelect1 = dsDefault.GetReadOnlyConnection()
+        If daCurrentTransaction IsNot Nothing Then
+            connptSiteSelect1 = dsDefault.GetReadOnlyExternalConnection(daCurrentTransaction.Connection, daCurrentTransaction)
+        Else
+            connptSiteSelect1 = dsDefault.GetReadOnlyConnection()
+        End If
         Dim whereString As String = " WHERE " + filterString + "  (TM1.[SiteDescription] like '%' + @strSiteDescription + '%') AND (TM1.[SiteIsActive] = @boolIsActive)"
 
         scmdbuf = "SELECT COUNT(*) FROM [ptSite] TM1" + whereString + "  "

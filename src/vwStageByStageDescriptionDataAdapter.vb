@@ -330,7 +330,11 @@ Public Class vwStageByStageDescriptionDataAdapter
     End Function
     Private Overloads Function GetInternalRecordCount _
     (ByVal strStageDescription As String) As Integer
-        connptStageSelect1 = dsDefault.GetReadOnlyConnection
+        If Not (daCurrentTransaction Is Nothing) Then
+            connptStageSelect1 = dsDefault.GetReadOnlyExternalConnection(daCurrentTransaction.Connection, daCurrentTransaction)
+        Else
+            connptStageSelect1 = dsDefault.GetReadOnlyConnection
+        End If
         ' The count uses the active flag, the description and Filter. Order has no effect on it.
         Dim whereString As String = " WHERE " + Me.filterString + "  (TM1.[StageIsActive] = 1) AND (TM1.[StageDescription] = @strStageDescription)"
         scmdbuf = "SELECT COUNT(*) FROM [ptStage] TM1" _
@@ -451,7 +455,7 @@ Public Class vwStageByStageDescriptionDataAdapter
                 Else
                     sWhereSep = " AND "
                 End If
-                ' The total comes from a separate COUNT query on its own connection. That query
+                ' The total comes from a separate COUNT query, inside the current transaction. That query
                 ' applies the active flag, the description and Filter.
                 iTotal = GetInternalRecordCount(AV8strStag)
                 ' The number of rows that actually fall inside the page. With 25 matches, startRow

@@ -262,10 +262,14 @@ Public Class vwStageDataAdapter
     End Function
 
     Private Function   GetInternalRecordCount (ByVal strStageDescription as String, ByVal boolIsActive as Boolean) As Integer
+        If Not (daCurrentTransaction Is Nothing) Then
+        connptStageSelect1 = dsDefault.GetReadOnlyExternalConnection(daCurrentTransaction.Connection, daCurrentTransaction)
+        Else
         connptStageSelect1 = dsDefault.GetReadOnlyConnection()
+        End If
 
-        ' This count applies the description and active conditions and the Filter text. It always opens its own read-only connection rather than the current
-        ' transaction.
+        ' This count applies the description and active conditions and the Filter text, inside the
+        ' current transaction when there is one.
         Dim sFilter As String = " WHERE " + filterString + "  (TM1.[StageDescription] like '%' + @strStageDescription + '%') AND (TM1.[StageIsActive] = @boolIsActive)"
 
         scmdbuf = "SELECT COUNT(*) FROM " & "[ptStage] TM1" & sFilter & "  "

@@ -344,7 +344,11 @@ Public Class vwStatesDataAdapter
                                 ByVal strName As String _
    ) As Integer
 
-        connxStatesSelect1 = dsDefault.GetReadOnlyConnection()
+        If Not Me.daCurrentTransaction Is Nothing Then
+            connxStatesSelect1 = dsDefault.GetReadOnlyExternalConnection(Me.daCurrentTransaction.Connection, Me.daCurrentTransaction)
+        Else
+            connxStatesSelect1 = dsDefault.GetReadOnlyConnection()
+        End If
         Dim filterStringCount As String
         filterStringCount = " WHERE " & filterString & "  TM1.[StateName] like '%' + @strName + '%'"
         scmdbuf = "SELECT COUNT(*) FROM [xStates] TM1" + filterStringCount + "  "

@@ -195,7 +195,11 @@ Private daCurrentTransaction As IDbTransaction
 
 		Private Function GetInternalRecordCount(ByVal strStatus As String) As Integer
 
-		connxStatusSelect1 = dsDefault.GetReadOnlyConnection()
+		If Not daCurrentTransaction Is Nothing Then
+			connxStatusSelect1 = dsDefault.GetReadOnlyExternalConnection(daCurrentTransaction.Connection, daCurrentTransaction)
+		Else
+			connxStatusSelect1 = dsDefault.GetReadOnlyConnection()
+		End If
 
 			Dim m_WhereString As String 
 			m_WhereString = " WHERE " & filterString & "  TM1.[StatusName] like '%' + @strStatus + '%'"

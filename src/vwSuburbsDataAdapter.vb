@@ -181,7 +181,11 @@ Public Class vwSuburbsDataAdapter
 
     Private Function GetInternalRecordCount(ByVal strSuburb As String) As Integer
 
-        connxSuburbsSelect1 = Me.dsDefault.GetReadOnlyConnection
+        If Not (daCurrentTransaction Is Nothing) Then
+            connxSuburbsSelect1 = Me.dsDefault.GetReadOnlyExternalConnection(Me.daCurrentTransaction.Connection, daCurrentTransaction)
+        Else
+            connxSuburbsSelect1 = Me.dsDefault.GetReadOnlyConnection
+        End If
         Dim strFilterSelect = " WHERE " & filterString & "  " & "TM1.[SuburbName] like '%' + @strSuburb + '%'"
 
         scmdbuf = "SELECT COUNT(*) FROM [xSuburbs] TM1" & strFilterSelect & "  "

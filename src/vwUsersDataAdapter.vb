@@ -306,7 +306,11 @@ Public Class vwUsersDataAdapter
 	Private Function GetInternalRecordCount(ByVal strName As String, ByVal strDescription As String, ByVal blnIsActive As Boolean) As Integer
 
 		' Initialize the connection
-		connxUsersSelect1 = dsDefault.GetReadOnlyConnection()
+		If Not daCurrentTransaction Is Nothing Then ' Il DataAdapter è associato a una transazione
+			connxUsersSelect1 = dsDefault.GetReadOnlyExternalConnection(daCurrentTransaction.Connection, daCurrentTransaction)
+		Else ' Il DataAdapter non è associato a nessuna transazione
+			connxUsersSelect1 = dsDefault.GetReadOnlyConnection()
+		End If
 
 		' Reset the WhereString because we use it to build the filter
 		Dim sWhereString As String

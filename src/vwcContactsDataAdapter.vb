@@ -265,7 +265,11 @@ Public Class vwcContactsDataAdapter
         'Get the number of records in the cursor
         'cursor connxContactsSelect1
 
-        connxContactsSelect1 = dsDefault.GetReadOnlyConnection()
+        If Not daCurrentTransaction Is Nothing Then
+            connxContactsSelect1 = dsDefault.GetReadOnlyExternalConnection(daCurrentTransaction.Connection, daCurrentTransaction)
+        Else
+            connxContactsSelect1 = dsDefault.GetReadOnlyConnection()
+        End If
         Dim cadWhereCount As String = " WHERE " & filterString & "  TM1.[CompanyID] = @intCompanyID"
         scmdbuf = "SELECT COUNT(*) FROM [xContacts] TM1" & cadWhereCount & "  "
         cmxContactsSelect1 = connxContactsSelect1.GetCommand(scmdbuf, False)

@@ -201,8 +201,8 @@ Private resourceManagerTables As System.Resources.ResourceManager
 	Public Overridable Function GetRecordCount(ByVal strSuburb As String) As Integer Implements IvwcSuburbsDataAdapter.GetRecordCount
 		Try
 			SetFillParameters(strSuburb)
-			' Runs without Initialize, so the transaction is not applied to this count; the current
-			' Filter is.
+			' Runs without Initialize; a transaction already taken and the current Filter apply to
+			' this count.
 			Return GetInternalRecordCount(strSuburb)
 		Finally
 			Cleanup()
@@ -211,7 +211,11 @@ Private resourceManagerTables As System.Resources.ResourceManager
 
 	Private Function GetInternalRecordCount(ByVal strSuburb As String) As Integer
 
-		connxSuburbsSelect1 = dsDefault.GetReadOnlyConnection
+		If Not daCurrentTransaction Is Nothing Then
+			connxSuburbsSelect1 = dsDefault.GetReadOnlyExternalConnection(daCurrentTransaction.Connection, daCurrentTransaction)
+		Else
+			connxSuburbsSelect1 = dsDefault.GetReadOnlyConnection
+		End If
 		' Get the WHERE statement
 		Dim whereCommand As String = " WHERE " & filterString & "  TM1.[SuburbName] like '' + @strSuburb + ''"
 
