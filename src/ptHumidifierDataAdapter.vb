@@ -165,6 +165,7 @@ Public Class ptHumidifierDataAdapter
     ''' </summary>
     Public Overridable Overloads Function Fill(ByVal dataSet As ptHumidifierDataSet) As Integer _
         Implements IptHumidifierDataAdapter.Fill
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
         If Me.fillDataParameters Is Nothing OrElse Me.fillDataParameters(0).Value Is Nothing Then
             Try
@@ -178,7 +179,7 @@ Public Class ptHumidifierDataAdapter
         Else
             Fill(dataSet, Long.Parse(fillDataParameters(0).Value.ToString))
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     ''' <summary>
@@ -190,6 +191,7 @@ Public Class ptHumidifierDataAdapter
                                                    , ByVal humidifierID As Long _
                                                    ) As Integer _
         Implements IptHumidifierDataAdapter.Fill
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
         If Not FillByHumidifierID(dataSet _
                                   , humidifierID _
@@ -201,7 +203,7 @@ Public Class ptHumidifierDataAdapter
                               ) _
                 )
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     ''' <summary>
@@ -244,7 +246,7 @@ Public Class ptHumidifierDataAdapter
             ptHumidifierSet = New ptHumidifierDataSet
             Fill(ptHumidifierSet)
             dataSet.Merge(ptHumidifierSet)
-            Return 0
+            Return ptHumidifierSet.Tables(0).Rows.Count
         End If
     End Function
 
@@ -257,6 +259,7 @@ Public Class ptHumidifierDataAdapter
                                                       , ByVal maxRows As Integer _
                                                    ) As Integer _
         Implements IptHumidifierDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         InitializeMembers()
         ptHumidifierSet = dataSet
         Try
@@ -265,7 +268,7 @@ Public Class ptHumidifierDataAdapter
         Finally
             Cleanup()
         End Try
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Function GetRecordCount() As Integer _

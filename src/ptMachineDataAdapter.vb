@@ -101,16 +101,18 @@ Public Class ptMachineDataAdapter
     End Function
 
     Public Overloads Overridable Function Fill(ByVal dataSet As ptMachineDataSet, ByVal machineID As Int64) As Integer Implements IptMachineDataAdapter.Fill
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If Not Me.FillByMachineID(dataSet, machineID) Then
             ' Raised when no machine has the requested ID.
             Throw New ptMachineNotFoundException(String.Format(CultureInfo.InvariantCulture, resourceManager.GetString("inex"), resourceManagerTables.GetString("ptMachine")))
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overloads Overridable Function Fill(ByVal dataSet As ptMachineDataSet) As Integer Implements IptMachineDataAdapter.Fill
         ' Once GetFillParameters has been called and a value set, Fill loads a single machine. The first
         ' parameter's value must parse as Int64, or Int64.Parse throws.
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If fillDataParameters IsNot Nothing AndAlso fillDataParameters(0).Value IsNot Nothing Then
             Fill(dataSet, Int64.Parse(fillDataParameters(0).Value.ToString))
         Else
@@ -124,7 +126,7 @@ Public Class ptMachineDataAdapter
                 Cleanup()
             End Try
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overloads Overridable Function FillByMachineID(ByVal dataSet As ptMachineDataSet, ByVal machineID As Int64) As Boolean Implements IptMachineDataAdapter.FillByMachineID
@@ -155,11 +157,12 @@ Public Class ptMachineDataAdapter
             ptMachineSet = New ptMachineDataSet
             Me.Fill(ptMachineSet)
             dataSet.Merge(ptMachineSet)
-            Return 0
+            Return ptMachineSet.Tables(0).Rows.Count
         End If
     End Function
 
 	Public Overloads Overridable Function FillPage(ByVal dataSet As ptMachineDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IptMachineDataAdapter.FillPage
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		InitializeMembers()
 		ptMachineSet = dataSet
 		Try
@@ -168,7 +171,7 @@ Public Class ptMachineDataAdapter
 		Finally
 			Cleanup()
 		End Try
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 	Public Overloads Overridable Function GetRecordCount() As Integer Implements IptMachineDataAdapter.GetRecordCount

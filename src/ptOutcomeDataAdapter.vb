@@ -130,16 +130,18 @@ Public Class ptOutcomeDataAdapter : Implements System.Data.IDataAdapter, IptOutc
 
 
     Public Overridable Function [Fill](ByVal dataSet As ptOutcomeDataSet, ByVal outcomeID As Int64) As Integer Implements IptOutcomeDataAdapter.Fill
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If Not Me.FillByOutcomeID(dataSet, outcomeID) Then
 
             Throw New ptOutcomeNotFoundException(String.Format(CultureInfo.InvariantCulture, resourceManager.GetString("inex"), resourceManagerTables.GetString("ptOutcome")))
         End If
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
 
     Public Overridable Function [Fill](ByVal dataSet As ptOutcomeDataSet) As Integer Implements IptOutcomeDataAdapter.Fill
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If fillDataParameters IsNot Nothing AndAlso fillDataParameters(0).Value IsNot Nothing Then
             ' When fill parameters exist, the first one must hold an integer key. Fill then loads
             ' that single outcome and throws NotFound if it is absent.
@@ -160,7 +162,7 @@ Public Class ptOutcomeDataAdapter : Implements System.Data.IDataAdapter, IptOutc
             End Try
         End If
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
 
@@ -206,13 +208,14 @@ Public Class ptOutcomeDataAdapter : Implements System.Data.IDataAdapter, IptOutc
             Me.Fill(ptOutcomeSet)
             dataSet.Merge(ptOutcomeSet)
 
-            Return 0
+            Return ptOutcomeSet.Tables(0).Rows.Count
         End If
     End Function
 #End Region
 
 
     Public Overridable Function [FillPage](ByVal dataSet As ptOutcomeDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IptOutcomeDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Me.InitializeMembers()
 
         ptOutcomeSet = dataSet
@@ -224,7 +227,7 @@ Public Class ptOutcomeDataAdapter : Implements System.Data.IDataAdapter, IptOutc
             Me.Cleanup()
         End Try
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
 

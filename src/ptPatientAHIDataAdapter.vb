@@ -331,19 +331,21 @@ Public Class ptPatientAHIDataAdapter
                          ByVal dataSet As ptPatientAHIDataSet, _
                          ByVal patientAHIID As Int64) As Integer Implements IptPatientAHIDataAdapter.Fill
         ' A missing key raises not-found instead of leaving the DataSet empty.
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If Not FillByPatientAHIID(dataSet, patientAHIID) Then
             Throw New ptPatientAHINotFoundException( _
                   String.Format(CultureInfo.InvariantCulture, _
                                 m_resourceManager.GetString("inex"), _
                                 resourceManagerTables.GetString("ptPatientAHI")))
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
 
     End Function
 
     Public Overridable Overloads Function Fill(ByVal dataSet As ptPatientAHIDataSet) As Integer Implements IptPatientAHIDataAdapter.Fill
         ' Once GetFillParameters has been called, Fill loads only the record whose key is in
         ' parameter 0, when that value is set. Otherwise, all rows load.
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If (fillDataParameters IsNot Nothing AndAlso fillDataParameters(0).Value IsNot Nothing) Then
             Fill(dataSet, Long.Parse(fillDataParameters(0).Value.ToString))
         Else
@@ -356,7 +358,7 @@ Public Class ptPatientAHIDataAdapter
                 Cleanup()
             End Try
         End If
-        Return (0)
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     '========================================================================
@@ -391,6 +393,7 @@ Public Class ptPatientAHIDataAdapter
     '
     Public Overridable Overloads Function FillByPatientID(ByVal dataSet As ptPatientAHIDataSet, _
              ByVal patientID As Int64) As Integer Implements IptPatientAHIDataAdapter.FillByPatientID
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         InitializeMembers()
         Me.ptPatientAHISet = dataSet
         rowptPatientAHI = Me.ptPatientAHISet.ptPatientAHI.NewptPatientAHIRow
@@ -402,7 +405,7 @@ Public Class ptPatientAHIDataAdapter
             Cleanup()
         End Try
 
-        Return (0)
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
 
     End Function
 
@@ -412,6 +415,7 @@ Public Class ptPatientAHIDataAdapter
     Public Overridable Overloads Function FillPageByPatientID(ByVal dataSet As ptPatientAHIDataSet, _
         ByVal patientID As Int64, ByVal startRow As Int32, ByVal maxRows As Int32) _
         As Integer Implements IptPatientAHIDataAdapter.FillPageByPatientID
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         InitializeMembers()
         Me.ptPatientAHISet = dataSet
         rowptPatientAHI = Me.ptPatientAHISet.ptPatientAHI.NewptPatientAHIRow
@@ -423,7 +427,7 @@ Public Class ptPatientAHIDataAdapter
             Cleanup()
         End Try
 
-        Return (0)
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
 
     End Function
 
@@ -480,11 +484,12 @@ Public Class ptPatientAHIDataAdapter
         Fill(ptPatientAHISet)
 
         dataSet.Merge(ptPatientAHISet)
-        Return (0)
+        Return ptPatientAHISet.Tables(0).Rows.Count
     End Function
 
     Public Overridable Overloads Function FillPage(ByVal dataSet As ptPatientAHIDataSet, _
                                   ByVal startRow As Int32, ByVal maxRows As Int32) As Integer Implements IptPatientAHIDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         InitializeMembers()
         Me.ptPatientAHISet = dataSet
         Try
@@ -493,7 +498,7 @@ Public Class ptPatientAHIDataAdapter
         Finally
             Cleanup()
         End Try
-        Return (0)
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Overloads Function GetRecordCount() As Int32 Implements IptPatientAHIDataAdapter.GetRecordCount

@@ -150,11 +150,12 @@ Public Class ptPatientBMIDataAdapter
 	'<param name="dataSet"> The <c>ptPatientBMIDataSet</c> to fill with records</param>
     Public Overridable Overloads Function Fill(ByVal dataSet As ptPatientBMIDataSet, ByVal patientBMIID As Long) As Integer Implements IptPatientBMIDataAdapter.Fill
         ' A missing reading throws here, unlike FillByPatientBMIID, which returns False. The
-        ' return value is always 0, not a row count.
+        ' return value is the number of rows added.
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If (FillByPatientBMIID(dataSet, patientBMIID) = False) Then
 			Throw New ptPatientBMINotFoundException(String.Format(CultureInfo.InvariantCulture, resourceManager.GetString("inex"), resourceManagerTables.GetString("ptPatientBMI")))
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
 	'<summary>
@@ -165,6 +166,7 @@ Public Class ptPatientBMIDataAdapter
         ' Once GetFillParameters has been called, this loads only the reading whose id is in the
         ' first parameter's Value and throws if it is absent. A Value that is set must hold text that
         ' Long.Parse accepts. Without one every reading is loaded.
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If Not Me.fillDataParameters Is Nothing AndAlso Not Me.fillDataParameters(0).Value Is Nothing Then
             Fill(dataSet, Long.Parse(fillDataParameters(0).Value.ToString))
         Else
@@ -177,7 +179,7 @@ Public Class ptPatientBMIDataAdapter
                 Cleanup()
             End Try
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
 	' Fill an ptPatientBMIDataSet with values from the database.
@@ -205,6 +207,7 @@ Public Class ptPatientBMIDataAdapter
 
 	' Fill an ptPatientBMIDataSet with values from the database.
     Public Overridable Overloads Function FillByPatientID(ByVal dataSet As ptPatientBMIDataSet, ByVal patientID As Long) As Integer Implements IptPatientBMIDataAdapter.FillByPatientID
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
         InitializeMembers()
         ptPatientBMISet = dataSet
@@ -218,11 +221,12 @@ Public Class ptPatientBMIDataAdapter
         Finally
             Cleanup()
         End Try
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
 	' Fill an ptPatientBMIDataSet with values from the database.
     Public Overridable Overloads Function FillPageByPatientID(ByVal dataSet As ptPatientBMIDataSet, ByVal patientID As Long, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IptPatientBMIDataAdapter.FillPageByPatientID
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
         InitializeMembers()
         ptPatientBMISet = dataSet
@@ -235,7 +239,7 @@ Public Class ptPatientBMIDataAdapter
         Finally
             Cleanup()
         End Try
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
 	' Get count from database.
@@ -287,7 +291,7 @@ Public Class ptPatientBMIDataAdapter
         ptPatientBMISet = New ptPatientBMIDataSet()
         Fill(ptPatientBMISet)
         dataSet.Merge(ptPatientBMISet)
-        Return 0
+        Return ptPatientBMISet.Tables(0).Rows.Count
     End Function
 
     '--- public methods
@@ -297,6 +301,7 @@ Public Class ptPatientBMIDataAdapter
 	'<param name="startRow">The first row to return from the recordset, 0 based starting from first row of result</param>
 	'<param name="maxRows">The maximum rows of the recordset to return. If -1 all rows from startRow will be returned</param>
     Public Overridable Overloads Function FillPage(ByVal dataSet As ptPatientBMIDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IptPatientBMIDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
         InitializeMembers()
         ptPatientBMISet = dataSet
@@ -306,7 +311,7 @@ Public Class ptPatientBMIDataAdapter
         Finally
             Cleanup()
         End Try
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
 	' Get count from database.

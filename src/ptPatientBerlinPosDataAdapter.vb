@@ -270,17 +270,19 @@ Public Class ptPatientBerlinPosDataAdapter
 
 		' An ID with no stored record raises ptPatientBerlinPosNotFoundException rather than
 		' returning an empty set.
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		If Not FillByPatientBerlinPosID(dataSet, patientBerlinPosID) Then
 			Throw New ptPatientBerlinPosDataAdapter.ptPatientBerlinPosNotFoundException( _
 			String.Format(CultureInfo.InvariantCulture, Me.resourceManager.GetString("inex"), Me.resourceManagerTables.GetString("ptPatientBerlinPos")))
 		End If
 
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 	Public Overridable Overloads Function Fill(ByVal dataSet As ptPatientBerlinPosDataSet) As Int32 Implements IptPatientBerlinPosDataAdapter.Fill
 		' Once GetFillParameters has created the parameter, Fill loads only the record whose
 		' ID is in its Value. Without a Value, the whole table is loaded.
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
 			Fill(dataSet, Long.Parse(fillDataParameters(0).Value.ToString))
 		Else
@@ -293,7 +295,7 @@ Public Class ptPatientBerlinPosDataAdapter
 				Cleanup()
 			End Try
 		End If
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 	Public Overridable Function FillByPatientBerlinPosID(ByVal dataSet As ptPatientBerlinPosDataSet, ByVal patientBerlinPosID As Int64) As Boolean Implements IptPatientBerlinPosDataAdapter.FillByPatientBerlinPosID
@@ -317,6 +319,7 @@ Public Class ptPatientBerlinPosDataAdapter
 	End Function
 
 	Public Overridable Function FillByPatientID(ByVal dataSet As ptPatientBerlinPosDataSet, ByVal patientID As Int64) As Integer Implements IptPatientBerlinPosDataAdapter.FillByPatientID
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
 		InitializeMembers()
 
@@ -332,10 +335,11 @@ Public Class ptPatientBerlinPosDataAdapter
 		Finally
 			Cleanup()
 		End Try
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 	Public Overridable Function FillPageByPatientID(ByVal dataSet As ptPatientBerlinPosDataSet, ByVal patientID As Int64, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IptPatientBerlinPosDataAdapter.FillPageByPatientID
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
 		InitializeMembers()
 
@@ -353,7 +357,7 @@ Public Class ptPatientBerlinPosDataAdapter
 			Cleanup()
 		End Try
 
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 
 	End Function
 
@@ -425,13 +429,14 @@ Public Class ptPatientBerlinPosDataAdapter
 			' Copy data contained in typed dataset
 			dataSet.Merge(Me.ptPatientBerlinPosSet)
 
-			Return 0
+			Return ptPatientBerlinPosSet.Tables(0).Rows.Count
 		End If
 
 	End Function
 #End Region
 
 	Public Overridable Overloads Function FillPage(ByVal dataSet As ptPatientBerlinPosDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IptPatientBerlinPosDataAdapter.FillPage
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		InitializeMembers()
 
 		Me.ptPatientBerlinPosSet = dataSet
@@ -442,7 +447,7 @@ Public Class ptPatientBerlinPosDataAdapter
 			Cleanup()
 		End Try
 
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 
 	End Function
 

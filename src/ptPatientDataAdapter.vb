@@ -169,7 +169,7 @@ Public Class ptPatientDataAdapter
     ''' <remarks>This method uses the "Fill By Primary Key" method internally.</remarks>
     ''' <param name="dataSet">The ptPatientDataSet to fill.</param>
     ''' <param name="dataRecord">An <see cref="IDataRecord"/> that contains the primary key of the record being filled.</param>
-    ''' <returns>Zero. A ptPatientNotFoundException is thrown if the record was not found.</returns>
+    ''' <returns>The number of rows added. A ptPatientNotFoundException is thrown if the record was not found.</returns>
     Public Overridable Function Fill(ByVal dataSet As ptPatientDataSet, ByVal dataRecord As IDataRecord) As Integer
         ' The key is read from a column named PatientID. A DBNull value makes CLng throw
         ' InvalidCastException.
@@ -182,7 +182,7 @@ Public Class ptPatientDataAdapter
     ''' <remarks>This method uses the "Fill By Primary Key" method internally.</remarks>
     ''' <param name="dataSet">The ptPatientDataSet to fill.</param>
     ''' <param name="dataRecord">A  <see cref="DataRow"/> that contains the primary key of the record being filled.</param>
-    ''' <returns>Zero. A ptPatientNotFoundException is thrown if the record was not found.</returns>
+    ''' <returns>The number of rows added. A ptPatientNotFoundException is thrown if the record was not found.</returns>
     Public Overridable Function Fill(ByVal dataSet As ptPatientDataSet, ByVal dataRecord As System.Data.DataRow) As Integer
         ' Same rule as the IDataRecord overload: the row must have a non-null PatientID column.
         Return Fill(dataSet, CLng(dataRecord("PatientID")))
@@ -194,14 +194,15 @@ Public Class ptPatientDataAdapter
     ''' <remarks>This method uses the "Fill By Primary Key" method internally.</remarks>
     ''' <param name="dataSet">The ptPatientDataSet to fill.</param>
     ''' <param name="patientID">The PatientID value to fill on.</param>
-    ''' <returns>Zero. A ptPatientNotFoundException is thrown if the record was not found.</returns>
+    ''' <returns>The number of rows added. A ptPatientNotFoundException is thrown if the record was not found.</returns>
     Public Overridable Function Fill(ByVal dataSet As ptPatientDataSet, ByVal patientID As System.Int64) As Integer Implements IptPatientDataAdapter.Fill
         ' Fill by key never returns a non-zero count. A missing patient is reported only by
         ' ptPatientNotFoundException.
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If Not FillByPatientID(dataSet, patientID) Then
             Throw New ptPatientNotFoundException(String.Format(CultureInfo.InvariantCulture, resourceManager.GetString("inex"), resourceManagerTables.GetString("ptPatient")))
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     ''' <summary>
@@ -213,11 +214,12 @@ Public Class ptPatientDataAdapter
     ''' </para>
     ''' </remarks>
     ''' <param name="dataSet">The ptPatientDataSet to populate.</param>
-    ''' <returns>Zero.</returns>
+    ''' <returns>The number of rows added.</returns>
     Public Overridable Function Fill(ByVal dataSet As ptPatientDataSet) As Integer Implements IptPatientDataAdapter.Fill
         ' After GetFillParameters has been called, Fill loads the single patient whose PatientID
         ' is in the first parameter's Value, when it is set. Long.Parse reads it through its string
         ' form.
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If fillDataParameters IsNot Nothing AndAlso fillDataParameters(0).Value IsNot Nothing Then
             Fill(dataSet, Long.Parse(fillDataParameters(0).Value.ToString()))
         Else
@@ -236,7 +238,7 @@ Public Class ptPatientDataAdapter
                 Me.Cleanup()
             End Try
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     ''' <summary>
@@ -272,8 +274,9 @@ Public Class ptPatientDataAdapter
     ''' </summary>
     ''' <param name="dataSet">The ptPatientDataSet to fill.</param>
     ''' <param name="siteID">The SiteID value to fill on.</param>
-    ''' <returns>Zero.</returns>
+    ''' <returns>The number of rows added.</returns>
     Public Overridable Function FillBySiteID(ByVal dataSet As ptPatientDataSet, ByVal siteID As Long) As Integer Implements IptPatientDataAdapter.FillBySiteID
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Me.InitializeMembers()
         Me.ptPatientSet = dataSet
         ' This row carries SiteID as the query parameter read by ScanBySiteID.
@@ -285,7 +288,7 @@ Public Class ptPatientDataAdapter
         Finally
             Me.Cleanup()
         End Try
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     ''' <summary>
@@ -295,8 +298,9 @@ Public Class ptPatientDataAdapter
     ''' <param name="siteID">The SiteID value to fill on.</param>
     ''' <param name="startRow">The index of the first row to retrieve.</param>
     ''' <param name="maxRows">The maximum number of rows to retrieve.</param>
-    ''' <returns>Zero.</returns>
+    ''' <returns>The number of rows added.</returns>
     Public Overridable Function FillPageBySiteID(ByVal dataSet As ptPatientDataSet, ByVal siteID As Long, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IptPatientDataAdapter.FillPageBySiteID
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Me.InitializeMembers()
         Me.ptPatientSet = dataSet
         Me.rowptPatient = Me.ptPatientSet.ptPatient.NewptPatientRow()
@@ -307,7 +311,7 @@ Public Class ptPatientDataAdapter
         Finally
             Me.Cleanup()
         End Try
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     ''' <summary>
@@ -353,7 +357,7 @@ Public Class ptPatientDataAdapter
     ''' that is then merged into the dataSet.
     ''' </remarks>
     ''' <param name="dataSet">The DataSet to populate.</param>
-    ''' <returns>Zero.</returns>
+    ''' <returns>The number of rows added.</returns>
     ''' <seealso cref="IDataAdapter.Fill"/>
     Public Overridable Function Fill(ByVal dataSet As DataSet) As Integer Implements System.Data.IDataAdapter.Fill, IptPatientDataAdapter.Fill
         ' A typed dataset is filled directly. Any other DataSet receives the rows through Merge
@@ -365,7 +369,7 @@ Public Class ptPatientDataAdapter
             Me.ptPatientSet = New ptPatientDataSet
             Me.Fill(ptPatientSet)
             dataSet.Merge(ptPatientSet)
-            Return 0
+            Return ptPatientSet.Tables(0).Rows.Count
         End If
     End Function
 
@@ -380,8 +384,9 @@ Public Class ptPatientDataAdapter
     ''' <param name="dataSet">The ptPatientDataSet to fill.</param>
     ''' <param name="startRow">The index of the first row to retrieve. This parameter defines the start of the page.</param>
     ''' <param name="maxRows">The maximum number of rows to retrieve. This parameter defines the page size.</param>
-    ''' <returns>Zero.</returns>
+    ''' <returns>The number of rows added.</returns>
     Public Overridable Function FillPage(ByVal dataSet As ptPatientDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IptPatientDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Me.InitializeMembers()
         Me.ptPatientSet = dataSet
 
@@ -391,7 +396,7 @@ Public Class ptPatientDataAdapter
         Finally
             Me.Cleanup()
         End Try
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     ''' <summary>
@@ -455,7 +460,7 @@ Public Class ptPatientDataAdapter
     ''' Saves the changes made to the dataset by a database update.
     ''' </summary>
     ''' <param name="dataSet">The <see cref="ptPatientDataSet"/> with the data to upsert on the database.</param>
-    ''' <returns>Zero.</returns>
+    ''' <returns>The number of rows added.</returns>
     Public Overridable Function Update(ByVal dataSet As DataSet) As Integer Implements System.Data.IDataAdapter.Update, IptPatientDataAdapter.Update
 
         Me.InitializeMembers()

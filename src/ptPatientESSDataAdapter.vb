@@ -121,18 +121,20 @@ Public Class ptPatientESSDataAdapter
     Public Overridable Function Fill(ByVal dataSet As ptPatientESSDataSet, ByVal patientESSID As Long) As Integer Implements IptPatientESSDataAdapter.Fill
 
         ' A missing key raises ptPatientESSNotFoundException instead of returning a count.
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If (Not FillByPatientESSID(dataSet, patientESSID)) Then
             'There is no data for the specified parameters
             Throw New ptPatientESSNotFoundException(String.Format(System.Globalization.CultureInfo.InvariantCulture, resourceManager.GetString("inex"), resourceManagerTables.GetString("ptPatientESS")))
         End If
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
 	Public Overridable Function Fill(ByVal dataSet As ptPatientESSDataSet) As Integer Implements IptPatientESSDataAdapter.Fill
 
         ' Set through GetFillParameters. The first parameter's Value must be present and parse as
         ' a Long PatientESSID, and only that entry is loaded.
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If (Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing) Then
             Dim objPatientESSID As Long = Long.Parse(fillDataParameters(0).Value.ToString())
 
@@ -154,7 +156,7 @@ Public Class ptPatientESSDataAdapter
             End Try
         End If
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
 
     End Function
 	Public Overridable Function FillByPatientESSID(ByVal dataSet As ptPatientESSDataSet, ByVal patientESSID As Long) As Boolean Implements IptPatientESSDataAdapter.FillByPatientESSID
@@ -185,6 +187,7 @@ Public Class ptPatientESSDataAdapter
 
 	Public Overridable Function FillByPatientID(ByVal dataSet As ptPatientESSDataSet, ByVal patientID As Long) As Integer Implements IptPatientESSDataAdapter.FillByPatientID
         'Initialize
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         InitializeMembers()
 
         'Set the table for the main adapter
@@ -203,11 +206,12 @@ Public Class ptPatientESSDataAdapter
             Cleanup()
         End Try
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
 
     End Function
 	Public Overridable Function FillPageByPatientID(ByVal dataSet As ptPatientESSDataSet, ByVal patientID As Long, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IptPatientESSDataAdapter.FillPageByPatientID
         'Initialize
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         InitializeMembers()
 
         'Set the table for the main adapter
@@ -226,7 +230,7 @@ Public Class ptPatientESSDataAdapter
             Cleanup()
         End Try
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
 
     End Function
 	Public Overridable Function GetRecordCountByPatientID(ByVal patientID As Long) As Integer Implements IptPatientESSDataAdapter.GetRecordCountByPatientID
@@ -285,11 +289,12 @@ Public Class ptPatientESSDataAdapter
             ptPatientESSSet = New ptPatientESSDataSet()
             Fill(ptPatientESSSet)
             dataSet.Merge(ptPatientESSSet)
-            Return 0
+            Return ptPatientESSSet.Tables(0).Rows.Count
         End If
     End Function
     Public Overridable Function FillPage(ByVal dataSet As ptPatientESSDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IptPatientESSDataAdapter.FillPage
         'Initialize
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         InitializeMembers()
 
         'Set the  DataSet
@@ -304,7 +309,7 @@ Public Class ptPatientESSDataAdapter
             Cleanup()
         End Try
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
 
     End Function
     Public Overridable Function GetRecordCount() As Integer Implements IptPatientESSDataAdapter.GetRecordCount

@@ -72,20 +72,22 @@ Public Class ptPatientStageDataAdapter
    Public Overloads Overridable Function Fill(ByVal dataSet As ptPatientStageDataSet, ByVal patientStageID As Long) As Integer Implements IptPatientStageDataAdapter.Fill
       ' Unlike the other Fill overloads, a missing key raises ptPatientStageNotFoundException
       ' instead of leaving the table empty.
+      Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
       If Not (FillByPatientStageID(dataSet, patientStageID)) Then
          Throw New ptPatientStageNotFoundException(String.Format(System.Globalization.CultureInfo.InvariantCulture, resourceManager.GetString("inex"), resourceManagerTables.GetString("ptPatientStage")))
       End If
 
-      ' Returns 0, not the number of rows loaded.
-      Return 0
+      ' Returns the number of rows loaded.
+      Return dataSet.Tables(0).Rows.Count - rowsBefore
    End Function
 
    Public Overloads Overridable Function Fill(ByVal dataSet As ptPatientStageDataSet) As Integer Implements IptPatientStageDataAdapter.Fill
       ' Once GetFillParameters has created the parameter, this overload loads the single row whose
       ' key is that parameter's value, when it is set, not the whole table.
+      Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
       If fillDataParameters IsNot Nothing AndAlso fillDataParameters(0).Value IsNot Nothing Then
          Fill(dataSet, Long.Parse(fillDataParameters(0).Value.ToString))
-         Exit Function
+         Return dataSet.Tables(0).Rows.Count - rowsBefore
       End If
 
       Try
@@ -99,7 +101,7 @@ Public Class ptPatientStageDataAdapter
       Finally
          Cleanup()
       End Try
-      Return 0
+      Return dataSet.Tables(0).Rows.Count - rowsBefore
    End Function
 
    ' Fill by primary key
@@ -129,6 +131,7 @@ Public Class ptPatientStageDataAdapter
 
 
    Public Overloads Overridable Function FillByPatientID(ByVal dataSet As ptPatientStageDataSet, ByVal patientID As Long) As Integer Implements IptPatientStageDataAdapter.FillByPatientID
+      Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
       InitializeMembers()
       Me.ptPatientStageSet = dataSet
       Me.rowptPatientStage = Me.ptPatientStageSet.ptPatientStage.NewptPatientStageRow()
@@ -142,10 +145,11 @@ Public Class ptPatientStageDataAdapter
          Cleanup()
       End Try
 
-      Return 0
+      Return dataSet.Tables(0).Rows.Count - rowsBefore
    End Function
 
    Public Overloads Overridable Function FillPageByPatientID(ByVal dataSet As ptPatientStageDataSet, ByVal patientID As Long, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IptPatientStageDataAdapter.FillPageByPatientID
+      Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
       InitializeMembers()
       Me.ptPatientStageSet = dataSet
       Me.rowptPatientStage = Me.ptPatientStageSet.ptPatientStage.NewptPatientStageRow()
@@ -160,7 +164,7 @@ Public Class ptPatientStageDataAdapter
          Cleanup()
       End Try
 
-      Return 0
+      Return dataSet.Tables(0).Rows.Count - rowsBefore
    End Function
 
 
@@ -198,6 +202,7 @@ Public Class ptPatientStageDataAdapter
    End Function
 
    Public Overloads Overridable Function FillByOutcomeID(ByVal dataSet As ptPatientStageDataSet, ByVal outcomeID As Long) As Integer Implements IptPatientStageDataAdapter.FillByOutcomeID
+      Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
       InitializeMembers()
       Me.ptPatientStageSet = dataSet
       Me.rowptPatientStage = Me.ptPatientStageSet.ptPatientStage.NewptPatientStageRow()
@@ -210,10 +215,11 @@ Public Class ptPatientStageDataAdapter
          Cleanup()
       End Try
 
-      Return 0
+      Return dataSet.Tables(0).Rows.Count - rowsBefore
    End Function
 
    Public Overloads Overridable Function FillPageByOutcomeID(ByVal dataSet As ptPatientStageDataSet, ByVal outcomeID As Long, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IptPatientStageDataAdapter.FillPageByOutcomeID
+      Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
       InitializeMembers()
       Me.ptPatientStageSet = dataSet
       Me.rowptPatientStage = Me.ptPatientStageSet.ptPatientStage.NewptPatientStageRow()
@@ -226,7 +232,7 @@ Public Class ptPatientStageDataAdapter
          Cleanup()
       End Try
 
-      Return 0
+      Return dataSet.Tables(0).Rows.Count - rowsBefore
    End Function
 
 
@@ -260,6 +266,7 @@ Public Class ptPatientStageDataAdapter
    End Function
 
    Public Overloads Overridable Function FillByStageID(ByVal dataSet As ptPatientStageDataSet, ByVal stageID As Long) As Integer Implements IptPatientStageDataAdapter.FillByStageID
+      Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
       InitializeMembers()
       Me.ptPatientStageSet = dataSet
       Me.rowptPatientStage = Me.ptPatientStageSet.ptPatientStage.NewptPatientStageRow()
@@ -272,10 +279,11 @@ Public Class ptPatientStageDataAdapter
          Cleanup()
       End Try
 
-      Return 0
+      Return dataSet.Tables(0).Rows.Count - rowsBefore
    End Function
 
    Public Overloads Overridable Function FillPageByStageID(ByVal dataSet As ptPatientStageDataSet, ByVal stageID As Long, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IptPatientStageDataAdapter.FillPageByStageID
+      Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
       InitializeMembers()
       Me.ptPatientStageSet = dataSet
       Me.rowptPatientStage = Me.ptPatientStageSet.ptPatientStage.NewptPatientStageRow()
@@ -288,7 +296,7 @@ Public Class ptPatientStageDataAdapter
          Cleanup()
       End Try
 
-      Return 0
+      Return dataSet.Tables(0).Rows.Count - rowsBefore
    End Function
 
 
@@ -335,13 +343,14 @@ Public Class ptPatientStageDataAdapter
          Fill(Me.ptPatientStageSet)
 
          dataSet.Merge(Me.ptPatientStageSet)
-         Return 0
+         Return ptPatientStageSet.Tables(0).Rows.Count
       End If
 
    End Function
 
 
    Public Overloads Overridable Function FillPage(ByVal dataSet As ptPatientStageDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IptPatientStageDataAdapter.FillPage
+      Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
       InitializeMembers()
       Me.ptPatientStageSet = dataSet
 
@@ -352,7 +361,7 @@ Public Class ptPatientStageDataAdapter
       Finally
          Cleanup()
       End Try
-      Return 0
+      Return dataSet.Tables(0).Rows.Count - rowsBefore
    End Function
 
    Public Overloads Overridable Function GetRecordCount() As Integer Implements IptPatientStageDataAdapter.GetRecordCount

@@ -229,11 +229,12 @@ Public Class ptPatientTherapyInfoDataAdapter
 	Public Overridable Function Fill(ByVal dataSet As ptPatientTherapyInfoDataSet, ByVal patientTherapyInfoID As Long) As Integer Implements IptPatientTherapyInfoDataAdapter.Fill
 		' A missing row becomes ptPatientTherapyInfoNotFoundException; callers that want a
 		' Boolean use FillByPatientTherapyInfoID.
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		If Not (FillByPatientTherapyInfoID(dataSet, patientTherapyInfoID)) Then
 			Throw New ptPatientTherapyInfoNotFoundException(String.Format(CultureInfo.InvariantCulture, resourceManager.GetString("inex"), resourceManagerTables.GetString("ptPatientTherapyInfo")))
 		End If
-		' Returns 0 whatever was loaded, not a row count.
-		Return 0
+		' Returns the number of rows loaded.
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 	''' <summary>
 	''' This method loads the [ptPatientTherapyInfo] table and all its children
@@ -244,11 +245,12 @@ Public Class ptPatientTherapyInfoDataAdapter
 		' Once GetFillParameters has made its parameter array and a Value is set, this overload no longer loads
 		' every row: it loads only the row whose key is in the first parameter's Value and
 		' throws if that row is missing.
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		If Not (fillDataParameters Is Nothing) AndAlso Not (fillDataParameters(0).Value Is Nothing) Then
 			' The Value is read back through ToString and Long.Parse, so it must hold an
 			' integer or integer text.
 			Fill(dataSet, Long.Parse(fillDataParameters(0).Value.ToString))
-			Return 0
+			Return dataSet.Tables(0).Rows.Count - rowsBefore
 		End If
 		Try
 			' Initializing fields
@@ -268,7 +270,7 @@ Public Class ptPatientTherapyInfoDataAdapter
 			Cleanup()
 		End Try
 
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 	''' <summary>
 	''' Fills the row passed with the primary key information
@@ -307,6 +309,7 @@ Public Class ptPatientTherapyInfoDataAdapter
 	''' <param name="patientID">Key to filter with</param>
 	Public Overridable Function FillByPatientID(ByVal dataSet As ptPatientTherapyInfoDataSet, ByVal patientID As Long) As Integer Implements IptPatientTherapyInfoDataAdapter.FillByPatientID
 		' Initializing fields
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		InitializeMembers()
 		' set the dataSet for the DataAdapter
 		Me.ptPatientTherapyInfoSet = dataSet
@@ -324,8 +327,8 @@ Public Class ptPatientTherapyInfoDataAdapter
 			Cleanup()
 		End Try
 
-		' Returns 0 whatever was loaded, not a row count.
-		Return 0
+		' Returns the number of rows loaded.
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 	''' <summary>
 	''' Selects rows from the [ptPatientTherapyInfo] table and all their children, it filters the results using the [PatientID] key
@@ -336,6 +339,7 @@ Public Class ptPatientTherapyInfoDataAdapter
 	''' <param name="maxrows">Maximum rows to retrieve</param>
 	Public Overridable Function FillPageByPatientID(ByVal dataSet As ptPatientTherapyInfoDataSet, ByVal patientID As Long, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IptPatientTherapyInfoDataAdapter.FillPageByPatientID
 		' Initializing fields
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		InitializeMembers()
 		' set the dataSet for the DataAdapter
 		Me.ptPatientTherapyInfoSet = dataSet
@@ -354,7 +358,7 @@ Public Class ptPatientTherapyInfoDataAdapter
 			Cleanup()
 		End Try
 
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 	''' <summary>
@@ -411,6 +415,7 @@ Public Class ptPatientTherapyInfoDataAdapter
 	''' <param name="humidifierID">Key to filter with</param>
 	Public Overridable Function FillByHumidifierID(ByVal dataSet As ptPatientTherapyInfoDataSet, ByVal humidifierID As Long) As Integer Implements IptPatientTherapyInfoDataAdapter.FillByHumidifierID
 		' Initializing fields
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		InitializeMembers()
 		' set the dataSet for the DataAdapter
 		Me.ptPatientTherapyInfoSet = dataSet
@@ -427,7 +432,7 @@ Public Class ptPatientTherapyInfoDataAdapter
 			Cleanup()
 		End Try
 
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 	''' <summary>
 	''' Selects rows from the [ptPatientTherapyInfo] table and all their children, it filters the results using the [HumidifierID] key
@@ -438,6 +443,7 @@ Public Class ptPatientTherapyInfoDataAdapter
 	''' <param name="maxrows">Maximum rows to retrieve</param>
 	Public Overridable Function FillPageByHumidifierID(ByVal dataSet As ptPatientTherapyInfoDataSet, ByVal humidifierID As Long, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IptPatientTherapyInfoDataAdapter.FillPageByHumidifierID
 		' Initializing fields
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		InitializeMembers()
 		' set the dataSet for the DataAdapter
 		Me.ptPatientTherapyInfoSet = dataSet
@@ -454,7 +460,7 @@ Public Class ptPatientTherapyInfoDataAdapter
 			Cleanup()
 		End Try
 
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 	''' <summary>
@@ -504,6 +510,7 @@ Public Class ptPatientTherapyInfoDataAdapter
 	''' <param name="machineID">Key to filter with</param>
 	Public Overridable Function FillByMachineID(ByVal dataSet As ptPatientTherapyInfoDataSet, ByVal machineID As Long) As Integer Implements IptPatientTherapyInfoDataAdapter.FillByMachineID
 		' Initializing fields
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		InitializeMembers()
 		' set the dataSet for the DataAdapter
 		Me.ptPatientTherapyInfoSet = dataSet
@@ -520,7 +527,7 @@ Public Class ptPatientTherapyInfoDataAdapter
 			Cleanup()
 		End Try
 
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 	''' <summary>
 	''' Selects rows from the [ptPatientTherapyInfo] table and all their children, it filters the results using the [MachineID] key
@@ -531,6 +538,7 @@ Public Class ptPatientTherapyInfoDataAdapter
 	''' <param name="maxrows">Maximum rows to retrieve</param>
 	Public Overridable Function FillPageByMachineID(ByVal dataSet As ptPatientTherapyInfoDataSet, ByVal machineID As Long, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IptPatientTherapyInfoDataAdapter.FillPageByMachineID
 		' Initializing fields
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		InitializeMembers()
 		' set the dataSet for the DataAdapter
 		Me.ptPatientTherapyInfoSet = dataSet
@@ -547,7 +555,7 @@ Public Class ptPatientTherapyInfoDataAdapter
 			Cleanup()
 		End Try
 
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 	''' <summary>
@@ -610,7 +618,7 @@ Public Class ptPatientTherapyInfoDataAdapter
 		ptPatientTherapyInfoSet = New ptPatientTherapyInfoDataSet
 		Fill(ptPatientTherapyInfoSet)
 		dataSet.Merge(ptPatientTherapyInfoSet)
-		Return 0
+		Return ptPatientTherapyInfoSet.Tables(0).Rows.Count
 
 	End Function
 	''' <summary>
@@ -622,6 +630,7 @@ Public Class ptPatientTherapyInfoDataAdapter
 	Public Overridable Overloads Function FillPage(ByVal dataSet As ptPatientTherapyInfoDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IptPatientTherapyInfoDataAdapter.FillPage
 		' Unfiltered paging: startRow is the zero-based position in PatientTherapyInfoID
 		' order.
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		InitializeMembers()
 		ptPatientTherapyInfoSet = dataSet
 		Try
@@ -631,7 +640,7 @@ Public Class ptPatientTherapyInfoDataAdapter
 			Cleanup()
 		End Try
 
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 	''' <summary>

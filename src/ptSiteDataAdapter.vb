@@ -117,6 +117,7 @@ Public Class ptSiteDataAdapter
     End Function
 
     Public Overridable Function Fill(ByVal dataSet As ptSiteDataSet, ByVal siteID As Long) As Integer Implements IptSiteDataAdapter.Fill
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
         Dim found As Boolean
         '
@@ -126,11 +127,12 @@ Public Class ptSiteDataAdapter
             Throw New ptSiteNotFoundException(String.Format(CultureInfo.InvariantCulture, resourceManager.GetString("inex"), resourceManagerTables.GetString("ptSite")))
         End If
         '
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
 
     End Function
 
     Public Overridable Function Fill(ByVal dataSet As ptSiteDataSet) As Integer Implements IptSiteDataAdapter.Fill
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If Not Me.fillDataParameters Is Nothing AndAlso Not Me.fillDataParameters(0).Value Is Nothing Then
             ' A SiteID parameter obtained from GetFillParameters restricts Fill to that one site.
             ' Its Value, when set, must parse as a Long.
@@ -148,7 +150,7 @@ Public Class ptSiteDataAdapter
                 Cleanup()
             End Try
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
 
     End Function
 
@@ -190,7 +192,7 @@ Public Class ptSiteDataAdapter
             Fill(ptSiteSet)
             ' A plain DataSet is filled through a typed copy that is then merged into it.
             dataSet.Merge(ptSiteSet)
-            Return 0
+            Return ptSiteSet.Tables(0).Rows.Count
         End If
     End Function
 
@@ -198,6 +200,7 @@ Public Class ptSiteDataAdapter
     ' FillPage
     '
     Public Overridable Function FillPage(ByVal dataSet As ptSiteDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IptSiteDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
         InitializeMembers()
         ptSiteSet = dataSet
@@ -209,8 +212,8 @@ Public Class ptSiteDataAdapter
         Finally
             Cleanup()
         End Try
-        ' Always returns 0. Callers count the loaded rows in the dataset.
-        Return 0
+        ' Returns the number of rows loaded.
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
 
     End Function
 

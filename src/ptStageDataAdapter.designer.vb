@@ -131,16 +131,18 @@ Public Class ptStageDataAdapter
     ''' <param name="stageID">Identifies the record to fetch.</param>
     ''' 
     Public Overridable Overloads Function Fill(ByVal dataSet As ptStageDataSet, ByVal stageID As Long) As Integer Implements IptStageDataAdapter.Fill
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
      
         If (Not (FillByStageID(dataSet, stageID))) Then
             Throw New ptStageNotFoundException(String.Format(System.Globalization.CultureInfo.InvariantCulture, resourceManager.GetString("inex"), resourceManagerTables.GetString("ptStage")))
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
 
     End Function
 
 
     Public Overridable Overloads Function Fill(ByVal dataSet As ptStageDataSet) As Integer Implements IptStageDataAdapter.Fill
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         
             
         If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
@@ -158,7 +160,7 @@ Public Class ptStageDataAdapter
 
         End If
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
         
     End Function
 
@@ -198,10 +200,11 @@ Public Class ptStageDataAdapter
         ptStageSet = New ptStageDataSet
         Fill(ptStageSet)
         dataSet.Merge(ptStageSet)
-        Return 0
+        Return ptStageSet.Tables(0).Rows.Count
     End Function
     'revision 30
     Public Overridable Overloads Function FillPage(ByVal dataSet As ptStageDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IptStageDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
         InitializeMembers()
         ptStageSet = dataSet
@@ -213,7 +216,7 @@ Public Class ptStageDataAdapter
             Cleanup()
          End Try
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     ''' <summary>

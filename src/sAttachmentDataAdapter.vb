@@ -199,6 +199,7 @@ Public Class sAttachmentDataAdapter
     Public Overridable Function Fill(ByVal dataSet As sAttachmentDataSet, ByVal intForeignID As Int32) As Int32 Implements IsAttachmentDataAdapter.Fill
         ' Resets the per-call state and picks up the thread's transaction before the query is
         ' built.
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Initialize()
 
         sAttachmentSet = dataSet
@@ -217,8 +218,8 @@ Public Class sAttachmentDataAdapter
             Cleanup()
         End Try
 
-        ' Always returns 0, not the number of rows loaded.
-        Return 0
+        ' Returns the number of rows loaded.
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
 
     End Function
 
@@ -226,6 +227,7 @@ Public Class sAttachmentDataAdapter
     'Filling by Page by Condition
     '----------------------------
     Public Overridable Function FillPage(ByVal dataSet As sAttachmentDataSet, ByVal intForeignID As Int32, ByVal startRow As Int32, ByVal maxRows As Int32) As Int32 Implements IsAttachmentDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Initialize()
 
         sAttachmentSet = dataSet
@@ -243,7 +245,7 @@ Public Class sAttachmentDataAdapter
             Cleanup()
         End Try
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
 
     End Function
 
@@ -316,7 +318,7 @@ Public Class sAttachmentDataAdapter
             sAttachmentSet = New sAttachmentDataSet()
             Fill(sAttachmentSet)
             dataSet.Merge(sAttachmentSet)
-            Return 0
+            Return sAttachmentSet.Tables(0).Rows.Count
         Else
             Return Fill(sAttachmentSet)
         End If
@@ -334,7 +336,7 @@ Public Class sAttachmentDataAdapter
         sAttachmentSet = New sAttachmentDataSet()
         Call FillPage(sAttachmentSet, startRow, maxRows)
         dataSet.Merge(sAttachmentSet)
-        Return 0
+        Return sAttachmentSet.Tables(0).Rows.Count
 
     End Function
 
@@ -344,6 +346,7 @@ Public Class sAttachmentDataAdapter
     ''' text must parse as an Int32. Without the array this throws ArgumentException.
     ''' </summary>
     Public Overridable Function Fill(ByVal dataSet As sAttachmentDataSet) As Int32 Implements IsAttachmentDataAdapter.Fill
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
         If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
             Fill(dataSet, Int32.Parse(fillDataParameters(0).Value.ToString))
@@ -351,12 +354,13 @@ Public Class sAttachmentDataAdapter
             Throw New ArgumentException
         End If
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
 
     End Function
 
 
     Public Overridable Function FillPage(ByVal dataSet As sAttachmentDataSet, ByVal startRow As Int32, ByVal maxRows As Int32) As Int32 Implements IsAttachmentDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
         If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
             FillPage(dataSet, Int32.Parse(fillDataParameters(0).Value.ToString), startRow, maxRows)
@@ -364,7 +368,7 @@ Public Class sAttachmentDataAdapter
             Throw New ArgumentException
         End If
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
 
     End Function
 

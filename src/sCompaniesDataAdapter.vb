@@ -190,6 +190,7 @@ Public Class sCompaniesDataAdapter
 
         ' Initialize resets per-call state and may adopt the thread's transaction, so it must run
         ' before the query is built.
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Initialize()
         sCompaniesSet = dataSet
         SetFillParameters(strCode, strName)
@@ -208,12 +209,13 @@ Public Class sCompaniesDataAdapter
             ' Cleanup disposes the data store even when the query throws.
             Cleanup()
         End Try
-        ' The result is always 0, not the number of rows loaded.
-        Return 0
+        ' The result is the number of rows loaded.
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
 	' Fill Page
     Public Overridable Function FillPage(ByVal dataSet As sCompaniesDataSet, ByVal strCode As String, ByVal strName As String, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IsCompaniesDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
         Initialize()
         sCompaniesSet = dataSet
@@ -229,7 +231,7 @@ Public Class sCompaniesDataAdapter
         Finally
             Cleanup()
         End Try
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     ' GetRecordCount
@@ -311,7 +313,7 @@ Public Class sCompaniesDataAdapter
             ' Merge dataset with untyped dataset
             dataSet.Merge(sCompaniesSet)
 
-            Return 0
+            Return sCompaniesSet.Tables(0).Rows.Count
         End If
     End Function
 
@@ -330,7 +332,7 @@ Public Class sCompaniesDataAdapter
             ' Merge dataset with untyped dataset
             dataSet.Merge(sCompaniesSet)
 
-            Return 0
+            Return sCompaniesSet.Tables(0).Rows.Count
         End If
     End Function
 
@@ -339,23 +341,25 @@ Public Class sCompaniesDataAdapter
 
         ' Reuses the code and name cached by an earlier fill and throws ArgumentException when no
         ' parameters have been created yet.
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If Not (fillDataParameters Is Nothing) AndAlso Not (fillDataParameters(0).Value Is Nothing) Then
             Fill(dataSet, fillDataParameters(0).Value.ToString(), fillDataParameters(1).Value.ToString())
         Else
             Throw New ArgumentException()
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
 	' Fill 2
     Public Overridable Function FillPage(ByVal dataSet As sCompaniesDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IsCompaniesDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
         If Not (fillDataParameters Is Nothing) AndAlso Not (fillDataParameters(0).Value Is Nothing) Then
             FillPage(dataSet, fillDataParameters(0).Value.ToString(), fillDataParameters(1).Value.ToString(), startRow, maxRows)
         Else
             Throw New ArgumentException()
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     ' ExecutePrivate

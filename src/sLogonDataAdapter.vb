@@ -184,6 +184,7 @@ End Function
  End Sub
 
  Public Overridable Function Fill(ByVal dataSet As sLogonDataSet, ByVal strName As String, ByVal strPassword As String, ByVal blnIsActive As Boolean) As Integer Implements IsLogonDataAdapter.Fill
+   Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
    Initialize()
    sLogonSet = dataSet
    SetFillParameters(strName, strPassword, blnIsActive)
@@ -197,11 +198,12 @@ AV10blnIsA = blnIsActive
    Finally
      Cleanup()
    End Try
-   Return 0
+   Return dataSet.Tables(0).Rows.Count - rowsBefore
  End Function
 
 
  Public Overridable Function FillPage(ByVal dataSet As sLogonDataSet, ByVal strName As String, ByVal strPassword As String, ByVal blnIsActive As Boolean, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IsLogonDataAdapter.FillPage
+   Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
    Initialize()
    sLogonSet = dataSet
    SetFillParameters(strName, strPassword, blnIsActive)
@@ -215,7 +217,7 @@ AV10blnIsA = blnIsActive
    Finally
      Cleanup()
    End Try
-   Return 0
+   Return dataSet.Tables(0).Rows.Count - rowsBefore
  End Function
 
  Public Overridable Function GetRecordCount(ByVal strName As String, ByVal strPassword As String, ByVal blnIsActive As Boolean) As Integer Implements IsLogonDataAdapter.GetRecordCount
@@ -281,7 +283,7 @@ Return m_RecordCount
    sLogonSet = New sLogonDataSet()
    Fill(sLogonSet)
    dataSet.Merge(sLogonSet)
-   Return 0
+   Return sLogonSet.Tables(0).Rows.Count
  End Function
 
 
@@ -297,27 +299,29 @@ Return m_RecordCount
    sLogonSet = New sLogonDataSet()
    FillPage(sLogonSet, startRow, maxRows)
    dataSet.Merge(sLogonSet)
-   Return 0
+   Return sLogonSet.Tables(0).Rows.Count
  End Function
    'FillPage
 
 
  Public Overridable Function Fill(ByVal dataSet As sLogonDataSet) As Integer Implements IsLogonDataAdapter.Fill
+   Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
    If (Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing) Then
 	Fill(dataSet, fillDataParameters(0).Value.ToString(), fillDataParameters(1).Value.ToString(), Boolean.Parse(fillDataParameters(2).Value.ToString()))
    Else
      Throw New ArgumentException()
    End If
-   Return 0
+   Return dataSet.Tables(0).Rows.Count - rowsBefore
  End Function
 
  Public Overridable Function FillPage(ByVal dataSet As sLogonDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IsLogonDataAdapter.FillPage
+   Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
    If (Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing) Then
 	FillPage(dataSet, fillDataParameters(0).Value.ToString(), fillDataParameters(1).Value.ToString(), Boolean.Parse(fillDataParameters(2).Value.ToString()), startRow, maxRows)
    Else
      Throw New ArgumentException()
    End If
-   Return 0
+   Return dataSet.Tables(0).Rows.Count - rowsBefore
 
  End Function
    'FillPage

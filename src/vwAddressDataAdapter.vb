@@ -132,9 +132,10 @@ Public Class vwAddressDataAdapter
 
    End Sub
    ''' <summary>
-   ''' Always returns 0, whatever the number of rows loaded.
+   ''' Returns the number of rows loaded.
    ''' </summary>
    Public Overridable Function Fill(ByVal dataSet As vwAddressDataSet, ByVal intCompanyID As Integer) As Integer Implements IvwAddressDataAdapter.Fill
+       Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
        Initialize()
        vwAddressSet = CType(dataSet, vwAddressDataSet)
@@ -155,7 +156,7 @@ Public Class vwAddressDataAdapter
            Cleanup()
 
        End Try
-       Return 0
+       Return dataSet.Tables(0).Rows.Count - rowsBefore
 
    End Function
 
@@ -163,6 +164,7 @@ Public Class vwAddressDataAdapter
    ''' startRow counts rows to skip from zero, and maxRows is the page size.
    ''' </summary>
    Public Overridable Function FillPage(ByVal dataSet As vwAddressDataSet, ByVal intCompanyID As Integer, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwAddressDataAdapter.FillPage
+       Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
        Initialize()
        vwAddressSet = CType(dataSet, vwAddressDataSet)
@@ -180,7 +182,7 @@ Public Class vwAddressDataAdapter
            Cleanup()
 
        End Try
-       Return 0
+       Return dataSet.Tables(0).Rows.Count - rowsBefore
 
    End Function
 
@@ -257,7 +259,7 @@ Public Class vwAddressDataAdapter
            Fill(vwAddressSet)
            dataSet.Merge(vwAddressSet)
 
-           Return 0
+           Return vwAddressSet.Tables(0).Rows.Count
 
        End If
    End Function
@@ -276,13 +278,14 @@ Public Class vwAddressDataAdapter
            vwAddressSet = New vwAddressDataSet
            FillPage(vwAddressSet, startRow, maxRows)
            dataSet.Merge(vwAddressSet)
-           Return 0
+           Return vwAddressSet.Tables(0).Rows.Count
 
        End If
    End Function
 
    ' this method implements the above wrapper methods
    Public Overridable Function Fill(ByVal dataSet As vwAddressDataSet) As Integer Implements IvwAddressDataAdapter.Fill
+       Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
        If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
 
@@ -294,12 +297,13 @@ Public Class vwAddressDataAdapter
            Throw New ArgumentException()
 
        End If
-       Return 0
+       Return dataSet.Tables(0).Rows.Count - rowsBefore
 
    End Function
 
    ' this method implements the above wrapper methods
    Public Overridable Function FillPage(ByVal dataSet As vwAddressDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwAddressDataAdapter.FillPage
+       Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
 
        If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
@@ -310,7 +314,7 @@ Public Class vwAddressDataAdapter
            Throw New ArgumentException()
 
        End If
-       Return 0
+       Return dataSet.Tables(0).Rows.Count - rowsBefore
    End Function
 
 

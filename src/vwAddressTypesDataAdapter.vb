@@ -193,11 +193,12 @@ Public Class vwAddressTypesDataAdapter
 	End Sub
 
 	''' <summary>
-	''' Always returns 0, not the number of rows loaded. Initialize clears the query fields, so
+	''' Returns the number of rows loaded. Initialize clears the query fields, so
 	''' the criteria are set after it. The order strings are rebuilt because Order may have been
 	''' replaced since construction.
 	''' </summary>
 	Public Overridable Function Fill(ByVal dataSet As vwAddressTypesDataSet, ByVal strAddressType As String, ByVal blnIsActive As Boolean) As Integer Implements IvwAddressTypesDataAdapter.Fill
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
 		Initialize()
 		vwAddressTypesSet = dataSet
@@ -221,7 +222,7 @@ Public Class vwAddressTypesDataAdapter
 
 		End Try
 
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 
 	End Function
 
@@ -230,6 +231,7 @@ Public Class vwAddressTypesDataAdapter
 	''' maxRows loads every row.
 	''' </summary>
 	Public Overridable Function FillPage(ByVal dataSet As vwAddressTypesDataSet, ByVal strAddressType As String, ByVal blnIsActive As Boolean, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwAddressTypesDataAdapter.FillPage
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
 		Initialize()
 		vwAddressTypesSet = dataSet
@@ -251,7 +253,7 @@ Public Class vwAddressTypesDataAdapter
 
 		End Try
 
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 
 	End Function
 
@@ -337,7 +339,7 @@ Public Class vwAddressTypesDataAdapter
 			vwAddressTypesSet = New vwAddressTypesDataSet()
 			Fill(vwAddressTypesSet)
 			dataSet.Merge(vwAddressTypesSet)
-			Return 0
+			Return vwAddressTypesSet.Tables(0).Rows.Count
 		End If
 	End Function
 
@@ -349,7 +351,7 @@ Public Class vwAddressTypesDataAdapter
 			vwAddressTypesSet = New vwAddressTypesDataSet()
 			FillPage(vwAddressTypesSet, startRow, maxRows)
 			dataSet.Merge(vwAddressTypesSet)
-			Return 0
+			Return vwAddressTypesSet.Tables(0).Rows.Count
 
 		End If
 	End Function
@@ -361,17 +363,19 @@ Public Class vwAddressTypesDataAdapter
 	''' and ToString on that throws.
 	''' </summary>
 	Public Overridable Function Fill(ByVal dataSet As vwAddressTypesDataSet) As Integer Implements IvwAddressTypesDataAdapter.Fill
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		If Not (fillDataParameters Is Nothing) AndAlso Not (fillDataParameters(0).Value Is Nothing) Then
 			Fill(dataSet, fillDataParameters(0).Value.ToString(), Boolean.Parse(fillDataParameters(1).Value.ToString()))
 		Else
 			Throw New System.ArgumentException()
 		End If
 
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 
 	End Function
 
 	Public Overridable Function FillPage(ByVal dataSet As vwAddressTypesDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwAddressTypesDataAdapter.FillPage
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		If Not (fillDataParameters Is Nothing) AndAlso Not (fillDataParameters(0).Value Is Nothing) Then
 			FillPage(dataSet, fillDataParameters(0).Value.ToString(), Boolean.Parse(fillDataParameters(1).Value.ToString()), startRow, maxRows)
 
@@ -380,7 +384,7 @@ Public Class vwAddressTypesDataAdapter
 
 		End If
 
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 
 	End Function
 

@@ -160,6 +160,7 @@ Public Class vwAttachmentDataAdapter
     ' Fill / FillPage using SearchKey
     Public Overridable Overloads Function Fill(ByVal dataSet As vwAttachmentDataSet, ByVal intAttachmentID As Integer) As Integer Implements IvwAttachmentDataAdapter.Fill
         ' Initialization (if necessary)
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Me.Initialize()
 
         ' Set vwAttachmentSet
@@ -185,7 +186,7 @@ Public Class vwAttachmentDataAdapter
         End Try
 
         ' Deklarit Fill return value
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
 
@@ -194,6 +195,7 @@ Public Class vwAttachmentDataAdapter
     ''' </summary>
     Public Overridable Overloads Function FillPage(ByVal dataSet As vwAttachmentDataSet, ByVal intAttachmentID As Integer, startRow As Integer, maxRows As Integer) As Integer Implements IvwAttachmentDataAdapter.FillPage
         ' Initialization (if necessary)
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Me.Initialize()
 
         ' Set vwAttachmentSet
@@ -218,7 +220,7 @@ Public Class vwAttachmentDataAdapter
         End Try
 
         ' Deklarit Fill return value
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Function GetRecordCount(ByVal intAttachmentID As Integer) As Integer Implements IvwAttachmentDataAdapter.GetRecordCount
@@ -278,7 +280,7 @@ Public Class vwAttachmentDataAdapter
             vwAttachmentSet = New vwAttachmentDataSet()
             Me.Fill(vwAttachmentSet)
             dataSet.Merge(vwAttachmentSet)
-            Return 0
+            Return vwAttachmentSet.Tables(0).Rows.Count
         End If
         Return Me.Fill(vwAttachmentSet)
     End Function
@@ -289,7 +291,7 @@ Public Class vwAttachmentDataAdapter
             vwAttachmentSet = New vwAttachmentDataSet()
             Me.FillPage(vwAttachmentSet, startRow, maxRows)
             dataSet.Merge(vwAttachmentSet)
-            Return 0
+            Return vwAttachmentSet.Tables(0).Rows.Count
         End If
         Return Me.FillPage(vwAttachmentSet, startRow, maxRows)
     End Function

@@ -213,9 +213,10 @@ Public Class vwAttachmentTypeDataAdapter
     End Sub
 
     ''' <summary>
-    ''' This always returns 0, not the number of rows. Use GetRecordCount to get a count.
+    ''' This returns the number of rows loaded. GetRecordCount gives the count of all matches.
     ''' </summary>
     Public Overridable Function Fill(ByVal dataSet As vwAttachmentTypeDataSet, ByVal strAttachmentTypeDescription As String, ByVal blnIsActive As Boolean) As Integer Implements IvwAttachmentTypeDataAdapter.Fill
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		Initialize()
 		vwAttachmentTypeSet = dataSet
 		SetFillParameters(strAttachmentTypeDescription, blnIsActive)
@@ -233,11 +234,12 @@ Public Class vwAttachmentTypeDataAdapter
             Me.Cleanup()
 		End Try
         ''ENDREGION Fill
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Function FillPage(ByVal dataSet As vwAttachmentTypeDataSet, ByVal strAttachmentTypeDescription As String, ByVal blnIsActive As Boolean, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwAttachmentTypeDataAdapter.FillPage
         ''REGION FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Initialize()
         vwAttachmentTypeSet = dataSet
         SetFillParameters(strAttachmentTypeDescription, blnIsActive)
@@ -255,7 +257,7 @@ Public Class vwAttachmentTypeDataAdapter
             Me.Cleanup()
         End Try
         ''ENDREGION FillPage
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
     ' This method is to be used to obtain record count. 
@@ -325,7 +327,7 @@ Public Class vwAttachmentTypeDataAdapter
 		Me.Fill(vwAttachmentTypeSet)
 		dataSet.Merge(vwAttachmentTypeSet)
 
-		Return 0
+		Return vwAttachmentTypeSet.Tables(0).Rows.Count
 	End Function
 
     ''' <summary>
@@ -348,7 +350,7 @@ Public Class vwAttachmentTypeDataAdapter
         Me.FillPage(vwAttachmentTypeSet, startRow, maxRows)
         dataSet.Merge(vwAttachmentTypeSet)
 
-        Return 0
+        Return vwAttachmentTypeSet.Tables(0).Rows.Count
     End Function
 
 #End Region
@@ -356,6 +358,7 @@ Public Class vwAttachmentTypeDataAdapter
 
     'REGION Fill method overloads
     Public Overridable Function Fill(ByVal dataSet As vwAttachmentTypeDataSet) As Integer Implements IvwAttachmentTypeDataAdapter.Fill
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
             ' This reuses the values kept from the previous parameterized call. Boolean.Parse
             ' accepts the "True" or "False" text produced by the stored Boolean.
@@ -363,16 +366,17 @@ Public Class vwAttachmentTypeDataAdapter
         Else
             Throw New ArgumentException()
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
 	Public Overridable Function FillPage(ByVal dataSet As vwAttachmentTypeDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwAttachmentTypeDataAdapter.FillPage
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
             Me.FillPage(dataSet, CType(fillDataParameters(0).Value.ToString(), String), Boolean.Parse(fillDataParameters(1).Value.ToString()), startRow, maxRows)
         Else
             Throw New ArgumentException()
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
     'ENDREGION Fill method overloads
 

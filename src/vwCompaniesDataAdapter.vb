@@ -39,6 +39,7 @@ Public Class vwCompaniesDataAdapter
     ''' Loads maxRows rows after the first startRow ones; maxRows below 0 loads every row.
     ''' </summary>
     Public Overridable Function FillPage(ByVal dataSet As vwCompaniesDataSet, ByVal strCode As String, ByVal strName As String, ByVal strCompanyType As String, ByVal blnIsActive As Boolean, ByVal blnShow As Boolean, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwCompaniesDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         fillArguments = New Object() {strCode, strName, strCompanyType, blnIsActive, blnShow}
         Dim whereString As String = " WHERE " & filterString & Conditions
         Dim scmdbuf As String
@@ -69,7 +70,7 @@ Public Class vwCompaniesDataAdapter
         Finally
             dsDefault.Dispose()
         End Try
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Function GetRecordCount(ByVal strCode As String, ByVal strName As String, ByVal strCompanyType As String, ByVal blnIsActive As Boolean, ByVal blnShow As Boolean) As Integer Implements IvwCompaniesDataAdapter.GetRecordCount
@@ -109,7 +110,7 @@ Public Class vwCompaniesDataAdapter
         vwCompaniesSet = New vwCompaniesDataSet()
         FillPage(vwCompaniesSet, startRow, maxRows)
         dataSet.Merge(vwCompaniesSet)
-        Return 0
+        Return vwCompaniesSet.Tables(0).Rows.Count
     End Function
 
     ''' <summary>

@@ -169,6 +169,7 @@ Public Class vwCompanyInfoContactsDataAdapter
 
         ' Must run before AV8intComp and AV9blnActi are assigned, because it resets them to 0
         ' and False.
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Initialize()
 
         '========== Set parameters in Dataset ==========
@@ -189,14 +190,15 @@ Public Class vwCompanyInfoContactsDataAdapter
             Cleanup()
         End Try
 
-        ' Always returns 0, not the number of rows loaded.
-        Return 0
+        ' Returns the number of rows loaded.
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
 
     End Function
 
     Public Overridable Overloads Function FillPage( _
     ByVal dataSet As vwCompanyInfoContactsDataSet, _
                 ByVal intCompanyID As System.Int32, ByVal blnActive As System.Boolean, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwCompanyInfoContactsDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
         Initialize()
 
@@ -218,7 +220,7 @@ Public Class vwCompanyInfoContactsDataAdapter
             Cleanup()
         End Try
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
 
     End Function
 
@@ -284,7 +286,7 @@ Public Class vwCompanyInfoContactsDataAdapter
             vwCompanyInfoContactsSet = New vwCompanyInfoContactsDataSet()
             Fill(vwCompanyInfoContactsSet)
             dataSet.Merge(vwCompanyInfoContactsSet)
-            Return 0
+            Return vwCompanyInfoContactsSet.Tables(0).Rows.Count
         End If
     End Function
 
@@ -296,7 +298,7 @@ Public Class vwCompanyInfoContactsDataAdapter
             vwCompanyInfoContactsSet = New vwCompanyInfoContactsDataSet()
             FillPage(vwCompanyInfoContactsSet, startRow, maxRows)
             dataSet.Merge(vwCompanyInfoContactsSet)
-            Return 0
+            Return vwCompanyInfoContactsSet.Tables(0).Rows.Count
         End If
     End Function
 
@@ -304,6 +306,7 @@ Public Class vwCompanyInfoContactsDataAdapter
     ByVal dataSet As vwCompanyInfoContactsDataSet) As Integer Implements IvwCompanyInfoContactsDataAdapter.Fill
         ' Requires an earlier call that set the parameter values: Fill, FillPage or
         ' GetRecordCount with explicit arguments.
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
             Fill(dataSet, Integer.Parse(fillDataParameters(0).Value.ToString), Boolean.Parse(fillDataParameters(1).Value.ToString))
         Else
@@ -313,11 +316,12 @@ Public Class vwCompanyInfoContactsDataAdapter
             Throw New ArgumentException
         End If
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Overloads Function FillPage( _
     ByVal dataSet As vwCompanyInfoContactsDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwCompanyInfoContactsDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
             FillPage(dataSet, Integer.Parse(fillDataParameters(0).Value.ToString), Boolean.Parse(fillDataParameters(1).Value.ToString), startRow, maxRows)
         Else
@@ -325,7 +329,7 @@ Public Class vwCompanyInfoContactsDataAdapter
             Throw New ArgumentException
         End If
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Property Filter() As String Implements IvwCompanyInfoContactsDataAdapter.Filter

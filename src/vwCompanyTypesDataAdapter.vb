@@ -362,6 +362,7 @@ Public Class vwCompanyTypesDataAdapter
     Public Overridable Function Fill(ByVal dataSet As vwCompanyTypesDataSet, ByVal strCompanyType As String, ByVal blnShow As Boolean) As Integer Implements IvwCompanyTypesDataAdapter.Fill
         ' Initialize clears the name and flag to empty and False, so it must run before they
         ' are assigned below.
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Initialize()
         vwCompanyTypesSet = dataSet
         ' Storing the inputs lets a later Fill or FillPage that takes only a data set repeat
@@ -378,7 +379,7 @@ Public Class vwCompanyTypesDataAdapter
 
         ' A maxRows of -1 means no limit: the unpaged query is used and the row counter never
         ' reaches it. Cleanup in Finally disposes the DataStore even if the query fails. The
-        ' return value is always 0, not the number of rows loaded.
+        ' return value is the number of rows loaded.
         Try
 
             '// Get the records
@@ -393,7 +394,7 @@ Public Class vwCompanyTypesDataAdapter
 
         '// Return number of affected rows
         '// (always zero for a selection)
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     ''' <summary>
@@ -407,6 +408,7 @@ Public Class vwCompanyTypesDataAdapter
     Public Overridable Function FillPage(ByVal dataSet As vwCompanyTypesDataSet, ByVal strCompanyType As String, ByVal blnShow As Boolean, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwCompanyTypesDataAdapter.FillPage
         ' This follows the same sequence as Fill. startRow is the number of matching rows to
         ' skip, and maxRows caps the page; a maxRows of 0 loads no rows.
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Initialize()
         vwCompanyTypesSet = dataSet
         SetFillParameters(strCompanyType, blnShow)
@@ -431,7 +433,7 @@ Public Class vwCompanyTypesDataAdapter
 
         '// Return number of affected rows
         '// (always zero for a selection)
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Function GetRecordCount(ByVal strCompanyType As String, ByVal blnShow As Boolean) As Integer Implements IvwCompanyTypesDataAdapter.GetRecordCount
@@ -511,7 +513,7 @@ Public Class vwCompanyTypesDataAdapter
             Fill(vwCompanyTypesSet)
             '// Transfer information to the DataSet passed as a parameter
             dataSet.Merge(vwCompanyTypesSet)
-            Return 0
+            Return vwCompanyTypesSet.Tables(0).Rows.Count
         End If
     End Function
 
@@ -531,7 +533,7 @@ Public Class vwCompanyTypesDataAdapter
             FillPage(vwCompanyTypesSet, startRow, maxRows)
             '// Transfer information to the DataSet passed as a parameter
             dataSet.Merge(vwCompanyTypesSet)
-            Return 0
+            Return vwCompanyTypesSet.Tables(0).Rows.Count
         End If
     End Function
 
@@ -550,13 +552,14 @@ Public Class vwCompanyTypesDataAdapter
         ' Both values must already be set, either by an earlier call with explicit arguments
         ' or on the array from GetFillParameters; without the first one ArgumentException is
         ' thrown. The flag text must parse as True or False.
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If (fillDataParameters IsNot Nothing AndAlso fillDataParameters(0).Value IsNot Nothing) Then
             Fill(dataSet, fillDataParameters(0).Value.ToString(), Boolean.Parse(fillDataParameters(1).Value.ToString()))
         Else
             ' This is thrown when the fill parameters were never created.
             Throw New ArgumentException()
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     ''' <summary>
@@ -571,12 +574,13 @@ Public Class vwCompanyTypesDataAdapter
     ''' <param name="maxRows">Maximum number of rows to be returned</param>
     Public Overridable Function FillPage(ByVal dataSet As vwCompanyTypesDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwCompanyTypesDataAdapter.FillPage
         ' The same stored-parameter rules as the one-argument Fill apply here.
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If (fillDataParameters IsNot Nothing AndAlso fillDataParameters(0).Value IsNot Nothing) Then
             FillPage(dataSet, fillDataParameters(0).Value.ToString(), Boolean.Parse(fillDataParameters(1).Value.ToString()), startRow, maxRows)
         Else
             Throw New ArgumentException()
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Sub executePrivate(ByVal startRow As Integer, ByVal maxRows As Integer)

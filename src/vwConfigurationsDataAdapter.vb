@@ -260,10 +260,11 @@ Public Class vwConfigurationsDataAdapter
     End Sub
 
     ''' <summary>
-    ''' Always returns 0, not the number of rows loaded. maxRows of -1 means no row limit.
+    ''' Returns the number of rows loaded. maxRows of -1 means no row limit.
     ''' </summary>
     Public Overridable Overloads Function Fill(ByVal dataSet As DeKlaritPatientTracking.vwConfigurationsDataSet, _
                                                ByVal strKey As String, ByVal strValue As String, ByVal strPC As String) As Integer Implements IvwConfigurationsDataAdapter.Fill
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Initialize()
         vwConfigurationsSet = dataSet
 
@@ -285,7 +286,7 @@ Public Class vwConfigurationsDataAdapter
             Cleanup()
         End Try
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     ''' <summary>
@@ -295,6 +296,7 @@ Public Class vwConfigurationsDataAdapter
     Public Overridable Overloads Function FillPage(ByVal dataSet As DeKlaritPatientTracking.vwConfigurationsDataSet, _
                                                    ByVal strKey As String, ByVal strValue As String, ByVal strPC As String, _
                                                     ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwConfigurationsDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Initialize()
         vwConfigurationsSet = dataSet
 
@@ -315,7 +317,7 @@ Public Class vwConfigurationsDataAdapter
             Cleanup()
         End Try
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     ''' <summary>
@@ -390,7 +392,7 @@ Public Class vwConfigurationsDataAdapter
             vwConfigurationsSet = New DeKlaritPatientTracking.vwConfigurationsDataSet()
             Me.Fill(vwConfigurationsSet)
             dataSet.Merge(vwConfigurationsSet)
-            Return 0
+            Return vwConfigurationsSet.Tables(0).Rows.Count
         End If
     End Function
 
@@ -403,7 +405,7 @@ Public Class vwConfigurationsDataAdapter
             vwConfigurationsSet = New DeKlaritPatientTracking.vwConfigurationsDataSet()
             Me.FillPage(vwConfigurationsSet, startRow, maxRows)
             dataSet.Merge(vwConfigurationsSet)
-            Return 0
+            Return vwConfigurationsSet.Tables(0).Rows.Count
         End If
     End Function
 
@@ -413,6 +415,7 @@ Public Class vwConfigurationsDataAdapter
     ''' must also be set, since ToString is called on it.
     ''' </summary>
     Public Overridable Overloads Function Fill(ByVal dataSet As DeKlaritPatientTracking.vwConfigurationsDataSet) As Integer Implements IvwConfigurationsDataAdapter.Fill
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If Not (Me.fillDataParameters Is Nothing) AndAlso Not (Me.fillDataParameters(0).Value Is Nothing) Then
             Me.Fill(dataSet, Me.fillDataParameters(0).Value.ToString(), _
                              Me.fillDataParameters(1).Value.ToString(), _
@@ -421,13 +424,14 @@ Public Class vwConfigurationsDataAdapter
             Throw New ArgumentException()
         End If
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     ''' <summary>
     ''' Same precondition as the parameterless Fill: stored filter values must exist.
     ''' </summary>
     Public Overridable Overloads Function FillPage(ByVal dataSet As DeKlaritPatientTracking.vwConfigurationsDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwConfigurationsDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If Not (Me.fillDataParameters Is Nothing) AndAlso Not (Me.fillDataParameters(0).Value Is Nothing) Then
             Me.FillPage(dataSet, Me.fillDataParameters(0).Value.ToString(), _
                                  Me.fillDataParameters(1).Value.ToString(), _
@@ -437,7 +441,7 @@ Public Class vwConfigurationsDataAdapter
             Throw New ArgumentException()
         End If
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
 

@@ -82,6 +82,7 @@ Partial Public Class vwContactsDataAdapter
     End Sub
 
     Public Overridable Function Fill(ByVal dataSet As vwContactsDataSet, ByVal strCode As String, ByVal strFirstName As String, ByVal strLastName As String) As Integer Implements IvwContactsDataAdapter.Fill
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Initialize()
         vwContactsSet = dataSet
         SetFillParameters(strCode, strFirstName, strLastName)
@@ -101,10 +102,11 @@ Partial Public Class vwContactsDataAdapter
             Cleanup()
         End Try
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Function FillPage(ByVal dataSet As vwContactsDataSet, ByVal strCode As String, ByVal strFirstName As String, ByVal strLastName As String, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwContactsDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Initialize()
         vwContactsSet = dataSet
         SetFillParameters(strCode, strFirstName, strLastName)
@@ -124,7 +126,7 @@ Partial Public Class vwContactsDataAdapter
             Cleanup()
         End Try
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Function GetRecordCount(ByVal strCode As String, ByVal strFirstName As String, ByVal strLastName As String) As Integer Implements IvwContactsDataAdapter.GetRecordCount
@@ -190,7 +192,7 @@ Partial Public Class vwContactsDataAdapter
             vwContactsSet = New vwContactsDataSet()
             Fill(vwContactsSet)
             dataSet.Merge(vwContactsSet)
-            Return 0
+            Return vwContactsSet.Tables(0).Rows.Count
         End If
     End Function
 
@@ -203,26 +205,28 @@ Partial Public Class vwContactsDataAdapter
             vwContactsSet = New vwContactsDataSet()
             FillPage(vwContactsSet, startRow, maxRows)
             dataSet.Merge(vwContactsSet)
-            Return 0
+            Return vwContactsSet.Tables(0).Rows.Count
         End If
     End Function
 
     Public Overridable Function Fill(ByVal dataSet As vwContactsDataSet) As Integer Implements IvwContactsDataAdapter.Fill
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If fillDataParameters IsNot Nothing AndAlso fillDataParameters(0).Value IsNot Nothing Then
             Fill(dataSet, fillDataParameters(0).Value.ToString(), fillDataParameters(1).Value.ToString(), fillDataParameters(2).Value.ToString())
         Else
             Throw New ArgumentException()
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Function FillPage(ByVal dataSet As vwContactsDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwContactsDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If fillDataParameters IsNot Nothing AndAlso fillDataParameters(0).Value IsNot Nothing Then
             FillPage(dataSet, fillDataParameters(0).Value.ToString(), fillDataParameters(1).Value.ToString(), fillDataParameters(2).Value.ToString(), startRow, maxRows)
         Else
             Throw New ArgumentException()
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
 

@@ -233,6 +233,7 @@ Public Class vwCountriesDataAdapter
     Public Overridable Function Fill(ByVal dataSet As vwCountriesDataSet, ByVal strCode AS String ,  ByVal strName AS String ) As Integer Implements IvwCountriesDataAdapter.Fill
         ' Initialize clears AV8strCode and AV9strName, so they are assigned after it. The order
         ' strings are rebuilt so the current Order applies.
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Initialize()
         vwCountriesSet = dataSet
         SetFillParameters(strCode, strName)
@@ -249,14 +250,15 @@ Public Class vwCountriesDataAdapter
         Finally
             Cleanup()
         End Try
-        ' Always returns 0, not the number of rows loaded. Callers count rows in the table.
-        Return 0
+        ' Returns the number of rows loaded.
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     '
     ' FillPage
     '
     Public Overridable Function FillPage(ByVal dataSet As vwCountriesDataSet, ByVal strCode AS String ,  ByVal strName AS String, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwCountriesDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Initialize()
         vwCountriesSet = dataSet
         SetFillParameters(strCode, strName)
@@ -271,7 +273,7 @@ Public Class vwCountriesDataAdapter
         Finally
             Cleanup()
         End Try
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     '
@@ -328,7 +330,7 @@ Public Class vwCountriesDataAdapter
             vwCountriesSet = New vwCountriesDataSet()
             Fill(vwCountriesSet)
             dataSet.Merge(vwCountriesSet)
-            Return 0
+            Return vwCountriesSet.Tables(0).Rows.Count
         Else
             Return Fill(vwCountriesSet)
         End If
@@ -345,7 +347,7 @@ Public Class vwCountriesDataAdapter
         Else
             Return FillPage(vwCountriesSet, startRow, maxRows)
         End If
-        Return 0
+        Return vwCountriesSet.Tables(0).Rows.Count
     End Function
     '
     ' Fill - using fill parameters
@@ -353,23 +355,25 @@ Public Class vwCountriesDataAdapter
     Public Overridable Function Fill(ByVal dataSet As vwCountriesDataSet) As Integer Implements IvwCountriesDataAdapter.Fill
         ' There is no search text in this overload, so the parameters from GetFillParameters must
         ' exist. Otherwise ArgumentException is thrown.
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If Not (fillDataParameters Is Nothing) AndAlso Not (fillDataParameters(0).Value Is Nothing) Then
             Fill(dataSet, fillDataParameters(0).Value.ToString(), fillDataParameters(1).Value.ToString())
         Else
             Throw New ArgumentException()
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
     '
     ' FillPage - using fill parameters
     '
     Public Overridable Function FillPage(ByVal dataSet As vwCountriesDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwCountriesDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If Not (fillDataParameters Is Nothing) AndAlso Not (fillDataParameters(0).Value Is Nothing) Then
             FillPage(dataSet, fillDataParameters(0).Value.ToString(), fillDataParameters(1).Value.ToString(), startRow, maxRows)
         Else
             Throw New ArgumentException()
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     '

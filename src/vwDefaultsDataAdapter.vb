@@ -228,7 +228,7 @@ Public Class vwDefaultsDataAdapter
   End Sub
 
   ''' <summary>
-  ''' Loads every matching row into dataSet. The return value is always 0, not a row count.
+  ''' Loads every matching row into dataSet and returns how many were added.
   ''' </summary>
   Public Overridable Function [Fill]( _
     ByVal dataSet as vwDefaultsDataSet, _
@@ -263,14 +263,14 @@ Public Class vwDefaultsDataAdapter
       Cleanup()
     End Try
 
-      ' Return 0 to denote all results fetched.
+      ' Returns the number of rows fetched.
       '
     Return dataSet.Tables(0).Rows.Count - rowsBefore
   End Function
 
   ''' <summary>
   ''' startRow is the number of matching rows to skip, and maxRows is the most rows to add. A
-  ''' negative maxRows ignores startRow and loads every row. The return value is always 0.
+  ''' negative maxRows ignores startRow and loads every row. The return value is the number of rows added.
   ''' </summary>
   Public Overridable Function [FillPage]( _
     ByVal dataSet As vwDefaultsDataSet, _
@@ -300,7 +300,7 @@ Public Class vwDefaultsDataAdapter
       Cleanup()
     End Try
 
-      ' Return 0 to denote all results fetched.
+      ' Returns the number of rows fetched.
 
     Return dataSet.Tables(0).Rows.Count - rowsBefore
   End Function
@@ -401,7 +401,7 @@ Public Class vwDefaultsDataAdapter
       vwDefaultsSet = New vwDefaultsDataSet
       Fill(vwDefaultsSet)
       DataSet.Merge(vwDefaultsSet)
-      Return 0
+      Return vwDefaultsSet.Tables(0).Rows.Count
     End If
   End Function
 
@@ -423,7 +423,7 @@ Public Class vwDefaultsDataAdapter
       vwDefaultsSet = New vwDefaultsDataSet
       FillPage(vwDefaultsSet, startRow, maxRows)
       DataSet.Merge(vwDefaultsSet)
-      Return 0
+      Return vwDefaultsSet.Tables(0).Rows.Count
     End If
   End Function
 

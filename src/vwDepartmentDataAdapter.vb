@@ -147,6 +147,7 @@ Public Class vwDepartmentDataAdapter
         ByVal strCode As String, ByVal strName As String, ByVal blnIsActive As Boolean) As Integer Implements IvwDepartmentDataAdapter.Fill
         ' Resets all working fields first. The filter values are stored after that, otherwise
         ' Initialize would clear them.
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Initialize()
         Me.vwDepartmentSet = dataSet
         SetFillParameters(strCode, strName, blnIsActive)
@@ -163,13 +164,14 @@ Public Class vwDepartmentDataAdapter
         Finally
             Cleanup()
         End Try
-        ' Always 0, not the number of rows read.
-        Return 0
+        ' The number of rows read.
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Function FillPage(ByVal dataSet As vwDepartmentDataSet,
         ByVal strCode As String, ByVal strName As String, ByVal blnIsActive As Boolean,
         ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwDepartmentDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Initialize()
         Me.vwDepartmentSet = dataSet
         SetFillParameters(strCode, strName, blnIsActive)
@@ -183,7 +185,7 @@ Public Class vwDepartmentDataAdapter
         Finally
             Cleanup()
         End Try
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Function GetRecordCount(ByVal strCode As String, ByVal strName As String, ByVal blnIsActive As Boolean) As Integer Implements IvwDepartmentDataAdapter.GetRecordCount
@@ -251,7 +253,7 @@ Public Class vwDepartmentDataAdapter
             vwDepartmentSet = New vwDepartmentDataSet()
             Fill(vwDepartmentSet)
             dataSet.Merge(vwDepartmentSet)
-            Return 0
+            Return vwDepartmentSet.Tables(0).Rows.Count
         End If
     End Function
     Public Overridable Function FillPage(ByVal dataSet As DataSet, ByVal startRow As Integer, _
@@ -263,7 +265,7 @@ Public Class vwDepartmentDataAdapter
             vwDepartmentSet = New vwDepartmentDataSet()
             FillPage(vwDepartmentSet, startRow, maxRows)
             dataSet.Merge(vwDepartmentSet)
-            Return 0
+            Return vwDepartmentSet.Tables(0).Rows.Count
         End If
     End Function
     Public Overridable Function Fill(ByVal dataSet As vwDepartmentDataSet) As Integer Implements IvwDepartmentDataAdapter.Fill
@@ -271,23 +273,25 @@ Public Class vwDepartmentDataAdapter
         ' through GetFillParameters. Without the array or its first value it throws
         ' ArgumentException. The flag is read back by parsing its text, so that
         ' text must be "True" or "False".
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
             Fill(dataSet, fillDataParameters(0).Value.ToString(), fillDataParameters(1).Value.ToString(), _
                 Boolean.Parse(fillDataParameters(2).Value.ToString()))
         Else
             Throw New ArgumentException()
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
     Public Overridable Function FillPage(ByVal dataSet As vwDepartmentDataSet, _
         ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwDepartmentDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
             FillPage(dataSet, fillDataParameters(0).Value.ToString(), fillDataParameters(1).Value.ToString(), _
                 Boolean.Parse(fillDataParameters(2).Value.ToString()), startRow, maxRows)
         Else
             Throw New ArgumentException()
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
 #End Region

@@ -244,6 +244,7 @@ dataSet As vwHumidifierDataSet,
 blnActive As Boolean) As Int32 Implements IvwHumidifierDataAdapter.Fill
 
         ' Initialize resets AV8blnActi to False, so it must run before AV8blnActi is assigned.
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Initialize()
         vwHumidifierSet = dataSet
         SetFillParameters(blnActive)
@@ -260,8 +261,8 @@ blnActive As Boolean) As Int32 Implements IvwHumidifierDataAdapter.Fill
             Cleanup()
         End Try
 
-        ' Always returns 0, not the number of rows; read the count from the dataset.
-        Return 0
+        ' Returns the number of rows loaded.
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
 
     End Function
 
@@ -270,6 +271,7 @@ dataSet As vwHumidifierDataSet,
 blnActive As Boolean,
 startRow As Integer,
 maxRows As Integer) As Int32 Implements IvwHumidifierDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
         Initialize()
         vwHumidifierSet = dataSet
@@ -287,7 +289,7 @@ maxRows As Integer) As Int32 Implements IvwHumidifierDataAdapter.FillPage
             Cleanup()
         End Try
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
 
     End Function
 
@@ -362,7 +364,7 @@ dataSet As System.Data.DataSet) As Int32 Implements IvwHumidifierDataAdapter.Fil
         vwHumidifierSet = New vwHumidifierDataSet()
         Fill(vwHumidifierSet)
         dataSet.Merge(vwHumidifierSet)
-        Return 0
+        Return vwHumidifierSet.Tables(0).Rows.Count
 
     End Function
 
@@ -379,7 +381,7 @@ maxRows As Integer) As Int32 Implements IvwHumidifierDataAdapter.FillPage
         vwHumidifierSet = New vwHumidifierDataSet()
         FillPage(vwHumidifierSet, startRow, maxRows)
         dataSet.Merge(vwHumidifierSet)
-        Return 0
+        Return vwHumidifierSet.Tables(0).Rows.Count
 
     End Function
 
@@ -388,24 +390,26 @@ dataSet As vwHumidifierDataSet) As Int32 Implements IvwHumidifierDataAdapter.Fil
         ' Reuses the blnActive value left in the shared parameter by the last Fill, FillPage
         ' or GetRecordCount, or set by the caller through GetFillParameters. If the parameter
         ' array was never built, this throws ArgumentException.
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
             Fill(dataSet, Boolean.Parse(fillDataParameters(0).Value.ToString()))
         Else
             Throw New ArgumentException()
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Function FillPage(
 dataSet As vwHumidifierDataSet,
 startRow As Integer,
 maxRows As Integer) As Int32 Implements IvwHumidifierDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
             FillPage(dataSet, Boolean.Parse(fillDataParameters(0).Value.ToString()), startRow, maxRows)
         Else
             Throw New ArgumentException()
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
 #End Region

@@ -175,10 +175,11 @@ Public Class vwHumidifierByHumidifierNameDataAdapter
     End Sub
 
     ''' <summary>
-    ''' Loads every matching row. The return value is always 0, not the number of rows.
+    ''' Loads every matching row and returns how many were added.
     ''' </summary>
     Public Overridable Function Fill(ByVal dataSet As vwHumidifierByHumidifierNameDataSet, ByVal strHumidifierName As String) As Integer Implements IvwHumidifierByHumidifierNameDataAdapter.Fill
         ' Initialize clears AV8strHumi, so the name must be assigned after this call.
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Initialize()
         vwHumidifierByHumidifierNameSet = dataSet
         SetFillParameters(strHumidifierName)
@@ -193,14 +194,15 @@ Public Class vwHumidifierByHumidifierNameDataAdapter
         Finally
             Cleanup()
         End Try
-        Return (0)
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     ''' <summary>
     ''' Skips startRow matching rows and loads at most maxRows of the rest. The return value is
-    ''' always 0.
+    ''' the number of rows added.
     ''' </summary>
     Public Overridable Function FillPage(ByVal dataSet As vwHumidifierByHumidifierNameDataSet, ByVal strHumidifierName As String, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwHumidifierByHumidifierNameDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Initialize()
         vwHumidifierByHumidifierNameSet = dataSet
         SetFillParameters(strHumidifierName)
@@ -212,7 +214,7 @@ Public Class vwHumidifierByHumidifierNameDataAdapter
         Finally
             Cleanup()
         End Try
-        Return (0)
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     ''' <summary>
@@ -266,7 +268,7 @@ Public Class vwHumidifierByHumidifierNameDataAdapter
         vwHumidifierByHumidifierNameSet = New vwHumidifierByHumidifierNameDataSet
         Fill(vwHumidifierByHumidifierNameSet)
         dataSet.Merge(vwHumidifierByHumidifierNameSet)
-        Return (0)
+        Return vwHumidifierByHumidifierNameSet.Tables(0).Rows.Count
     End Function
 
     Public Overridable Function FillPage(ByVal dataSet As System.Data.DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwHumidifierByHumidifierNameDataAdapter.FillPage
@@ -277,7 +279,7 @@ Public Class vwHumidifierByHumidifierNameDataAdapter
         vwHumidifierByHumidifierNameSet = New vwHumidifierByHumidifierNameDataSet
         FillPage(vwHumidifierByHumidifierNameSet, startRow, maxRows)
         dataSet.Merge(vwHumidifierByHumidifierNameSet)
-        Return (0)
+        Return vwHumidifierByHumidifierNameSet.Tables(0).Rows.Count
     End Function
 
     ''' <summary>
@@ -285,21 +287,23 @@ Public Class vwHumidifierByHumidifierNameDataAdapter
     ''' parameters exist yet.
     ''' </summary>
     Public Overridable Function Fill(ByVal dataSet As vwHumidifierByHumidifierNameDataSet) As Integer Implements IvwHumidifierByHumidifierNameDataAdapter.Fill
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If (Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing) Then
             Fill(dataSet, fillDataParameters(0).Value.ToString)
         Else
             Throw New ArgumentException
         End If
-        Return (0)
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Function FillPage(ByVal dataSet As vwHumidifierByHumidifierNameDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwHumidifierByHumidifierNameDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If (Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing) Then
             FillPage(dataSet, fillDataParameters(0).Value.ToString, startRow, maxRows)
         Else
             Throw New ArgumentException
         End If
-        Return (0)
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     ''' <summary>

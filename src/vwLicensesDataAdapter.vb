@@ -227,6 +227,7 @@ Public Class vwLicensesDataAdapter
 
 	Public Overridable Overloads Function Fill(ByVal dataSet As vwLicensesDataSet, ByVal strKey As String, ByVal strValue As String) As Integer Implements IvwLicensesDataAdapter.Fill
 		' Resets the working members and may pick up the thread's ambient transaction.
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		Initialize()
 		vwLicensesSet = dataSet
 
@@ -252,11 +253,12 @@ Public Class vwLicensesDataAdapter
 			Cleanup()
 		End Try
 
-		' Always 0, not the number of rows loaded.
-		Return 0
+		' The number of rows loaded.
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 	Public Overridable Overloads Function FillPage(ByVal dataSet As vwLicensesDataSet, ByVal strKey As String, ByVal strValue As String, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwLicensesDataAdapter.FillPage
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		Initialize()
 		vwLicensesSet = dataSet
 
@@ -280,7 +282,7 @@ Public Class vwLicensesDataAdapter
 			Cleanup()
 		End Try
 
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 
@@ -373,7 +375,7 @@ Public Class vwLicensesDataAdapter
 			vwLicensesSet = New vwLicensesDataSet()
 			Me.Fill(vwLicensesSet)
 			dataSet.Merge(vwLicensesSet)
-			Return 0
+			Return vwLicensesSet.Tables(0).Rows.Count
 		End If
 	End Function
 
@@ -389,30 +391,32 @@ Public Class vwLicensesDataAdapter
 			vwLicensesSet = New vwLicensesDataSet()
 			Me.FillPage(vwLicensesSet, startRow, maxRows)
 			dataSet.Merge(vwLicensesSet)
-			Return 0
+			Return vwLicensesSet.Tables(0).Rows.Count
 		End If
 	End Function
 
 	Public Overridable Overloads Function Fill(ByVal dataSet As vwLicensesDataSet) As Integer Implements IvwLicensesDataAdapter.Fill
 		' Needs a prior call that created the parameters; otherwise this throws ArgumentException.
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
 			Me.Fill(dataSet, fillDataParameters(0).Value.ToString(), fillDataParameters(1).Value.ToString())
 		Else
 			Throw New ArgumentException()
 		End If
 
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 	Public Overridable Overloads Function FillPage(ByVal dataSet As vwLicensesDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwLicensesDataAdapter.FillPage
 		' Same requirement as the parameterless Fill: the parameters must already exist.
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
 			Me.FillPage(dataSet, fillDataParameters(0).Value.ToString(), fillDataParameters(1).Value.ToString(), startRow, maxRows)
 		Else
 			Throw New ArgumentException()
 		End If
 
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 

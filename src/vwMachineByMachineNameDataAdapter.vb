@@ -168,6 +168,7 @@ End Sub
 
 ' -----------------------------------------------------------------
 Public Overridable Function Fill(ByVal dataSet As vwMachineByMachineNameDataSet, ByVal strMachineName As String) As Integer Implements IvwMachineByMachineNameDataAdapter.Fill
+Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 Initialize()
         vwMachineByMachineNameSet = dataSet
         SetFillParameters(strMachineName)
@@ -187,12 +188,13 @@ Me.reverseOrderString = GetOrderString(Me.Order, False)
         Finally
             Cleanup()
         End Try
-' This always returns 0, however many rows were added.
-Return 0 ' affected rows : top level
+' This returns the number of rows added.
+Return dataSet.Tables(0).Rows.Count - rowsBefore
 End Function
 
     ' -----------------------------------------------------------------
     Public Overridable Function FillPage(ByVal dataSet As vwMachineByMachineNameDataSet, ByVal strMachineName As String, ByVal startRow As Int32, ByVal maxRows As Int32) As Integer Implements IvwMachineByMachineNameDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Initialize()
         vwMachineByMachineNameSet = dataSet
         SetFillParameters(strMachineName)
@@ -208,7 +210,7 @@ End Function
         Finally
             Cleanup()
         End Try
-        Return 0 ' affected rows : top level
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     ' -----------------------------------------------------------------
@@ -280,7 +282,7 @@ Private m_TopRowCount As Int32
         vwMachineByMachineNameSet = New vwMachineByMachineNameDataSet()
         Fill(vwMachineByMachineNameSet)
         dataSet.Merge(vwMachineByMachineNameSet)
-        Return 0
+        Return vwMachineByMachineNameSet.Tables(0).Rows.Count
     End Function
 
 
@@ -293,7 +295,7 @@ Private m_TopRowCount As Int32
         vwMachineByMachineNameSet = New vwMachineByMachineNameDataSet()
         FillPage(vwMachineByMachineNameSet, startRow, maxRows)
         dataSet.Merge(vwMachineByMachineNameSet)
-        Return 0
+        Return vwMachineByMachineNameSet.Tables(0).Rows.Count
     End Function
 
     ' -----------------------------------------------------------------
@@ -302,18 +304,20 @@ Private m_TopRowCount As Int32
 
         ' Reuses the name held in the cached fill parameter. This throws ArgumentException if
         ' no fill parameter array has been created yet.
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If (Not (fillDataParameters) Is Nothing AndAlso Not (fillDataParameters(0).Value) Is Nothing) Then
             Fill(dataSet, fillDataParameters(0).Value.ToString)
         Else
             Throw New ArgumentException()
         End If
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
 
     End Function
 
     ' -----------------------------------------------------------------
     Public Overridable Function FillPage(ByVal dataSet As vwMachineByMachineNameDataSet, ByVal startRow As Int32, ByVal maxRows As Int32) As Integer Implements IvwMachineByMachineNameDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
         If (Not (fillDataParameters) Is Nothing AndAlso Not (fillDataParameters(0).Value) Is Nothing) Then
             FillPage(dataSet, fillDataParameters(0).Value.ToString, startRow, maxRows)
@@ -321,7 +325,7 @@ Private m_TopRowCount As Int32
             Throw New ArgumentException()
         End If
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
 
     End Function
 

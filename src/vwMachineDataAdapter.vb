@@ -211,6 +211,7 @@ Public Class vwMachineDataAdapter
 
 	''' <summary>Fills the DataSet</summary>
 	Public Overridable Overloads Function Fill(ByVal dataSet As vwMachineDataSet, ByVal active As Boolean) As Integer Implements IvwMachineDataAdapter.Fill
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		Initialize()
 		Me.vwMachineSet = dataSet
 		SetFillParameters(active)
@@ -224,10 +225,11 @@ Public Class vwMachineDataAdapter
 		Finally
 			Cleanup()
 		End Try
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 	Public Overridable Overloads Function FillPage(ByVal dataSet As vwMachineDataSet, ByVal active As Boolean, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwMachineDataAdapter.FillPage
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		Initialize()
 		Me.vwMachineSet = dataSet
 		SetFillParameters(active)
@@ -241,7 +243,7 @@ Public Class vwMachineDataAdapter
 		Finally
 			Cleanup()
 		End Try
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 	'Function to return number of records found using same sql but doing 
@@ -294,7 +296,7 @@ Public Class vwMachineDataAdapter
 			Me.vwMachineSet = New vwMachineDataSet()
 			Me.Fill(Me.vwMachineSet)
 			dataSet.Merge(Me.vwMachineSet)
-			Return 0
+			Return vwMachineSet.Tables(0).Rows.Count
 		End If
 	End Function
 
@@ -308,26 +310,28 @@ Public Class vwMachineDataAdapter
 			Me.vwMachineSet = New vwMachineDataSet()
 			Me.FillPage(Me.vwMachineSet, startRow, maxRows)
 			dataSet.Merge(Me.vwMachineSet)
-			Return 0
+			Return vwMachineSet.Tables(0).Rows.Count
 		End If
 	End Function
 
 	Public Overridable Overloads Function Fill(ByVal dataSet As vwMachineDataSet) As Integer Implements IvwMachineDataAdapter.Fill
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		If Not (Me.fillDataParameters Is Nothing) AndAlso Not (Me.fillDataParameters(0).Value Is Nothing) Then
 			Me.Fill(dataSet, Boolean.Parse(Me.fillDataParameters(0).Value.ToString()))
 		Else
 			Throw New ArgumentException()
 		End If
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 	Public Overridable Overloads Function FillPage(ByVal dataSet As vwMachineDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwMachineDataAdapter.FillPage
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		If Not (Me.fillDataParameters Is Nothing) AndAlso Not (Me.fillDataParameters(0).Value Is Nothing) Then
 			Me.FillPage(dataSet, Boolean.Parse(Me.fillDataParameters(0).Value.ToString()), startRow, maxRows)
 		Else
 			Throw New ArgumentException()
 		End If
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 	''' <summary>Execute method that contains the logic to get one page of data</summary>

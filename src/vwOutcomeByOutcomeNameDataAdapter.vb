@@ -156,9 +156,10 @@ Private Sub SetFillParameters(ByVal strOutcomeName as String)
 End Sub
 
 ''' <summary>
-''' Always returns 0, not the number of rows filled. startRow 0 with maxRows -1 means no paging.
+''' Returns the number of rows filled. startRow 0 with maxRows -1 means no paging.
 ''' </summary>
 Public Overridable Function Fill(ByVal dataSet As vwOutcomeByOutcomeNameDataSet, ByVal strOutcomeName as String) As Integer Implements IvwOutcomeByOutcomeNameDataAdapter.Fill
+	Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 	Initialize()
 	vwOutcomeByOutcomeNameSet = dataSet
 
@@ -173,10 +174,11 @@ Public Overridable Function Fill(ByVal dataSet As vwOutcomeByOutcomeNameDataSet,
 		Cleanup()
 	End Try
 
-	Return 0
+	Return dataSet.Tables(0).Rows.Count - rowsBefore
 End Function
 
 Public Overloads Overridable Function FillPage(ByVal dataSet As vwOutcomeByOutcomeNameDataSet, ByVal strOutcomeName as String, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwOutcomeByOutcomeNameDataAdapter.FillPage
+	Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 	Initialize()
 	vwOutcomeByOutcomeNameSet = dataSet
 
@@ -191,7 +193,7 @@ Public Overloads Overridable Function FillPage(ByVal dataSet As vwOutcomeByOutco
 		Cleanup()
 	End Try
 
-	Return 0
+	Return dataSet.Tables(0).Rows.Count - rowsBefore
 End Function
 
 ''' <summary>
@@ -249,7 +251,7 @@ End Function
 ' IDataAdapter interface. Call the typed version of Fill.
 Public Overridable Function Fill(ByVal dataSet As DataSet) As Integer Implements IDataAdapter.Fill, IvwOutcomeByOutcomeNameDataAdapter.Fill
 	' A typed set is filled in place. Any other DataSet gets a temporary typed set that is
-	' then merged into it. Both paths return 0.
+	' then merged into it. Both paths return the rows added.
 	vwOutcomeByOutcomeNameSet = TryCast(dataSet, vwOutcomeByOutcomeNameDataSet)
 
 	If vwOutcomeByOutcomeNameSet IsNot Nothing Then
@@ -258,7 +260,7 @@ Public Overridable Function Fill(ByVal dataSet As DataSet) As Integer Implements
 			vwOutcomeByOutcomeNameSet = New vwOutcomeByOutcomeNameDataSet()
 			Fill(vwOutcomeByOutcomeNameSet)
 			dataSet.Merge(vwOutcomeByOutcomeNameSet)
-			Return 0
+			Return vwOutcomeByOutcomeNameSet.Tables(0).Rows.Count
 
 	End If
 End Function
@@ -272,7 +274,7 @@ Public Overloads Overridable Function FillPage(ByVal dataSet As DataSet, ByVal s
 			vwOutcomeByOutcomeNameSet = New vwOutcomeByOutcomeNameDataSet()
 			FillPage(vwOutcomeByOutcomeNameSet, startRow, maxRows)
 			dataSet.Merge(vwOutcomeByOutcomeNameSet)
-			Return 0
+			Return vwOutcomeByOutcomeNameSet.Tables(0).Rows.Count
 
 	End If
 End Function
@@ -282,21 +284,23 @@ End Function
 ''' parameter array exists yet, and a Nothing value fails on ToString.
 ''' </summary>
 Public Overridable Function Fill(ByVal dataSet As vwOutcomeByOutcomeNameDataSet) As Integer Implements IvwOutcomeByOutcomeNameDataAdapter.Fill
+	Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 	If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
 		Fill(dataSet, fillDataParameters(0).Value.ToString())
 	Else
 		Throw (New ArgumentException())
 	End If
-	return 0
+	Return dataSet.Tables(0).Rows.Count - rowsBefore
 End Function
 
 Public Overloads Overridable Function FillPage(ByVal dataSet As vwOutcomeByOutcomeNameDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwOutcomeByOutcomeNameDataAdapter.FillPage
+	Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 	If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
 		FillPage(dataSet, fillDataParameters(0).Value.ToString(), startRow, maxRows)
 	Else
 		Throw (New ArgumentException())
 	End If
-	return 0
+	Return dataSet.Tables(0).Rows.Count - rowsBefore
 End Function
 
 ''' <summary>

@@ -215,10 +215,11 @@ Public Class vwOutcomeDataAdapter
 
 		''' <summary>
 		''' The query binds AV8boolIsA, not the fill parameter. The order strings are rebuilt here
-		''' so that changes to Order after construction take effect. The return value is always 0,
-		''' not a row count.
+		''' so that changes to Order after construction take effect. The return value is the
+		''' number of rows added.
 		''' </summary>
 		Public Overridable Function Fill(ByVal dataSet As vwOutcomeDataSet, ByVal boolIsActive As Boolean) As Integer Implements IvwOutcomeDataAdapter.Fill
+			Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 			Dim returnValue As Integer
 			Initialize()
 			vwOutcomeSet = dataSet
@@ -234,11 +235,12 @@ Public Class vwOutcomeDataAdapter
 				' Disposes the DataStore even when the query throws.
 				Cleanup()
 			End Try
-			returnValue = 0
+			returnValue = dataSet.Tables(0).Rows.Count - rowsBefore
 			Return returnValue
 		End Function
 
 		Public Overridable Function FillPage(ByVal dataSet As vwOutcomeDataSet, ByVal boolIsActive As Boolean, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwOutcomeDataAdapter.FillPage
+			Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 			Dim returnValue As Integer
 			Initialize()
 			vwOutcomeSet = dataSet
@@ -251,7 +253,7 @@ Public Class vwOutcomeDataAdapter
 			Finally
 				Cleanup()
 			End Try
-			returnValue = 0
+			returnValue = dataSet.Tables(0).Rows.Count - rowsBefore
 			Return returnValue
 		End Function
 
@@ -312,7 +314,7 @@ Public Class vwOutcomeDataAdapter
 	    		returnValue = Fill(vwOutcomeSet)
 	    	Else
 	    		vwOutcomeSet = New vwOutcomeDataSet()
-				Fill(vwOutcomeSet)
+				returnValue = Fill(vwOutcomeSet)
 	    		dataSet.Merge(vwOutcomeSet)
 	    	End If
 	    	return returnValue
@@ -326,7 +328,7 @@ Public Class vwOutcomeDataAdapter
 	    		returnValue = FillPage(vwOutcomeSet, startRow, maxRows)
 	    	Else
 	    		vwOutcomeSet = New vwOutcomeDataSet()
-				FillPage(vwOutcomeSet, startRow, maxRows)
+				returnValue = FillPage(vwOutcomeSet, startRow, maxRows)
 	    		dataSet.Merge(vwOutcomeSet)
 	    	End If
 	    	return returnValue
@@ -338,7 +340,7 @@ Public Class vwOutcomeDataAdapter
 	        ' Reuses the flag stored by an earlier fill or count. Without one it throws
 	        ' ArgumentException.
 	        If Not (fillDataParameters Is Nothing) AndAlso Not (fillDataParameters(0).Value Is Nothing) Then
-				Fill(dataSet, Boolean.Parse(fillDataParameters(0).Value.ToString()))
+				returnValue = Fill(dataSet, Boolean.Parse(fillDataParameters(0).Value.ToString()))
 			Else 
 				Throw New ArgumentException()
 			End If
@@ -348,7 +350,7 @@ Public Class vwOutcomeDataAdapter
 		Public Overridable Function FillPage(ByVal dataSet As vwOutcomeDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwOutcomeDataAdapter.FillPage
 	    	Dim returnValue As Integer
 	        If Not (fillDataParameters Is Nothing) AndAlso Not (fillDataParameters(0).Value Is Nothing) Then
-				FillPage(dataSet, Boolean.Parse(fillDataParameters(0).Value.ToString()), startRow, maxRows)
+				returnValue = FillPage(dataSet, Boolean.Parse(fillDataParameters(0).Value.ToString()), startRow, maxRows)
 			Else 
 				Throw New ArgumentException()
 			End If

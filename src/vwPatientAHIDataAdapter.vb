@@ -236,13 +236,14 @@ ByVal longPatientID As Long)
 #Region "IDbDataAdapter Implementation"
 #Region "Methods"
     ''' <summary>
-    ''' Loads all matching rows for the patient. It returns 0 no matter how many rows were loaded.
+    ''' Loads all matching rows for the patient. It returns the number of rows loaded.
     ''' </summary>
     Public Overridable Overloads Function Fill( _
         ByVal dataSet As vwPatientAHIDataSet, _
         ByVal longPatientID As Long) As Integer Implements IvwPatientAHIDataAdapter.Fill
 
 ' Resets the per-call state and picks up a thread transaction before the query is built.
+Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 Initialize()
 
         ' Set the DataSet to be filled
@@ -264,18 +265,19 @@ Initialize()
             Cleanup()
         End Try
         ' Fill with the parameters
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     ''' <summary>
     ''' startRow is the zero-based number of rows to skip in the current sort order, and maxRows is
-    ''' the page size. It returns 0 no matter how many rows were loaded.
+    ''' the page size. It returns the number of rows loaded.
     ''' </summary>
     Public Overridable Overloads Function FillPage( _
         ByVal dataSet As vwPatientAHIDataSet, _
         ByVal longPatientID As Long, _
         ByVal startRow As Integer, _
         ByVal maxRows As Integer) As Integer Implements IvwPatientAHIDataAdapter.FillPage
+Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
 Initialize()
 
@@ -294,7 +296,7 @@ Initialize()
             Cleanup()
         End Try
         ' Fill with the parameters
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     ''' <summary>
@@ -365,7 +367,7 @@ Initialize()
             Me.vwPatientAHISet = New vwPatientAHIDataSet
             Me.Fill(vwPatientAHISet)
             dataSet.Merge(vwPatientAHISet)
-            Return 0
+            Return vwPatientAHISet.Tables(0).Rows.Count
         End If
     End Function
 
@@ -378,7 +380,7 @@ Initialize()
             Me.vwPatientAHISet = New vwPatientAHIDataSet
             FillPage(vwPatientAHISet, startRow, maxRows)
             dataSet.Merge(vwPatientAHISet)
-            Return 0
+            Return vwPatientAHISet.Tables(0).Rows.Count
         End If
     End Function
 
@@ -387,13 +389,14 @@ Initialize()
     ''' into a Long through ToString and Long.Parse.
     ''' </summary>
     Public Overridable Overloads Function Fill(ByVal dataSet As vwPatientAHIDataSet) As Integer Implements IvwPatientAHIDataAdapter.Fill
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If fillDataParameters Is Nothing OrElse fillDataParameters(0).Value Is Nothing Then
             'throw exception - parameters set has not been define
             Throw New ArgumentException
         Else
             Fill(dataSet, Long.Parse(fillDataParameters(0).Value.ToString()))
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     ''' <summary>
@@ -401,13 +404,14 @@ Initialize()
     ''' parameter.
     ''' </summary>
     Public Overridable Overloads Function FillPage(ByVal dataSet As vwPatientAHIDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwPatientAHIDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If fillDataParameters Is Nothing OrElse fillDataParameters(0).Value Is Nothing Then
             'throw exception - parameters set has not been define
             Throw New ArgumentException
         Else
             FillPage(dataSet, Long.Parse(fillDataParameters(0).Value.ToString()), startRow, maxRows)
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 #End Region
 #End Region

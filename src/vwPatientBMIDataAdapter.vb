@@ -235,6 +235,7 @@ Public Class vwPatientBMIDataAdapter
     '''</summary>
     Public Overridable Function Fill(ByVal dataSet As vwPatientBMIDataSet, ByVal longPatientID As Long) As Integer Implements IvwPatientBMIDataAdapter.Fill
         ' Initialize sets AV8longPat to 0, so the patient ID has to be assigned after it.
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Me.Initialize()
         Me.vwPatientBMISet = dataSet
         SetFillParameters(longPatientID)
@@ -251,14 +252,15 @@ Public Class vwPatientBMIDataAdapter
             ' Runs even when the query throws, so the data store is always released.
             Me.Cleanup()
         End Try
-        ' Always returns 0, whatever number of rows was loaded.
-        Return 0
+        ' Returns the number of rows loaded.
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     '''<summary>
     ''' Generated from procedure
     '''</summary>
     Public Overridable Function FillPage(ByVal dataSet As vwPatientBMIDataSet, ByVal longPatientID As Long, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwPatientBMIDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Me.Initialize()
         Me.vwPatientBMISet = dataSet
         SetFillParameters(longPatientID)
@@ -271,7 +273,7 @@ Public Class vwPatientBMIDataAdapter
         Finally
             Me.Cleanup()
         End Try
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     ''' <summary>
@@ -327,7 +329,7 @@ Public Class vwPatientBMIDataAdapter
             vwPatientBMISet = New vwPatientBMIDataSet
             Fill(vwPatientBMISet)
             dataSet.Merge(vwPatientBMISet)
-            Return 0
+            Return vwPatientBMISet.Tables(0).Rows.Count
         End If
     End Function
 
@@ -346,7 +348,7 @@ Public Class vwPatientBMIDataAdapter
             vwPatientBMISet = New vwPatientBMIDataSet
             FillPage(vwPatientBMISet, startRow, maxRows)
             dataSet.Merge(vwPatientBMISet)
-            Return 0
+            Return vwPatientBMISet.Tables(0).Rows.Count
         End If
     End Function
 
@@ -356,24 +358,26 @@ Public Class vwPatientBMIDataAdapter
     Public Overridable Function Fill(ByVal dataSet As vwPatientBMIDataSet) As Integer Implements IvwPatientBMIDataAdapter.Fill
         ' Reuses the patient ID held in the first fill parameter, and throws ArgumentException if
         ' none exists yet.
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If Not (fillDataParameters Is Nothing) AndAlso Not (fillDataParameters(0).Value Is Nothing) Then
             Fill(dataSet, Long.Parse(fillDataParameters(0).Value.ToString))
         Else
             Throw New System.ArgumentException()
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     '''<summary>
     ''' Generated from procedure
     '''</summary>
     Public Overridable Function FillPage(ByVal dataSet As vwPatientBMIDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwPatientBMIDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If Not (fillDataParameters Is Nothing) AndAlso Not (fillDataParameters(0).Value Is Nothing) Then
             FillPage(dataSet, Long.Parse(fillDataParameters(0).Value.ToString), startRow, maxRows)
         Else
             Throw New System.ArgumentException()
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Sub executePrivate(ByVal startRow As Int32, ByVal maxRows As Int32)

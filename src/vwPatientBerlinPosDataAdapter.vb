@@ -158,6 +158,7 @@ Public Class vwPatientBerlinPosDataAdapter
     ' Fill Method of the DataAdapter, calls the select statement of the handled tables, 
     ' loads the datas to the corresponding DataSet and returns the number of the selected rows
     Public Overridable Function Fill(ByVal dataSet As vwPatientBerlinPosDataSet, ByVal longPatientID As Int64) As Integer Implements IvwPatientBerlinPosDataAdapter.Fill
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Initialize()
 
         Me.vwPatientBerlinPosSet = dataSet
@@ -176,11 +177,12 @@ Public Class vwPatientBerlinPosDataAdapter
             Cleanup()
         End Try
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
 
     End Function
 
     Public Overridable Function FillPage(ByVal dataSet As vwPatientBerlinPosDataSet, ByVal longPatientID As Int64, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwPatientBerlinPosDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Initialize()
 
         Me.vwPatientBerlinPosSet = dataSet
@@ -199,7 +201,7 @@ Public Class vwPatientBerlinPosDataAdapter
             Cleanup()
         End Try
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
 
     End Function
 
@@ -253,7 +255,7 @@ Public Class vwPatientBerlinPosDataAdapter
             Me.vwPatientBerlinPosSet = New vwPatientBerlinPosDataSet
             Fill(Me.vwPatientBerlinPosSet)
             dataSet.Merge(Me.vwPatientBerlinPosSet)
-            Return 0
+            Return vwPatientBerlinPosSet.Tables(0).Rows.Count
         End If
 
     End Function
@@ -266,26 +268,28 @@ Public Class vwPatientBerlinPosDataAdapter
             Me.vwPatientBerlinPosSet = New vwPatientBerlinPosDataSet
             FillPage(Me.vwPatientBerlinPosSet, startRow, maxRows)
             dataSet.Merge(Me.vwPatientBerlinPosSet)
-            Return 0
+            Return vwPatientBerlinPosSet.Tables(0).Rows.Count
         End If
     End Function
 
     Public Overridable Function Fill(ByVal dataSet As vwPatientBerlinPosDataSet) As Integer Implements IvwPatientBerlinPosDataAdapter.Fill
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
             Fill(dataSet, Int64.Parse(Me.fillDataParameters(0).Value.ToString))
         Else
             Throw New ArgumentException
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Function FillPage(ByVal dataSet As vwPatientBerlinPosDataSet, ByVal startRow As Int32, ByVal maxRows As Int32) As Int32 Implements IvwPatientBerlinPosDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
             FillPage(dataSet, Int64.Parse(Me.fillDataParameters(0).Value.ToString), startRow, maxRows)
         Else
             Throw New ArgumentException
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
 #End Region

@@ -183,6 +183,7 @@ Public Class vwPatientDataAdapter
 
         ' Initialize clears the AV fields and may pick up the thread's transaction, so it must run
         ' before the search terms are stored.
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Initialize()
         Me.vwPatientSet = dataSet
         ' The terms are kept so the Fill and FillPage overloads without search terms can replay
@@ -208,12 +209,13 @@ Public Class vwPatientDataAdapter
             Me.Cleanup()
         End Try
 
-        ' This is always 0, not the number of rows loaded. GetRecordCount gives the match count.
-        Return 0
+        ' This is the number of rows loaded. GetRecordCount gives the match count.
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
 
     End Function
 
     Public Overridable Function FillPage(ByVal dataSet As vwPatientDataSet, ByVal strFirstName As String, ByVal strLastName As String, ByVal strStage As String, ByVal strOutcome As String, ByVal strSite As String, ByVal blnPatientIsActive As Boolean, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwPatientDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
         Initialize()
         Me.vwPatientSet = dataSet
@@ -236,7 +238,7 @@ Public Class vwPatientDataAdapter
             Me.Cleanup()
         End Try
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
 
     End Function
 
@@ -337,7 +339,7 @@ Public Class vwPatientDataAdapter
         Fill(vwPatientSet)
         dataSet.Merge(vwPatientSet)
 
-        Return 0
+        Return vwPatientSet.Tables(0).Rows.Count
 
     End Function
 
@@ -355,11 +357,12 @@ Public Class vwPatientDataAdapter
         FillPage(vwPatientSet, startRow, maxRows)
         dataSet.Merge(vwPatientSet)
 
-        Return 0
+        Return vwPatientSet.Tables(0).Rows.Count
 
     End Function
 
     Public Overridable Function Fill(ByVal dataSet As vwPatientDataSet) As Integer Implements IvwPatientDataAdapter.Fill
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
         If (Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing) Then
             ' Values are read back as strings, and the flag round-trips through "True" or "False"
@@ -371,11 +374,12 @@ Public Class vwPatientDataAdapter
             Throw New ArgumentException()
         End If
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
 
     End Function
 
     Public Overridable Function FillPage(ByVal dataSet As vwPatientDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwPatientDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
 
         If (Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing) Then
@@ -384,7 +388,7 @@ Public Class vwPatientDataAdapter
             Throw New ArgumentException()
         End If
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
 
     End Function
 

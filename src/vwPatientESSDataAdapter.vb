@@ -249,6 +249,7 @@ End Sub
 
 '1. Fill
 Overridable Overloads Function Fill(ByVal dataSet As vwPatientESSDataSet, ByVal longPatientID As Long) As Integer Implements IvwPatientESSDataAdapter.Fill
+Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 Initialize()
 Me.vwPatientESSSet = dataSet
 SetFillParameters(longPatientID)
@@ -262,12 +263,13 @@ Me.executePrivate(0, -1)
 Finally
 Me.Cleanup()
 End Try
-' Returns 0 no matter how many rows were added.
-Return 0
+' Returns the number of rows added.
+Return dataSet.Tables(0).Rows.Count - rowsBefore
 End Function 
 
 '2. FillPage
 Overridable Overloads Function FillPage(ByVal dataSet As vwPatientESSDataSet, ByVal longPatientID As Long, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwPatientESSDataAdapter.FillPage
+Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 Initialize()
 Me.vwPatientESSSet = dataSet
 SetFillParameters(longPatientID)
@@ -279,7 +281,7 @@ Me.executePrivate(startRow, MaxRows)
 Finally
 Cleanup()
 End Try
-Return 0
+Return dataSet.Tables(0).Rows.Count - rowsBefore
 End Function
 
 #End Region 'Fill datasets by adhoc queries
@@ -351,7 +353,7 @@ Else
 vwPatientESSSet = New DeKlaritPatientTracking.vwPatientESSDataSet
 Fill(vwPatientESSSet)
 dataSet.Merge(vwPatientESSSet)
-Return 0
+Return vwPatientESSSet.Tables(0).Rows.Count
 End If
 End Function 
 
@@ -363,11 +365,12 @@ Else
 vwPatientESSSet = New DeKlaritPatientTracking.vwPatientESSDataSet
 FillPage(vwPatientESSSet, startRow, maxRows)
 dataSet.Merge(vwPatientESSSet)
-Return 0
+Return vwPatientESSSet.Tables(0).Rows.Count
 End If
 End Function 
 
 Overridable Overloads Function Fill(ByVal dataSet As vwPatientESSDataSet) As Integer Implements IvwPatientESSDataAdapter.Fill
+Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
 ' Reuses the patient ID held in the fill parameters. If those parameters were
 ' never created, ArgumentException is thrown.
@@ -376,18 +379,19 @@ Fill(dataSet, Long.Parse(fillDataParameters(0).Value.ToString()))
 Else
 Throw New ArgumentException()
 End If
-Return 0
+Return dataSet.Tables(0).Rows.Count - rowsBefore
 
 End Function 
 
 Overridable Overloads Function FillPage(ByVal dataSet As vwPatientESSDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwPatientESSDataAdapter.FillPage
+Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
 FillPage(dataSet, Long.Parse(fillDataParameters(0).Value.ToString()), startRow, maxRows)
 
 Else
 Throw New ArgumentException()
 End If
-Return 0
+Return dataSet.Tables(0).Rows.Count - rowsBefore
 
 End Function 
 

@@ -226,6 +226,7 @@ Public Class vwPatientLostEquipmentDataAdapter
 
         ' strongly typed Fill method. used by stored procs and other DA's
         Public Overridable Function Fill(ByVal dataSet As vwPatientLostEquipmentDataSet, ByVal dCurrentDate As Date) As Integer Implements IvwPatientLostEquipmentDataAdapter.Fill
+            Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
             Initialize()
             vwPatientLostEquipmentSet=dataSet
             SetFillParameters(dCurrentDate)
@@ -238,12 +239,13 @@ Public Class vwPatientLostEquipmentDataAdapter
             Finally
                 Cleanup()
             End Try
-            ' Always 0, whatever number of rows was loaded.
-            Return 0
+            ' The number of rows loaded.
+            Return dataSet.Tables(0).Rows.Count - rowsBefore
         End Function
 
         ' strongly typed Fill method. used by stored procs and other DA's
         Public Overridable Function FillPage(ByVal dataSet As vwPatientLostEquipmentDataSet, ByVal dCurrentDate As Date, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwPatientLostEquipmentDataAdapter.FillPage
+            Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
             Initialize()
             vwPatientLostEquipmentSet=dataSet
             SetFillParameters(dCurrentDate)
@@ -255,7 +257,7 @@ Public Class vwPatientLostEquipmentDataAdapter
             Finally
                 Cleanup()
             End Try
-            Return 0
+            Return dataSet.Tables(0).Rows.Count - rowsBefore
         End Function
 
         'this method is used to make a select count(*) statement on the main data reader to get the
@@ -309,7 +311,7 @@ Public Class vwPatientLostEquipmentDataAdapter
                 vwPatientLostEquipmentSet =  new vwPatientLostEquipmentDataSet()
                 Fill(vwPatientLostEquipmentSet)
                 dataSet.Merge(vwPatientLostEquipmentSet)
-                Return 0
+                Return vwPatientLostEquipmentSet.Tables(0).Rows.Count
             Else
                 Return Fill(vwPatientLostEquipmentSet)
             End If
@@ -322,7 +324,7 @@ Public Class vwPatientLostEquipmentDataAdapter
                 vwPatientLostEquipmentSet =  new vwPatientLostEquipmentDataSet()
                 FillPage(vwPatientLostEquipmentSet, startRow, maxRows)
                 dataSet.Merge(vwPatientLostEquipmentSet)
-                Return 0
+                Return vwPatientLostEquipmentSet.Tables(0).Rows.Count
             Else
                 Return FillPage(vwPatientLostEquipmentSet, startRow, maxRows)
             End If
@@ -330,6 +332,7 @@ Public Class vwPatientLostEquipmentDataAdapter
 
         ' strongly typed Fill method. used by objects
         Public Overridable Function Fill(ByVal dataSet As vwPatientLostEquipmentDataSet ) As Integer Implements IvwPatientLostEquipmentDataAdapter.Fill
+            Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
             If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
                 ' Reuses the date held in the fill parameters, round-tripped through its string
                 ' form and parsed with the current culture; if no date-taking call has built the
@@ -338,17 +341,18 @@ Public Class vwPatientLostEquipmentDataAdapter
             Else
                 Throw New ArgumentException()
             End If
-            Return 0
+            Return dataSet.Tables(0).Rows.Count - rowsBefore
         End Function
 
         ' strongly typed Fill page method. used by objects
         Public Overridable Function FillPage(ByVal dataSet As vwPatientLostEquipmentDataSet, ByVal startRow as Integer, ByVal maxRows as Integer) As Integer Implements IvwPatientLostEquipmentDataAdapter.FillPage
+            Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
             If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
                 FillPage(dataSet, Date.Parse(fillDataParameters(0).Value.ToString), startRow, maxRows)
             Else
                 Throw New ArgumentException()
             End If
-            Return 0
+            Return dataSet.Tables(0).Rows.Count - rowsBefore
         End Function
 
     ' used for paging during the first select 

@@ -266,6 +266,7 @@ Public Class vwPatientStageByPatientIDDataAdapter
         '****************************************************
         ' Start with initialization
         '****************************************************
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Initialize()
 
         '****************************************************
@@ -292,7 +293,7 @@ Public Class vwPatientStageByPatientIDDataAdapter
             Cleanup()
         End Try
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
 
     End Function
 
@@ -397,13 +398,14 @@ Public Class vwPatientStageByPatientIDDataAdapter
             Me.vwPatientStageByPatientIDSet = New vwPatientStageByPatientIDDataSet
             FillPage(Me.vwPatientStageByPatientIDSet, startRow, maxRows)
             dataSet.Merge(Me.vwPatientStageByPatientIDSet)
-            Return 0
+            Return vwPatientStageByPatientIDSet.Tables(0).Rows.Count
 
         End If
 
     End Function
 
     Public Overridable Function Fill(ByVal dataSet As vwPatientStageByPatientIDDataSet) As Integer Implements IvwPatientStageByPatientIDDataAdapter.Fill
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
         If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
             Return Fill(dataSet, Int32.Parse(fillDataParameters(0).Value.ToString()))
@@ -411,11 +413,12 @@ Public Class vwPatientStageByPatientIDDataAdapter
             Throw New ArgumentException()
         End If
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
 
     End Function
 
     Public Overridable Function FillPage(ByVal dataSet As vwPatientStageByPatientIDDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwPatientStageByPatientIDDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
         If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
             FillPage(dataSet, Int32.Parse(fillDataParameters(0).Value.ToString()), startRow, maxRows)
@@ -423,7 +426,7 @@ Public Class vwPatientStageByPatientIDDataAdapter
             Throw New ArgumentException()
         End If
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
 
     End Function
 

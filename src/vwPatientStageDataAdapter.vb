@@ -47,6 +47,7 @@ Public Class vwPatientStageDataAdapter
     ''' Loads maxRows rows after the first startRow ones; maxRows below 0 loads every row.
     ''' </summary>
     Public Overridable Function FillPage(ByVal dataSet As vwPatientStageDataSet, ByVal strFirstName As String, ByVal strLastName As String, ByVal strSite As String, ByVal blnPatientIsActive As Boolean, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwPatientStageDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         fillArguments = New Object() {strFirstName, strLastName, strSite, blnPatientIsActive}
         Dim whereString As String = " WHERE " & filterString & Conditions
         Dim scmdbuf As String
@@ -77,7 +78,7 @@ Public Class vwPatientStageDataAdapter
         Finally
             dsDefault.Dispose()
         End Try
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Function GetRecordCount(ByVal strFirstName As String, ByVal strLastName As String, ByVal strSite As String, ByVal blnPatientIsActive As Boolean) As Integer Implements IvwPatientStageDataAdapter.GetRecordCount
@@ -117,7 +118,7 @@ Public Class vwPatientStageDataAdapter
         vwPatientStageSet = New vwPatientStageDataSet()
         FillPage(vwPatientStageSet, startRow, maxRows)
         dataSet.Merge(vwPatientStageSet)
-        Return 0
+        Return vwPatientStageSet.Tables(0).Rows.Count
     End Function
 
     ''' <summary>

@@ -321,6 +321,7 @@ Public Class vwPatientTherapyInfoDataAdapter
     End Sub
 
     Public Overridable Overloads Function Fill(ByVal dataSet As vwPatientTherapyInfoDataSet, ByVal longPatientID As Int64) As Integer Implements IvwPatientTherapyInfoDataAdapter.Fill
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Initialize()
         vwPatientTherapyInfoSet = dataSet
         SetFillParameters(longPatientID)
@@ -337,11 +338,12 @@ Public Class vwPatientTherapyInfoDataAdapter
         Finally
             Cleanup()
         End Try
-        ' Always returns 0, not the number of rows loaded.
-        Return 0
+        ' Returns the number of rows loaded.
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Overloads Function FillPage(ByVal dataSet As vwPatientTherapyInfoDataSet, ByVal longPatientID As Int64, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwPatientTherapyInfoDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Initialize()
         vwPatientTherapyInfoSet = dataSet
         SetFillParameters(longPatientID)
@@ -356,7 +358,7 @@ Public Class vwPatientTherapyInfoDataAdapter
         Finally
             Cleanup()
         End Try
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     ''' <summary>
@@ -412,7 +414,7 @@ Public Class vwPatientTherapyInfoDataAdapter
             Fill(vwPatientTherapyInfoSet)
 
             dataSet.Merge(vwPatientTherapyInfoSet)
-            Return 0
+            Return vwPatientTherapyInfoSet.Tables(0).Rows.Count
         End If
     End Function
 
@@ -425,7 +427,7 @@ Public Class vwPatientTherapyInfoDataAdapter
             FillPage(vwPatientTherapyInfoSet, startRow, maxRows)
 
             dataSet.Merge(vwPatientTherapyInfoSet)
-            Return 0
+            Return vwPatientTherapyInfoSet.Tables(0).Rows.Count
         End If
     End Function
 
@@ -435,13 +437,14 @@ Public Class vwPatientTherapyInfoDataAdapter
     ''' GetFillParameters call.
     ''' </summary>
     Public Overridable Overloads Function Fill(ByVal dataSet As vwPatientTherapyInfoDataSet) As Integer Implements IvwPatientTherapyInfoDataAdapter.Fill
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If Not Me.fillDataParameters Is Nothing AndAlso Not Me.fillDataParameters(0).Value Is Nothing Then
             Fill(dataSet, Int64.Parse(Me.fillDataParameters(0).Value.ToString))
         Else
             Throw New ArgumentException
         End If
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     ''' <summary>
@@ -449,13 +452,14 @@ Public Class vwPatientTherapyInfoDataAdapter
     ''' ArgumentException is thrown if there is none.
     ''' </summary>
     Public Overridable Overloads Function FillPage(ByVal dataSet As vwPatientTherapyInfoDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwPatientTherapyInfoDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If Not Me.fillDataParameters Is Nothing AndAlso Not Me.fillDataParameters(0).Value Is Nothing Then
             FillPage(dataSet, Int64.Parse(Me.fillDataParameters(0).Value.ToString), startRow, maxRows)
         Else
             Throw New ArgumentException
         End If
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
 #End Region

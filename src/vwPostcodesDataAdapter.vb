@@ -148,10 +148,11 @@ Public Class vwPostcodesDataAdapter
 	End Sub
 
 	''' <summary>
-	''' Loads every postcode whose number starts with strPostcodeNumber into dataSet. It always
-	''' returns 0, whatever was loaded.
+	''' Loads every postcode whose number starts with strPostcodeNumber into dataSet. It
+	''' returns the number of rows loaded.
 	''' </summary>
 	Overridable Public Function Fill(dataSet As vwPostcodesDataSet, strPostcodeNumber As String) As Integer Implements IvwPostcodesDataAdapter.Fill
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		Initialize()
 		Me.vwPostcodesSet = dataSet
 		SetFillParameters(strPostcodeNumber)
@@ -165,10 +166,11 @@ Public Class vwPostcodesDataAdapter
 		Finally
 			Cleanup()
 		End Try
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 	
 	Overridable Public Function FillPage(dataSet As vwPostcodesDataSet, strPostcodeNumber As String, startRow As Integer, maxRows As Integer) As Integer Implements IvwPostcodesDataAdapter.FillPage
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		Initialize()
 		Me.vwPostcodesSet = dataSet
 		SetFillParameters(strPostcodeNumber)
@@ -180,7 +182,7 @@ Public Class vwPostcodesDataAdapter
      	Finally
 	        Cleanup()
         End Try
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 	Overridable Public Function GetRecordCount(strPostcodeNumber As String) As Integer Implements IvwPostcodesDataAdapter.GetRecordCount
@@ -234,7 +236,7 @@ Public Class vwPostcodesDataAdapter
 			vwPostcodesSet = new vwPostcodesDataSet()
 			Fill(vwPostcodesSet)
 			dataSet.Merge(vwPostcodesSet)
-			Return 0
+			Return vwPostcodesSet.Tables(0).Rows.Count
 		else
 			Return Fill(vwPostcodesSet)
 		End If
@@ -246,7 +248,7 @@ Public Class vwPostcodesDataAdapter
 			Me.vwPostcodesSet = new vwPostcodesDataSet()
 			FillPage(Me.vwPostcodesSet, startRow, maxRows)
 			dataSet.Merge(Me.vwPostcodesSet)
-			Return 0
+			Return vwPostcodesSet.Tables(0).Rows.Count
 		else
 			Return FillPage(Me.vwPostcodesSet, startRow, maxRows)
 		End If
@@ -259,6 +261,7 @@ Public Class vwPostcodesDataAdapter
 	''' prefix has been supplied yet.
 	''' </summary>
 	Overridable Public Function Fill(dataSet As vwPostcodesDataSet) As Integer Implements IvwPostcodesDataAdapter.Fill
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		Dim strPostcodeNumber As String
 		If fillDataParameters IsNot Nothing AndAlso fillDataParameters(0).Value IsNot Nothing Then
         	strPostcodeNumber = fillDataParameters(0).Value.ToString()
@@ -266,10 +269,11 @@ Public Class vwPostcodesDataAdapter
 		Else
 			Throw New System.ArgumentException
 		End If
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 	
     Overridable Public Function FillPage(ByVal dataSet As vwPostcodesDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwPostcodesDataAdapter.FillPage
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		Dim strPostcodeNumber As String
 		If fillDataParameters IsNot Nothing AndAlso fillDataParameters(0).Value IsNot Nothing Then
         	strPostcodeNumber = fillDataParameters(0).Value.ToString()
@@ -277,7 +281,7 @@ Public Class vwPostcodesDataAdapter
 		Else
 			Throw New System.ArgumentException
 		End If
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 	#Region "Internal Data and Methods"

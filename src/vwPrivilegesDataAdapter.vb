@@ -190,10 +190,11 @@ Public Class vwPrivilegesDataAdapter
     End Sub
 
     ''' <summary>
-    ''' startRow 0 with maxRows -1 means no TOP and no row limit. The return value is always 0, not
-    ''' the row count.
+    ''' startRow 0 with maxRows -1 means no TOP and no row limit. The return value is the number
+    ''' of rows added.
     ''' </summary>
     Public Overridable Function Fill(ByVal dataSet As DeKlaritPatientTracking.vwPrivilegesDataSet, ByVal strDescription As String) As Integer Implements DeKlaritPatientTracking.IvwPrivilegesDataAdapter.Fill
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Initialize()
         vwPrivilegesSet = dataSet
         SetFillParameters(strDescription)
@@ -207,10 +208,11 @@ Public Class vwPrivilegesDataAdapter
         Finally
             Cleanup()
         End Try
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Function FillPage(ByVal dataSet As DeKlaritPatientTracking.vwPrivilegesDataSet, ByVal strDescription As String, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements DeKlaritPatientTracking.IvwPrivilegesDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Initialize()
         vwPrivilegesSet = dataSet
         SetFillParameters(strDescription)
@@ -222,7 +224,7 @@ Public Class vwPrivilegesDataAdapter
         Finally
             Cleanup()
         End Try
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     ''' <summary>
@@ -286,7 +288,7 @@ Public Class vwPrivilegesDataAdapter
         vwPrivilegesSet = New vwPrivilegesDataSet()
         Fill(vwPrivilegesSet)
         dataSet.Merge(vwPrivilegesSet)
-        Return 0
+        Return vwPrivilegesSet.Tables(0).Rows.Count
     End Function
     Function IvwPrivilegesDataAdapter_Fill(ByVal dataSet As System.Data.DataSet) As Integer Implements DeKlaritPatientTracking.IvwPrivilegesDataAdapter.Fill
         Return Fill(dataSet)
@@ -300,7 +302,7 @@ Public Class vwPrivilegesDataAdapter
         vwPrivilegesSet = New vwPrivilegesDataSet()
         FillPage(vwPrivilegesSet, startRow, maxRows)
         dataSet.Merge(vwPrivilegesSet)
-        Return 0
+        Return vwPrivilegesSet.Tables(0).Rows.Count
     End Function
 
     ''' <summary>
@@ -308,21 +310,23 @@ Public Class vwPrivilegesDataAdapter
     ''' parameters exist yet.
     ''' </summary>
     Public Overridable Function Fill(ByVal dataSet As DeKlaritPatientTracking.vwPrivilegesDataSet) As Integer Implements IvwPrivilegesDataAdapter.Fill
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If Not (fillDataParameters Is Nothing) AndAlso Not (fillDataParameters(0).Value Is Nothing) Then
             Fill(dataSet, fillDataParameters(0).Value.ToString())
         Else
             Throw New ArgumentException()
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Function FillPage(ByVal dataSet As DeKlaritPatientTracking.vwPrivilegesDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwPrivilegesDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If Not (fillDataParameters Is Nothing) AndAlso Not (fillDataParameters(0).Value Is Nothing) Then
             FillPage(dataSet, fillDataParameters(0).Value.ToString(), startRow, maxRows)
         Else
             Throw New ArgumentException()
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     ''' <summary>

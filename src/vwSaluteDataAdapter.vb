@@ -170,10 +170,11 @@ Public Class vwSaluteDataAdapter
 #Region " Implementation of IvwSaluteDataAdapter"
 
     ''' <summary>
-    ''' Rows are appended to dataSet.xSalutation, and the return value is always 0 rather
-    ''' than a row count. The Finally disposes the data store even when the query throws.
+    ''' Rows are appended to dataSet.xSalutation, and the return value is the number of rows
+    ''' added. The Finally disposes the data store even when the query throws.
     ''' </summary>
     Public Overridable Function Fill(ByVal dataSet As vwSaluteDataSet, ByVal strSalute As String) As Integer Implements IvwSaluteDataAdapter.Fill
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Initialize()
         vwSaluteSet = dataSet
         SetFillParameters(strSalute)
@@ -185,7 +186,7 @@ Public Class vwSaluteDataAdapter
         Finally
             Cleanup()
         End Try
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
 
@@ -194,6 +195,7 @@ Public Class vwSaluteDataAdapter
     ''' maxRows returns all rows from startRow 0.
     ''' </summary>
     Public Overridable Function FillPage(ByVal dataSet As vwSaluteDataSet, ByVal strSalute As String, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwSaluteDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Initialize()
         vwSaluteSet = dataSet
         SetFillParameters(strSalute)
@@ -205,7 +207,7 @@ Public Class vwSaluteDataAdapter
         Finally
             Cleanup()
         End Try
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     ''' <summary>
@@ -277,7 +279,7 @@ Public Class vwSaluteDataAdapter
             vwSaluteSet = New vwSaluteDataSet
             Fill(vwSaluteSet)
             dataSet.Merge(vwSaluteSet)
-            Return 0
+            Return vwSaluteSet.Tables(0).Rows.Count
         End If
 
     End Function
@@ -290,7 +292,7 @@ Public Class vwSaluteDataAdapter
             vwSaluteSet = New vwSaluteDataSet
             FillPage(vwSaluteSet, startRow, maxRows)
             dataSet.Merge(vwSaluteSet)
-            Return 0
+            Return vwSaluteSet.Tables(0).Rows.Count
         End If
     End Function
     ''' <summary>
@@ -298,21 +300,23 @@ Public Class vwSaluteDataAdapter
     ''' when no fill parameters have been created.
     ''' </summary>
     Public Overridable Function Fill(ByVal dataSet As vwSaluteDataSet) As Integer Implements IvwSaluteDataAdapter.Fill
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If Not (fillDataParameters Is Nothing) AndAlso Not (fillDataParameters(0).Value Is Nothing) Then
             Fill(dataSet, fillDataParameters(0).Value.ToString())
         Else
             Throw New ArgumentException()
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Function FillPage(ByVal dataSet As vwSaluteDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwSaluteDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If Not (fillDataParameters Is Nothing) AndAlso Not (fillDataParameters(0).Value Is Nothing) Then
             FillPage(dataSet, fillDataParameters(0).Value.ToString(), startRow, maxRows)
         Else
             Throw New ArgumentException()
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     ''' <summary>

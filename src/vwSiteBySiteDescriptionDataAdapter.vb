@@ -190,6 +190,7 @@ Public Class vwSiteBySiteDescriptionDataAdapter
     ''' <remarks>Used to allow strongly typed Dataset to be passed in.</remarks>
     Public Overridable Function Fill(ByVal dataSet As vwSiteBySiteDescriptionDataSet, ByVal strSiteDescription As String) As Integer Implements IvwSiteBySiteDescriptionDataAdapter.Fill
         ' Initialize clears AV8strSite, so it must run before the description is assigned.
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Me.Initialize()
         Me.vwSiteBySiteDescriptionSet = dataSet
         SetFillParameters(strSiteDescription)
@@ -203,11 +204,12 @@ Public Class vwSiteBySiteDescriptionDataAdapter
             Cleanup()
         End Try
 
-		' Returns 0 whatever the number of rows filled.
-		Return 0
+		' Returns the number of rows filled.
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
     Public Overridable Function FillPage(ByVal dataSet As vwSiteBySiteDescriptionDataSet, ByVal strSiteDescription As String, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwSiteBySiteDescriptionDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Initialize()
         vwSiteBySiteDescriptionSet = dataSet
         SetFillParameters(strSiteDescription)
@@ -219,7 +221,7 @@ Public Class vwSiteBySiteDescriptionDataAdapter
         Finally
             Cleanup()
         End Try
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Function GetRecordCount(ByVal strSiteDescription As String) As Integer Implements IvwSiteBySiteDescriptionDataAdapter.GetRecordCount
@@ -275,7 +277,7 @@ Public Class vwSiteBySiteDescriptionDataAdapter
             vwSiteBySiteDescriptionSet = New vwSiteBySiteDescriptionDataSet()
             Fill(vwSiteBySiteDescriptionSet)
             dataSet.Merge(vwSiteBySiteDescriptionSet)
-            Return 0
+            Return vwSiteBySiteDescriptionSet.Tables(0).Rows.Count
         End If
     End Function
 
@@ -287,28 +289,30 @@ Public Class vwSiteBySiteDescriptionDataAdapter
             vwSiteBySiteDescriptionSet = New vwSiteBySiteDescriptionDataSet()
             FillPage(vwSiteBySiteDescriptionSet, startRow, maxRows)
             dataSet.Merge(vwSiteBySiteDescriptionSet)
-            Return 0
+            Return vwSiteBySiteDescriptionSet.Tables(0).Rows.Count
         End If
     End Function
 
     Public Overridable Function Fill(ByVal dataSet As vwSiteBySiteDescriptionDataSet) As Integer Implements IvwSiteBySiteDescriptionDataAdapter.Fill
         ' Needs fillDataParameters to exist with a value, from GetFillParameters or an earlier call
         ' given a description. Otherwise ArgumentException is thrown.
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If Not (fillDataParameters Is Nothing OrElse fillDataParameters(0).Value Is Nothing) Then
             Fill(dataSet, fillDataParameters(0).Value.ToString())
         Else
             Throw New ArgumentException
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Function FillPage(ByVal dataSet As vwSiteBySiteDescriptionDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwSiteBySiteDescriptionDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If Not (fillDataParameters Is Nothing OrElse fillDataParameters(0).Value Is Nothing) Then
             FillPage(dataSet, fillDataParameters(0).Value.ToString(), startRow, maxRows)
         Else
             Throw New ArgumentException
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Sub executePrivate(ByVal startRow As Integer, ByVal maxRows As Integer)

@@ -147,6 +147,7 @@ Public Class vwSiteDataAdapter
     Public Overridable Function Fill(ByVal dataSet As vwSiteDataSet, ByVal strSiteDescription As String, ByVal boolIsActive As Boolean) As Integer Implements IvwSiteDataAdapter.Fill
         ' Resets all per-call state and picks up the thread's transaction before parameters
         ' are stored.
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Initialize()
         Me.vwSiteSet = dataSet
         SetFillParameters(strSiteDescription, boolIsActive)
@@ -164,9 +165,10 @@ Public Class vwSiteDataAdapter
             ' Cleanup disposes the data store even when the query fails.
             Cleanup()
         End Try
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
     Public Overridable Function FillPage(ByVal dataSet As vwSiteDataSet, ByVal strSiteDescription As String, ByVal boolIsActive As Boolean, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwSiteDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Initialize()
         Me.vwSiteSet = dataSet
         SetFillParameters(strSiteDescription, boolIsActive)
@@ -181,7 +183,7 @@ Public Class vwSiteDataAdapter
         Finally
             Cleanup()
         End Try
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
     ''' <summary>
     ''' Counts matching sites without filling a dataset. The store is disposed afterwards.
@@ -243,7 +245,7 @@ Public Class vwSiteDataAdapter
             vwSiteSet = New vwSiteDataSet
             Me.Fill(vwSiteSet)
             dataSet.Merge(vwSiteSet)
-            Return 0
+            Return vwSiteSet.Tables(0).Rows.Count
         End If
     End Function
     Private Function System_Data_IDataAdapter_Fill(ByVal dataSet As DataSet) As Integer Implements IDataAdapter.Fill
@@ -260,7 +262,7 @@ Public Class vwSiteDataAdapter
             vwSiteSet = New vwSiteDataSet
             Me.FillPage(vwSiteSet, startRow, maxRows)
             dataSet.Merge(vwSiteSet)
-            Return 0
+            Return vwSiteSet.Tables(0).Rows.Count
         End If
     End Function
     ''' <summary>
@@ -268,23 +270,25 @@ Public Class vwSiteDataAdapter
     ''' ArgumentException if no parameters exist yet, and both values must have been set.
     ''' </summary>
     Public Overridable Function Fill(ByVal dataSet As vwSiteDataSet) As Integer Implements IvwSiteDataAdapter.Fill
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If fillDataParameters IsNot Nothing AndAlso fillDataParameters(0).Value IsNot Nothing Then
             Me.Fill(dataSet, fillDataParameters(0).Value.ToString, Boolean.Parse(fillDataParameters(1).Value.ToString))
         Else
             Throw New ArgumentException
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
     ''' <summary>
     ''' Same rule as Fill: the stored parameter values are reused and must already be set.
     ''' </summary>
     Public Overridable Function FillPage(ByVal dataSet As vwSiteDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwSiteDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If fillDataParameters IsNot Nothing AndAlso fillDataParameters(0).Value IsNot Nothing Then
             Me.FillPage(dataSet, fillDataParameters(0).Value.ToString, Boolean.Parse(fillDataParameters(1).Value.ToString), startRow, maxRows)
         Else
             Throw New ArgumentException
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
     Public Sub executePrivate(ByVal startRow As Integer, ByVal maxRows As Integer)
         Dim readerIndexptSite As Integer

@@ -255,6 +255,7 @@ Public Class vwStageByStageDescriptionDataAdapter
     '-------------------------------------------
     Public Overridable Function Fill(ByVal dataSet As vwStageByStageDescriptionDataSet, ByVal strStageDescription As String) As Integer _
     Implements IvwStageByStageDescriptionDataAdapter.Fill
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Initialize()
 
         ' Re-direct to what Select to fill
@@ -279,8 +280,8 @@ Public Class vwStageByStageDescriptionDataAdapter
             Cleanup()
         End Try
 
-        ' Always returns 0, whatever the row count. Loaded rows are read from the data set.
-        Return 0
+        ' Returns the number of rows loaded.
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
 
     End Function
 
@@ -289,6 +290,7 @@ Public Class vwStageByStageDescriptionDataAdapter
     '-------------------------------------------
     Public Overridable Function FillPage(ByVal dataSet As vwStageByStageDescriptionDataSet, ByVal strStageDescription As String, ByVal startRow As Integer, ByVal maxRows As Integer) _
     As Integer Implements IvwStageByStageDescriptionDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Initialize()
 
         ' Re-direct output to a different Dataset/table:
@@ -311,8 +313,8 @@ Public Class vwStageByStageDescriptionDataAdapter
             Cleanup()
         End Try
 
-        ' Always returns 0. The page rows are read from the data set.
-        Return 0
+        ' Returns the number of page rows loaded.
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
 
     End Function
     ' * Method to get record count for Fill methods. does not create data stores
@@ -373,7 +375,7 @@ Public Class vwStageByStageDescriptionDataAdapter
             vwStageByStageDescriptionSet = New vwStageByStageDescriptionDataSet()
             Fill(vwStageByStageDescriptionSet)
             dataSet.Merge(vwStageByStageDescriptionSet)
-            Return 0
+            Return vwStageByStageDescriptionSet.Tables(0).Rows.Count
         End If
     End Function
     Public Overridable Function FillPage(ByVal dataSet As DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwStageByStageDescriptionDataAdapter.FillPage
@@ -384,12 +386,13 @@ Public Class vwStageByStageDescriptionDataAdapter
             vwStageByStageDescriptionSet = New vwStageByStageDescriptionDataSet()
             FillPage(vwStageByStageDescriptionSet, startRow, maxRows)
             dataSet.Merge(vwStageByStageDescriptionSet)
-            Return 0
+            Return vwStageByStageDescriptionSet.Tables(0).Rows.Count
         End If
     End Function
     Public Overridable Function Fill(ByVal dataSet As vwStageByStageDescriptionDataSet) As Integer Implements IvwStageByStageDescriptionDataAdapter.Fill
         ' We're using the parameters in the Command object (rather than passed in):
         '--------------------------------------------------------------------------
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If (fillDataParameters IsNot Nothing AndAlso fillDataParameters(0).Value IsNot Nothing) Then
             ' Reuses the description stored in the first fill parameter.
             Fill(dataSet, fillDataParameters(0).Value.ToString)
@@ -398,18 +401,19 @@ Public Class vwStageByStageDescriptionDataAdapter
             ' No fill parameters exist yet, so there is no description to query with.
             Throw New ArgumentException
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
     Public Overridable Function FillPage(ByVal dataSet As vwStageByStageDescriptionDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwStageByStageDescriptionDataAdapter.FillPage
         ' We're using the parameters in the Command object (rather than passed in):
         '--------------------------------------------------------------------------
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If (fillDataParameters IsNot Nothing AndAlso fillDataParameters(0).Value IsNot Nothing) Then
             FillPage(dataSet, fillDataParameters(0).Value.ToString, startRow, maxRows)
             ' Initialization is handled by that overloaded method call
         Else
             Throw New ArgumentException
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     '*******************************************************

@@ -203,9 +203,10 @@ Public Class vwStageDataAdapter
 
 	''' <summary>
 	''' Order strings are rebuilt on every call, so changes to Order after construction take effect
-	''' here. The return value is always 0, not the number of rows.
+	''' here. The return value is the number of rows added.
 	''' </summary>
 	Public Overloads Overridable Function Fill(ByVal dataSet As vwStageDataSet, ByVal strStageDescription as String, ByVal boolIsActive as Boolean) As Integer  Implements IvwStageDataAdapter.Fill
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		Initialize()
 		vwStageSet = dataSet
 		SetFillParameters(strStageDescription, boolIsActive)
@@ -222,7 +223,7 @@ Public Class vwStageDataAdapter
 			Cleanup()
 		End Try
 
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 	''' <summary>
@@ -230,6 +231,7 @@ Public Class vwStageDataAdapter
 	''' maxRows returns every row from the start.
 	''' </summary>
 	Public Overloads Overridable Function FillPage(ByVal dataSet As vwStageDataSet, ByVal strStageDescription as String, ByVal boolIsActive as Boolean, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwStageDataAdapter.FillPage
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		Initialize()
 		vwStageSet = dataSet
 		SetFillParameters(strStageDescription, boolIsActive)
@@ -246,7 +248,7 @@ Public Class vwStageDataAdapter
 			Cleanup()
 		End Try
 
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
     ''' <summary>
@@ -310,7 +312,7 @@ Public Class vwStageDataAdapter
 			vwStageSet = New vwStageDataSet()
 			Fill(vwStageSet)
 			dataSet.Merge(vwStageSet)
-			Return 0
+			Return vwStageSet.Tables(0).Rows.Count
 		End If
 	End Function
 
@@ -323,7 +325,7 @@ Public Class vwStageDataAdapter
 			vwStageSet = New vwStageDataSet()
 			FillPage(vwStageSet, startRow, maxRows)
 			dataSet.Merge(vwStageSet)
-			Return 0
+			Return vwStageSet.Tables(0).Rows.Count
 		End If
 	End Function
 
@@ -332,21 +334,23 @@ Public Class vwStageDataAdapter
 	''' is read through ToString. ArgumentException is thrown when no parameters exist.
 	''' </summary>
 	Public Overloads Overridable Function Fill(ByVal dataSet as vwStageDataSet) As Integer Implements IvwStageDataAdapter.Fill
+	  Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 	  If Not (fillDataParameters Is Nothing) AndAlso Not (fillDataParameters(0).Value Is Nothing) Then
          Fill(dataSet, fillDataParameters(0).Value.ToString(), Boolean.Parse(fillDataParameters(1).Value.ToString()))
    	  else
         Throw New ArgumentException()
 	  End If
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 	Public Overloads Overridable Function FillPage(ByVal dataSet As vwStageDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwStageDataAdapter.FillPage
+  	  Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
   	  If Not (fillDataParameters Is Nothing) AndAlso Not (fillDataParameters(0).Value Is Nothing) Then
          FillPage(dataSet, fillDataParameters(0).Value.ToString(), Boolean.Parse(fillDataParameters(1).Value.ToString()), startRow, maxRows)
    	  else
         Throw New ArgumentException()
 	  End If
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 	''' <summary>

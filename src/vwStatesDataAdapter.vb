@@ -249,6 +249,7 @@ Public Class vwStatesDataAdapter
    ByVal dataSet As vwStatesDataSet, _
    ByVal strName As String _
    ) As Integer Implements IvwStatesDataAdapter.Fill
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
         Initialize()
 
@@ -276,8 +277,8 @@ Public Class vwStatesDataAdapter
         End Try
 
 
-        ' The number of rows loaded is not returned. The result is always 0.
-        Return 0
+        ' The number of rows loaded is returned.
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function   'Fill
 
     Public Overridable Function FillPage( _
@@ -286,6 +287,7 @@ Public Class vwStatesDataAdapter
     ByVal startRow As Integer, _
     ByVal maxRows As Integer _
     ) As Integer Implements IvwStatesDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
         Initialize()
 
@@ -312,7 +314,7 @@ Public Class vwStatesDataAdapter
         End Try
 
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Function GetRecordCount( _
@@ -375,7 +377,7 @@ Public Class vwStatesDataAdapter
 
     ''' <summary>
     ''' An untyped DataSet is filled through a new typed set, which is then merged into the caller's
-    ''' set. The return value is always 0.
+    ''' set. The return value is the number of rows added.
     ''' </summary>
     Public Overridable Function Fill(ByVal dataSet As DataSet) As Integer _
        Implements IDataAdapter.Fill, IvwStatesDataAdapter.Fill
@@ -387,7 +389,7 @@ Public Class vwStatesDataAdapter
         vwStatesSet = New vwStatesDataSet
         Fill(vwStatesSet)
         dataSet.Merge(vwStatesSet)
-        Return 0
+        Return vwStatesSet.Tables(0).Rows.Count
 
     End Function   'Fill
 
@@ -400,7 +402,7 @@ Public Class vwStatesDataAdapter
         vwStatesSet = New vwStatesDataSet
         FillPage(vwStatesSet, startRow, maxRows)
         dataSet.Merge(vwStatesSet)
-        Return 0
+        Return vwStatesSet.Tables(0).Rows.Count
 
     End Function
 
@@ -409,13 +411,14 @@ Public Class vwStatesDataAdapter
     ''' parameter array exists yet.
     ''' </summary>
     Public Overridable Function Fill(ByVal dataSet As vwStatesDataSet) As Integer Implements IvwStatesDataAdapter.Fill
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
         If Not (fillDataParameters Is Nothing) AndAlso Not (fillDataParameters(0).Value Is Nothing) Then
             Fill(dataSet, fillDataParameters(0).Value.ToString())
         Else
             Throw New ArgumentException()
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
 
     End Function
 
@@ -423,13 +426,14 @@ Public Class vwStatesDataAdapter
     ''' Same rule as Fill: needs search text stored by an earlier call.
     ''' </summary>
     Public Overridable Function FillPage(ByVal dataSet As vwStatesDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwStatesDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
         If Not (fillDataParameters Is Nothing) AndAlso Not (fillDataParameters(0).Value Is Nothing) Then
             FillPage(dataSet, fillDataParameters(0).Value.ToString(), startRow, maxRows)
         Else
             Throw New ArgumentException()
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
 
     End Function
 

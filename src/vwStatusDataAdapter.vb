@@ -119,6 +119,7 @@ Private daCurrentTransaction As IDbTransaction
        #Region "Manipulation methods"
   '/-------------------------------------------------------------------/ 
 	Public Overridable Overloads Function Fill(ByVal dataSet As vwStatusDataSet, ByVal strStatus As String) As Integer Implements IvwStatusDataAdapter.Fill
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
 		Initialize()
 
@@ -139,13 +140,14 @@ Private daCurrentTransaction As IDbTransaction
 			Cleanup()
 
 		End Try
-		' Always returns 0, not the number of rows loaded.
-		Return 0
+		' Returns the number of rows loaded.
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 
   '/-------------------------------------------------------------------/ 
 	Public Overridable Overloads Function FillPage(ByVal dataSet As vwStatusDataSet, ByVal strStatus As String, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwStatusDataAdapter.FillPage
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
 		Initialize()
 
@@ -165,7 +167,7 @@ Private daCurrentTransaction As IDbTransaction
 			Cleanup()
 
 		End Try
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function 'Fill with startRow and maxRows
 
 	Public Overridable Function GetRecordCount(ByVal strStatus As String) As Integer Implements IvwStatusDataAdapter.GetRecordCount
@@ -247,7 +249,7 @@ Private daCurrentTransaction As IDbTransaction
 		dataSet.Merge(vwStatusSet)
 
 		End If
-		Return 0
+		Return vwStatusSet.Tables(0).Rows.Count
 
 	End Function
 
@@ -265,12 +267,13 @@ Private daCurrentTransaction As IDbTransaction
 		dataSet.Merge(vwStatusSet)
 
 		End If
-		Return 0
+		Return vwStatusSet.Tables(0).Rows.Count
 
 	End Function 'Fill with startRow and maxRows
 
      '/-------------------------------------------------------------------/ 
 	Public Overridable Overloads Function Fill(ByVal dataSet As vwStatusDataSet) As Integer Implements IvwStatusDataAdapter.Fill
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
 		If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
 			' Reuses the search text from the last typed Fill. Throws ArgumentException if no
@@ -280,11 +283,12 @@ Private daCurrentTransaction As IDbTransaction
 			Throw New ArgumentException()
 
 		End If
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
   '/-------------------------------------------------------------------/ 
 	Public Overridable Overloads Function FillPage(ByVal dataSet As vwStatusDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwStatusDataAdapter.FillPage
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
 		If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
 			Me.FillPage(dataSet, fillDataParameters(0).Value.ToString(), startRow, maxRows)
@@ -292,7 +296,7 @@ Private daCurrentTransaction As IDbTransaction
 			Throw New ArgumentException()
 
 		End If
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function 'Fill with startRow and maxRows
 
      '/-------------------------------------------------------------------/ 

@@ -135,6 +135,7 @@ Public Class vwSuburbsDataAdapter
     End Sub
 
     Public Overridable Function Fill(ByVal dataSet As vwSuburbsDataSet, ByVal strSuburb As String) As Integer Implements IvwSuburbsDataAdapter.Fill
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Me.Initialize()
         Me.vwSuburbsSet = dataSet
         Me.SetFillParameters(strSuburb)
@@ -148,10 +149,11 @@ Public Class vwSuburbsDataAdapter
         Finally
             Me.Cleanup()
         End Try
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Function FillPage(ByVal dataSet As vwSuburbsDataSet, ByVal strSuburb As String, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwSuburbsDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Me.Initialize()
         Me.vwSuburbsSet = dataSet
         Me.SetFillParameters(strSuburb)
@@ -165,7 +167,7 @@ Public Class vwSuburbsDataAdapter
         Finally
             Me.Cleanup()
         End Try
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Function GetRecordCount(ByVal strSuburb As String) As Integer Implements IvwSuburbsDataAdapter.GetRecordCount
@@ -218,7 +220,7 @@ Public Class vwSuburbsDataAdapter
             Me.vwSuburbsSet = New vwSuburbsDataSet
             Me.Fill(Me.vwSuburbsSet)
             dataSet.Merge(Me.vwSuburbsSet)
-            Return 0
+            Return vwSuburbsSet.Tables(0).Rows.Count
         End If
     End Function
 
@@ -230,26 +232,28 @@ Public Class vwSuburbsDataAdapter
             Me.vwSuburbsSet = New vwSuburbsDataSet
             Me.FillPage(Me.vwSuburbsSet, startRow, maxRows)
             dataSet.Merge(Me.vwSuburbsSet)
-            Return 0
+            Return vwSuburbsSet.Tables(0).Rows.Count
         End If
     End Function
 
     Public Overridable Function Fill(ByVal dataSet As Global.DeKlaritPatientTracking.vwSuburbsDataSet) As Integer Implements IvwSuburbsDataAdapter.Fill
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If (Not (Me.fillDataParameters) Is Nothing AndAlso Not (Me.fillDataParameters(0).Value) Is Nothing) Then
             Fill(dataSet, fillDataParameters(0).Value.ToString)
         Else
             Throw New System.ArgumentException
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Function FillPage(ByVal dataSet As vwSuburbsDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwSuburbsDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If (Not (Me.fillDataParameters) Is Nothing AndAlso Not (Me.fillDataParameters(0).Value) Is Nothing) Then
             FillPage(dataSet, fillDataParameters(0).Value.ToString, startRow, maxRows)
         Else
             Throw New System.ArgumentException
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
 #End Region

@@ -233,6 +233,7 @@ Public Class vwUsersDataAdapter
 	Public Overridable Overloads Function Fill(ByVal dataSet As vwUsersDataSet, ByVal strName As String, ByVal strDescription As String, ByVal blnIsActive As Boolean) As Integer Implements IvwUsersDataAdapter.Fill
 		' Resets all per-fill state and picks up the thread's transaction before any query is
 		' built.
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		Initialize()
 
 		' Set the passed Dataset as "current dataset"
@@ -259,11 +260,12 @@ Public Class vwUsersDataAdapter
 			Cleanup()
 		End Try
 
-		' Always returns 0, not the number of rows loaded. Use GetRecordCount for the count.
-		Return 0
+		' Returns the number of rows loaded. GetRecordCount gives the count of all matches.
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 	Public Overridable Overloads Function FillPage(ByVal dataSet As vwUsersDataSet, ByVal strName As String, ByVal strDescription As String, ByVal blnIsActive As Boolean, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwUsersDataAdapter.FillPage
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
 		Initialize()
 
@@ -288,7 +290,7 @@ Public Class vwUsersDataAdapter
 			Cleanup()
 		End Try
 
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 	Public Overridable Function GetRecordCount(ByVal strName As String, ByVal strDescription As String, ByVal blnIsActive As Boolean) As Integer Implements IvwUsersDataAdapter.GetRecordCount
@@ -373,11 +375,11 @@ Public Class vwUsersDataAdapter
 			Return Fill(vwUsersSet)
 		Else
 			' An untyped set is filled through a temporary typed set and merged in. This
-			' branch always returns 0.
+			' branch returns the rows of the temporary set.
 			vwUsersSet = New vwUsersDataSet()
 			Fill(vwUsersSet)
 			dataSet.Merge(vwUsersSet)
-			Return 0
+			Return vwUsersSet.Tables(0).Rows.Count
 		End If
 	End Function
 
@@ -390,11 +392,12 @@ Public Class vwUsersDataAdapter
 			vwUsersSet = New vwUsersDataSet()
 			FillPage(vwUsersSet, startRow, maxRows)
 			dataSet.Merge(vwUsersSet)
-			Return 0
+			Return vwUsersSet.Tables(0).Rows.Count
 		End If
 	End Function
 
 	Public Overridable Overloads Function Fill(ByVal dataSet As vwUsersDataSet) As Integer Implements IvwUsersDataAdapter.Fill
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		If (Me.fillDataParameters IsNot Nothing AndAlso Me.fillDataParameters(0).Value IsNot Nothing) Then
 			' The stored value is a Boolean, so ToString yields "True" or "False", which
 			' Boolean.Parse accepts.
@@ -405,17 +408,18 @@ Public Class vwUsersDataAdapter
 			Throw New ArgumentException
 		End If
 
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 	Public Overridable Overloads Function FillPage(ByVal dataSet As vwUsersDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwUsersDataAdapter.FillPage
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		If (Me.fillDataParameters IsNot Nothing AndAlso Me.fillDataParameters(0).Value IsNot Nothing) Then
 			FillPage(dataSet, Me.fillDataParameters(0).Value.ToString(), Me.fillDataParameters(1).Value.ToString(), Boolean.Parse(Me.fillDataParameters(2).Value.ToString()), startRow, maxRows)
 		Else
 			Throw New ArgumentException
 		End If
 
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 	#End Region ' "Fill" methods 

@@ -205,6 +205,7 @@ Public Class vwcContactsDataAdapter
     ''' specified themselves.</summary>
     Public Overridable Function Fill(ByVal dataSet As vwcContactsDataSet, ByVal intCompanyID As Long) As Integer Implements IvwcContactsDataAdapter.Fill
         ' Initialize
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Me.Initialize()
         vwcContactsSet = dataSet
         Me.SetFillParameters(intCompanyID)
@@ -225,13 +226,14 @@ Public Class vwcContactsDataAdapter
             Me.Cleanup()
         End Try
         ' Return
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
 
     ''' <summary>Fills a page of the dataset with values from the database.</summary>
     Public Overridable Function FillPage(ByVal dataSet As vwcContactsDataSet, ByVal intCompanyID As Long, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwcContactsDataAdapter.FillPage
         ' Initialize
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Me.Initialize()
         vwcContactsSet = dataSet
         Me.SetFillParameters(intCompanyID)
@@ -248,7 +250,7 @@ Public Class vwcContactsDataAdapter
             Me.Cleanup()
         End Try
         ' Return
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Function GetRecordCount(ByVal intCompanyID As Long) As Integer Implements IvwcContactsDataAdapter.GetRecordCount
@@ -306,7 +308,7 @@ Public Class vwcContactsDataAdapter
             vwcContactsSet = New vwcContactsDataSet
             Fill(vwcContactsSet)
             dataSet.Merge(vwcContactsSet)
-            Return 0
+            Return vwcContactsSet.Tables(0).Rows.Count
         End If
     End Function
 
@@ -328,29 +330,31 @@ Public Class vwcContactsDataAdapter
             vwcContactsSet = New vwcContactsDataSet
             FillPage(vwcContactsSet, startRow, maxRows)
             dataSet.Merge(vwcContactsSet)
-            Return 0
+            Return vwcContactsSet.Tables(0).Rows.Count
         End If
     End Function
 
     ' <summary>Fills the dataset using the request parameters.</summary>
     Public Overridable Function Fill(ByVal dataSet As vwcContactsDataSet) As Integer Implements IvwcContactsDataAdapter.Fill
         ' Uses the company id from an earlier call; with none set up, it throws ArgumentException.
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
             Fill(dataSet, Int64.Parse(fillDataParameters(0).Value.ToString))
         Else
             Throw New ArgumentException
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     ' <summary>Fills a page using the request parameters.</summary>
     Public Overridable Function FillPage(ByVal dataSet As vwcContactsDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwcContactsDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
             FillPage(dataSet, Int64.Parse(fillDataParameters(0).Value.ToString), startRow, maxRows)
         Else
             Throw New ArgumentException
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Sub executePrivate(ByVal startRow As Integer, ByVal maxRows As Integer)

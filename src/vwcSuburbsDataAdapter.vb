@@ -165,6 +165,7 @@ Private resourceManagerTables As System.Resources.ResourceManager
 	Public Overridable Function Fill(ByVal dataSet As vwcSuburbsDataSet, ByVal strSuburb As String) As Integer Implements IvwcSuburbsDataAdapter.Fill
 		' Initialize resets the per-call state and picks up a thread transaction. It has to run
 		' before the search text is stored in AV8strSubu, because it clears that field.
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		Initialize()
 		vwcSuburbsSet = dataSet
 		SetFillParameters(strSuburb)
@@ -174,16 +175,17 @@ Private resourceManagerTables As System.Resources.ResourceManager
 		reverseOrderString = GetOrderString(order, False)
 		Try
 			' A maxRows of -1 takes the unpaged query, and the row loop never reaches the limit,
-			' so every matching row is loaded. The return value is always 0, not the row count.
+			' so every matching row is loaded. The return value is the number of rows added.
 			executePrivate(0, -1)
 
 		Finally
 			Cleanup()
 		End Try
 
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 	Public Overridable Function FillPage(ByVal dataSet As vwcSuburbsDataSet, ByVal strSuburb As String, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwcSuburbsDataAdapter.FillPage
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		Initialize()
 		vwcSuburbsSet = dataSet
 		SetFillParameters(strSuburb)
@@ -196,7 +198,7 @@ Private resourceManagerTables As System.Resources.ResourceManager
 		Finally
 			Cleanup()
 		End Try
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 	Public Overridable Function GetRecordCount(ByVal strSuburb As String) As Integer Implements IvwcSuburbsDataAdapter.GetRecordCount
 		Try
@@ -257,7 +259,7 @@ Private resourceManagerTables As System.Resources.ResourceManager
 		vwcSuburbsSet = New vwcSuburbsDataSet
 		Fill(vwcSuburbsSet)
 		dataSet.Merge(vwcSuburbsSet)
-		Return 0
+		Return vwcSuburbsSet.Tables(0).Rows.Count
 	End Function
 
 	Public Overridable Function FillPage(ByVal dataSet As System.Data.DataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwcSuburbsDataAdapter.FillPage
@@ -268,27 +270,29 @@ Private resourceManagerTables As System.Resources.ResourceManager
 		vwcSuburbsSet = New vwcSuburbsDataSet
 		FillPage(vwcSuburbsSet, startRow, maxRows)
 		dataSet.Merge(vwcSuburbsSet)
-		Return 0
+		Return vwcSuburbsSet.Tables(0).Rows.Count
 	End Function
 
 	Public Overridable Function Fill(ByVal dataSet As vwcSuburbsDataSet) As Integer Implements IvwcSuburbsDataAdapter.Fill
 		' Throws ArgumentException when no search text has been supplied through a Fill, FillPage
 		' or GetRecordCount call.
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
 			Fill(dataSet, fillDataParameters(0).Value.ToString)
 		Else
 			Throw New ArgumentException
 		End If
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 	Public Overridable Function FillPage(ByVal dataSet As vwcSuburbsDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IvwcSuburbsDataAdapter.FillPage
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
 			FillPage(dataSet, fillDataParameters(0).Value.ToString, startRow, maxRows)
 		Else
 			Throw New ArgumentException
 		End If
-		Return (0)
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 	''' <summary>

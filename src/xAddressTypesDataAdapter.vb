@@ -138,8 +138,9 @@ Public Class xAddressTypesDataAdapter
     ByVal addressTypeID As Long _
         ) As Integer Implements IxAddressTypesDataAdapter.Fill
 
-    ' Unlike FillByAddressTypeID, this overload throws when the key is absent. Otherwise it always
-    ' returns 0.
+    ' Unlike FillByAddressTypeID, this overload throws when the key is absent. Otherwise it
+    ' returns the number of rows added.
+    Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
     If Not FillByAddressTypeID(dataSet, addressTypeID) Then
 
       ' The current "xAddressTypes" record could not be found. So throw a DataNotfoundException.
@@ -147,7 +148,7 @@ Public Class xAddressTypesDataAdapter
 
     End If
 
-    Return 0
+    Return dataSet.Tables(0).Rows.Count - rowsBefore
   End Function
 
   '''<summary>
@@ -159,6 +160,7 @@ Public Class xAddressTypesDataAdapter
         ) As Integer Implements IxAddressTypesDataAdapter.Fill
 
     ' Try and fill the  data set parameters, which may fail if the data set definion contains pasaing parameters.
+    Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
     If fillDataParameters IsNot Nothing AndAlso fillDataParameters(0).Value IsNot Nothing Then
 
       ' After GetFillParameters has been called, this overload loads only the record whose key is
@@ -182,7 +184,7 @@ Public Class xAddressTypesDataAdapter
       End Try
     End If
 
-    Return 0
+    Return dataSet.Tables(0).Rows.Count - rowsBefore
   End Function
 
 
@@ -242,7 +244,7 @@ Public Class xAddressTypesDataAdapter
       ' separate typed set.
       Fill(Me.xAddressTypesSet)
       dataSet.Merge(Me.xAddressTypesSet)
-      Return 0
+      Return xAddressTypesSet.Tables(0).Rows.Count
     End If
   End Function
 
@@ -254,6 +256,7 @@ Public Class xAddressTypesDataAdapter
   '''<param name="maxRows">The maximum number of rows to load.</param>
   Public Overridable Overloads Function FillPage(ByVal dataSet As xAddressTypesDataSet, _
       ByVal startRow As Int32, ByVal maxRows As Int32) As Integer Implements IxAddressTypesDataAdapter.FillPage
+    Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
     InitializeMembers()
     Me.xAddressTypesSet = dataSet
@@ -269,7 +272,7 @@ Public Class xAddressTypesDataAdapter
 
     End Try
 
-    Return 0
+    Return dataSet.Tables(0).Rows.Count - rowsBefore
   End Function
 
   Public Overridable Function GetRecordCount() As Integer Implements IxAddressTypesDataAdapter.GetRecordCount

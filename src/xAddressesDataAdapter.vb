@@ -468,11 +468,12 @@ Public Class xAddressesDataAdapter
   ''' <param name="dataSet">a <see cref="xAddressesDataSet">xAddressesDataSet</see>
   ''' ...</param>
   Public Overridable Function Fill(ByVal dataSet As xAddressesDataSet, ByVal addressID As Long) As Integer Implements IxAddressesDataAdapter.Fill
-    ' A missing AddressID raises xAddressesNotFoundException; otherwise the result is always 0.
+    ' A missing AddressID raises xAddressesNotFoundException; otherwise the result is the number of rows added.
+    Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
     If Not FillByAddressID(dataSet, addressID) Then
       Throw New xAddressesNotFoundException(String.Format(CultureInfo.InvariantCulture, resourceManager.GetString("inex"), resourceManagerTables.GetString("xAddresses")))
     End If
-    Return 0
+    Return dataSet.Tables(0).Rows.Count - rowsBefore
   End Function
 
   ''' <summary>
@@ -483,6 +484,7 @@ Public Class xAddressesDataAdapter
   Public Overridable Function Fill(ByVal dataSet As xAddressesDataSet) As Integer Implements IxAddressesDataAdapter.Fill
     ' Once GetFillParameters has been called, this overload fills by the AddressID in that
     ' parameter, when its Value is set; that Value must be a number, or the parse throws.
+    Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
     If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
       Fill(dataSet, Long.Parse(fillDataParameters(0).Value.ToString()))
     Else
@@ -500,7 +502,7 @@ Public Class xAddressesDataAdapter
         Cleanup()
       End Try
     End If
-    Return 0
+    Return dataSet.Tables(0).Rows.Count - rowsBefore
   End Function
 
   ''' <summary>
@@ -535,6 +537,7 @@ Public Class xAddressesDataAdapter
   ''' <param name="dataSet">a <see cref="xAddressesDataSet">xAddressesDataSet</see>
   ''' ...</param>
   Public Overridable Function FillByPostcodeID(ByVal dataSet As xAddressesDataSet, ByVal postcodeID As Long) As Integer Implements IxAddressesDataAdapter.FillByPostcodeID
+    Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
     InitializeMembers()
     xAddressesSet = CType(dataSet, xAddressesDataSet)
     rowxAddresses = xAddressesSet.xAddresses.NewxAddressesRow
@@ -547,7 +550,7 @@ Public Class xAddressesDataAdapter
       Cleanup()
     End Try
 
-    Return 0
+    Return dataSet.Tables(0).Rows.Count - rowsBefore
   End Function
 
   ''' <summary>
@@ -556,6 +559,7 @@ Public Class xAddressesDataAdapter
   ''' <param name="dataSet">a <see cref="xAddressesDataSet">xAddressesDataSet</see>
   ''' ...</param>
   Public Overridable Function FillPageByPostcodeID(ByVal dataSet As xAddressesDataSet, ByVal postcodeID As Long, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxAddressesDataAdapter.FillPageByPostcodeID
+    Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
     InitializeMembers()
     xAddressesSet = CType(dataSet, xAddressesDataSet)
     rowxAddresses = xAddressesSet.xAddresses.NewxAddressesRow
@@ -568,7 +572,7 @@ Public Class xAddressesDataAdapter
       Cleanup()
     End Try
 
-    Return 0
+    Return dataSet.Tables(0).Rows.Count - rowsBefore
   End Function
 
   ''' <summary>
@@ -614,6 +618,7 @@ Public Class xAddressesDataAdapter
   ''' <param name="dataSet">a <see cref="xAddressesDataSet">xAddressesDataSet</see>
   ''' ...</param>
   Public Overridable Function FillByAddressTypeID(ByVal dataSet As xAddressesDataSet, ByVal addressTypeID As Long) As Integer Implements IxAddressesDataAdapter.FillByAddressTypeID
+    Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
     InitializeMembers()
     xAddressesSet = CType(dataSet, xAddressesDataSet)
     rowxAddresses = xAddressesSet.xAddresses.NewxAddressesRow
@@ -625,7 +630,7 @@ Public Class xAddressesDataAdapter
       Cleanup()
     End Try
 
-    Return 0
+    Return dataSet.Tables(0).Rows.Count - rowsBefore
   End Function
 
   ''' <summary>
@@ -634,6 +639,7 @@ Public Class xAddressesDataAdapter
   ''' <param name="dataSet">a <see cref="xAddressesDataSet">xAddressesDataSet</see>
   ''' ...</param>
   Public Overridable Function FillPageByAddressTypeID(ByVal dataSet As xAddressesDataSet, ByVal addressTypeID As Long, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxAddressesDataAdapter.FillPageByAddressTypeID
+    Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
     InitializeMembers()
     xAddressesSet = CType(dataSet, xAddressesDataSet)
     rowxAddresses = xAddressesSet.xAddresses.NewxAddressesRow
@@ -645,7 +651,7 @@ Public Class xAddressesDataAdapter
       Cleanup()
     End Try
 
-    Return 0
+    Return dataSet.Tables(0).Rows.Count - rowsBefore
   End Function
 
   ''' <summary>
@@ -688,6 +694,7 @@ Public Class xAddressesDataAdapter
   ''' <param name="dataSet">a <see cref="xAddressesDataSet">xAddressesDataSet</see>
   ''' ...</param>
   Public Overridable Function FillByStateID(ByVal dataSet As xAddressesDataSet, ByVal stateID As Long) As Integer Implements IxAddressesDataAdapter.FillByStateID
+    Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
     InitializeMembers()
     xAddressesSet = CType(dataSet, xAddressesDataSet)
     rowxAddresses = xAddressesSet.xAddresses.NewxAddressesRow
@@ -699,7 +706,7 @@ Public Class xAddressesDataAdapter
       Cleanup()
     End Try
 
-    Return 0
+    Return dataSet.Tables(0).Rows.Count - rowsBefore
   End Function
 
   ''' <summary>
@@ -708,6 +715,7 @@ Public Class xAddressesDataAdapter
   ''' <param name="dataSet">a <see cref="xAddressesDataSet">xAddressesDataSet</see>
   ''' ...</param>
   Public Overridable Function FillPageByStateID(ByVal dataSet As xAddressesDataSet, ByVal stateID As Long, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxAddressesDataAdapter.FillPageByStateID
+    Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
     InitializeMembers()
     xAddressesSet = CType(dataSet, xAddressesDataSet)
     rowxAddresses = xAddressesSet.xAddresses.NewxAddressesRow
@@ -719,7 +727,7 @@ Public Class xAddressesDataAdapter
       Cleanup()
     End Try
 
-    Return 0
+    Return dataSet.Tables(0).Rows.Count - rowsBefore
   End Function
 
   ''' <summary>
@@ -762,6 +770,7 @@ Public Class xAddressesDataAdapter
   ''' <param name="dataSet">a <see cref="xAddressesDataSet">xAddressesDataSet</see>
   ''' ...</param>
   Public Overridable Function FillBySuburbID(ByVal dataSet As xAddressesDataSet, ByVal suburbID As Long) As Integer Implements IxAddressesDataAdapter.FillBySuburbID
+    Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
     InitializeMembers()
     xAddressesSet = CType(dataSet, xAddressesDataSet)
     rowxAddresses = xAddressesSet.xAddresses.NewxAddressesRow
@@ -773,7 +782,7 @@ Public Class xAddressesDataAdapter
       Cleanup()
     End Try
 
-    Return 0
+    Return dataSet.Tables(0).Rows.Count - rowsBefore
   End Function
 
   ''' <summary>
@@ -782,6 +791,7 @@ Public Class xAddressesDataAdapter
   ''' <param name="dataSet">a <see cref="xAddressesDataSet">xAddressesDataSet</see>
   ''' ...</param>
   Public Overridable Function FillPageBySuburbID(ByVal dataSet As xAddressesDataSet, ByVal suburbID As Long, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxAddressesDataAdapter.FillPageBySuburbID
+    Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
     InitializeMembers()
     xAddressesSet = CType(dataSet, xAddressesDataSet)
     rowxAddresses = xAddressesSet.xAddresses.NewxAddressesRow
@@ -793,7 +803,7 @@ Public Class xAddressesDataAdapter
       Cleanup()
     End Try
 
-    Return 0
+    Return dataSet.Tables(0).Rows.Count - rowsBefore
   End Function
 
   ''' <summary>
@@ -836,6 +846,7 @@ Public Class xAddressesDataAdapter
   ''' <param name="dataSet">a <see cref="xAddressesDataSet">xAddressesDataSet</see>
   ''' ...</param>
   Public Overridable Function FillByCountryID(ByVal dataSet As xAddressesDataSet, ByVal countryID As Long) As Integer Implements IxAddressesDataAdapter.FillByCountryID
+    Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
     InitializeMembers()
     xAddressesSet = CType(dataSet, xAddressesDataSet)
     rowxAddresses = xAddressesSet.xAddresses.NewxAddressesRow
@@ -847,7 +858,7 @@ Public Class xAddressesDataAdapter
       Cleanup()
     End Try
 
-    Return 0
+    Return dataSet.Tables(0).Rows.Count - rowsBefore
   End Function
 
   ''' <summary>
@@ -856,6 +867,7 @@ Public Class xAddressesDataAdapter
   ''' <param name="dataSet">a <see cref="xAddressesDataSet">xAddressesDataSet</see>
   ''' ...</param>
   Public Overridable Function FillPageByCountryID(ByVal dataSet As xAddressesDataSet, ByVal countryID As Long, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxAddressesDataAdapter.FillPageByCountryID
+    Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
     InitializeMembers()
     xAddressesSet = CType(dataSet, xAddressesDataSet)
     rowxAddresses = xAddressesSet.xAddresses.NewxAddressesRow
@@ -867,7 +879,7 @@ Public Class xAddressesDataAdapter
       Cleanup()
     End Try
 
-    Return 0
+    Return dataSet.Tables(0).Rows.Count - rowsBefore
   End Function
 
   ''' <summary>
@@ -910,6 +922,7 @@ Public Class xAddressesDataAdapter
   ''' <param name="dataSet">a <see cref="xAddressesDataSet">xAddressesDataSet</see>
   ''' ...</param>
   Public Overridable Function FillByCompanyID(ByVal dataSet As xAddressesDataSet, ByVal companyID As Long) As Integer Implements IxAddressesDataAdapter.FillByCompanyID
+    Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
     InitializeMembers()
     xAddressesSet = CType(dataSet, xAddressesDataSet)
     rowxAddresses = xAddressesSet.xAddresses.NewxAddressesRow
@@ -921,7 +934,7 @@ Public Class xAddressesDataAdapter
       Cleanup()
     End Try
 
-    Return 0
+    Return dataSet.Tables(0).Rows.Count - rowsBefore
   End Function
 
   ''' <summary>
@@ -930,6 +943,7 @@ Public Class xAddressesDataAdapter
   ''' <param name="dataSet">a <see cref="xAddressesDataSet">xAddressesDataSet</see>
   ''' ...</param>
   Public Overridable Function FillPageByCompanyID(ByVal dataSet As xAddressesDataSet, ByVal companyID As Long, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxAddressesDataAdapter.FillPageByCompanyID
+    Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
     InitializeMembers()
     xAddressesSet = CType(dataSet, xAddressesDataSet)
     rowxAddresses = xAddressesSet.xAddresses.NewxAddressesRow
@@ -941,7 +955,7 @@ Public Class xAddressesDataAdapter
       Cleanup()
     End Try
 
-    Return 0
+    Return dataSet.Tables(0).Rows.Count - rowsBefore
   End Function
 
   ''' <summary>
@@ -987,11 +1001,12 @@ Public Class xAddressesDataAdapter
       xAddressesSet = New xAddressesDataSet
       Fill(xAddressesSet)
       dataSet.Merge(xAddressesSet)
-      Return 0
+      Return xAddressesSet.Tables(0).Rows.Count
     End If
   End Function
 
   Public Overridable Function FillPage(ByVal dataSet As xAddressesDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxAddressesDataAdapter.FillPage
+    Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
     InitializeMembers()
     xAddressesSet = CType(dataSet, xAddressesDataSet)
     Try
@@ -1001,7 +1016,7 @@ Public Class xAddressesDataAdapter
       Cleanup()
     End Try
 
-    Return 0
+    Return dataSet.Tables(0).Rows.Count - rowsBefore
   End Function
 
   ''' <summary>

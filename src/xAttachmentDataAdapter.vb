@@ -129,18 +129,20 @@ Public Class xAttachmentDataAdapter
 	End Function
 
 	''' <summary>
-	''' Throws xAttachmentNotFoundException when no row has this id. Otherwise it always returns 0.
+	''' Throws xAttachmentNotFoundException when no row has this id. Otherwise it returns the number of rows added.
 	''' </summary>
 	Overridable Overloads Function Fill(ByVal dataSet As xAttachmentDataSet, ByVal attachmentID As Long) As Integer Implements IxAttachmentDataAdapter.Fill
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		If Not FillByAttachmentID(dataSet, attachmentID) Then
 			Throw New xAttachmentNotFoundException(String.Format(System.Globalization.CultureInfo.InvariantCulture, resourceManager.GetString("inex"), New Object() {resourceManagerTables.GetString("xAttachment")}))
 		End If
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 	Overridable Overloads Function Fill(ByVal dataSet As xAttachmentDataSet) As Integer Implements IxAttachmentDataAdapter.Fill
 		' Once GetFillParameters has been called, this overload loads only the record whose id is
 		' in that parameter's Value instead of every row, when that Value is set.
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		If Not (fillDataParameters Is Nothing) AndAlso Not (fillDataParameters(0).Value Is Nothing) Then
 			Fill(dataSet, long.Parse(fillDataParameters(0).Value.ToString()))
 		Else
@@ -155,7 +157,7 @@ Public Class xAttachmentDataAdapter
 				Cleanup()
 			End Try
 		End If
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 	Public Overridable Function FillByAttachmentID(ByVal dataSet As xAttachmentDataSet, ByVal attachmentID As Long) As Boolean Implements IxAttachmentDataAdapter.FillByAttachmentID
@@ -180,6 +182,7 @@ Public Class xAttachmentDataAdapter
 	End Function
 
 	Public Overridable Function FillByAttachmentTypeID(ByVal dataSet As xAttachmentDataSet, ByVal attachmentTypeID As Long) As Integer Implements IxAttachmentDataAdapter.FillByAttachmentTypeID
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		InitializeMembers()
 		xAttachmentSet = dataSet
 		rowxAttachment = xAttachmentSet.xAttachment.NewxAttachmentRow()
@@ -190,13 +193,14 @@ Public Class xAttachmentDataAdapter
 		Finally
 			Cleanup()
 		End Try
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 	''' <summary>
 	''' startRow counts the rows to skip in AttachmentID order, so the first page is startRow 0.
 	''' </summary>
 	Public Overridable Function FillPageByAttachmentTypeID(ByVal dataSet As xAttachmentDataSet, ByVal attachmentTypeID As Long, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxAttachmentDataAdapter.FillPageByAttachmentTypeID
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		InitializeMembers()
 		xAttachmentSet = dataSet
 		rowxAttachment = xAttachmentSet.xAttachment.NewxAttachmentRow()
@@ -207,7 +211,7 @@ Public Class xAttachmentDataAdapter
 		Finally
 			Cleanup()
 		End Try
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 	Public Overridable Function GetRecordCountByAttachmentTypeID(ByVal attachmentTypeID As Long) As Integer Implements IxAttachmentDataAdapter.GetRecordCountByAttachmentTypeID
@@ -250,11 +254,12 @@ Public Class xAttachmentDataAdapter
 			xAttachmentSet = New xAttachmentDataSet()
 			Fill(xAttachmentSet)
 			dataSet.Merge(xAttachmentSet)
-			Return 0
+			Return xAttachmentSet.Tables(0).Rows.Count
 		End If
 	End Function
 
 	Public Overridable Function FillPage(ByVal dataSet As xAttachmentDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxAttachmentDataAdapter.FillPage
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		InitializeMembers()
 		xAttachmentSet = dataSet
 		Try
@@ -263,7 +268,7 @@ Public Class xAttachmentDataAdapter
 		Finally
 			Cleanup()
 		End Try
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 	Public Overridable Function GetRecordCount() As Integer Implements IxAttachmentDataAdapter.GetRecordCount

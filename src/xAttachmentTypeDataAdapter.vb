@@ -130,15 +130,17 @@ Public Class xAttachmentTypeDataAdapter
     End Function
 
     Public Overridable Overloads Function Fill(ByVal dataSet As xAttachmentTypeDataSet, ByVal attachmentTypeID As Long) As Integer Implements IxAttachmentTypeDataAdapter.Fill
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If Not FillByAttachmentTypeID(dataSet, attachmentTypeID) Then
             ' Unlike FillByAttachmentTypeID, which returns False, this overload throws when the ID
             ' does not exist.
             Throw New xAttachmentTypeNotFoundException(String.Format(CultureInfo.InvariantCulture, resourceManager.GetString("inex"), resourceManagerTables.GetString("xAttachmentType")))
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Overloads Function Fill(ByVal dataSet As xAttachmentTypeDataSet) As Integer Implements IxAttachmentTypeDataAdapter.Fill
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
             ' GetFillParameters creates this parameter, and the caller must set its Value to an ID
             ' before calling Fill. The value is parsed from its string form as Int64.
@@ -154,7 +156,7 @@ Public Class xAttachmentTypeDataAdapter
                 Cleanup()
             End Try
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Overloads Function FillByAttachmentTypeID(ByVal dataSet As xAttachmentTypeDataSet, ByVal attachmentTypeID As Long) As Boolean Implements IxAttachmentTypeDataAdapter.FillByAttachmentTypeID
@@ -188,10 +190,11 @@ Public Class xAttachmentTypeDataAdapter
         xAttachmentTypeSet = New xAttachmentTypeDataSet
         Fill(xAttachmentTypeSet)
         dataSet.Merge(xAttachmentTypeSet)
-        Return 0
+        Return xAttachmentTypeSet.Tables(0).Rows.Count
     End Function
 
     Public Overridable Overloads Function FillPage(ByVal dataSet As xAttachmentTypeDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxAttachmentTypeDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         InitializeMembers()
         xAttachmentTypeSet = dataSet
         Try
@@ -200,7 +203,7 @@ Public Class xAttachmentTypeDataAdapter
         Finally
             Cleanup()
         End Try
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Function GetRecordCount() As Integer Implements IxAttachmentTypeDataAdapter.GetRecordCount

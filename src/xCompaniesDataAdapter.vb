@@ -89,7 +89,7 @@ Public Class xCompaniesDataAdapter
     ''' Fill the xCompanies table of an xCompaniesDataSet based on the values of a dataRecord.
     ''' </summary>
     ''' <param name="dataRecord">A data record containing the key values for the xCompaniesDataSet.xCompanies table</param>
-    ''' <returns>Always 0</returns>
+    ''' <returns>The number of rows added</returns>
     ''' <remarks>All the key fields must be present on the data record.</remarks>
     Public Overridable Function Fill(ByVal dataSet As xCompaniesDataSet, ByVal dataRecord As IDataRecord) As Integer
         Return Fill(dataSet, CLng(dataRecord("CompanyID")))
@@ -100,7 +100,7 @@ Public Class xCompaniesDataAdapter
     ''' Fill the xCompanies table of an xCompaniesDataSet based on the values of a data row.
     ''' </summary>
     ''' <param name="dataRecord">A data row containing the key values for the xCompaniesDataSet.xCompanies table</param>
-    ''' <returns>Always 0</returns>
+    ''' <returns>The number of rows added</returns>
     ''' <remarks>All the key fields must be present on the data row.</remarks>
     Public Overridable Function Fill(ByVal dataSet As xCompaniesDataSet, ByVal dataRecord As DataRow) As Integer
         Return Fill(dataSet, CLng(dataRecord("CompanyID")))
@@ -111,26 +111,28 @@ Public Class xCompaniesDataAdapter
     ''' Fill the xCompanies table of an xCompaniesDataSet based on the values of its primary key.
     ''' </summary>
     ''' <param name="companyID">Value for the CompanyID column to be filled in</param>
-    ''' <returns>Always 0</returns>
+    ''' <returns>The number of rows added</returns>
     Public Overridable Function Fill(ByVal dataSet As xCompaniesDataSet, ByVal companyID As Int64) As Integer Implements IxCompaniesDataAdapter.Fill
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
         If (Not FillByCompanyID(dataSet, companyID)) Then
             ' FillByCompanyID returned False, meaning no row has this CompanyID.
             Throw New xCompaniesNotFoundException(String.Format(CultureInfo.InvariantCulture, resourceManager.GetString("inex"), resourceManagerTables.GetString("xCompanies")))
         End If
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     ''' <summary>
     ''' Fill the xCompanies table of an xCompaniesDataSet based on a hierarchy of foreign keys.
     ''' </summary>
-    ''' <returns>Always 0</returns>
+    ''' <returns>The number of rows added</returns>
     ''' <remarks>All rows of the xCompaniesDataSet.xCompanies table will be selected.</remarks>
     Public Overridable Function Fill(ByVal dataSet As xCompaniesDataSet) As Integer Implements IxCompaniesDataAdapter.Fill
 
         ' Set once GetFillParameters has been called. When parameter 0 holds a value, Fill
         ' loads only the company with that ID, and throws xCompaniesNotFoundException if there is none.
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If (Me.fillDataParameters IsNot Nothing AndAlso Me.fillDataParameters(0).Value IsNot Nothing) Then
             Return Fill(dataSet, Long.Parse(Me.fillDataParameters(0).Value.ToString()))
         End If
@@ -152,7 +154,7 @@ Public Class xCompaniesDataAdapter
             Me.Cleanup()
         End Try
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     ''' <summary>
@@ -193,8 +195,9 @@ Public Class xCompaniesDataAdapter
     ''' </summary>
     ''' <param name="companyTypeID">The CompanyTypeID column to be filled in</param>
     ''' <param name="dataSet">An xCompaniesDataSet instance.</param>
-    ''' <returns>Always 0</returns>
+    ''' <returns>The number of rows added</returns>
     Public Overridable Function FillByCompanyTypeID(ByVal dataSet As xCompaniesDataSet, ByVal companyTypeID As Int64) As Integer Implements IxCompaniesDataAdapter.FillByCompanyTypeID
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Me.InitializeMembers()
         Me.xCompaniesSet = dataSet
         Me.rowxCompanies = Me.xCompaniesSet.xCompanies.NewxCompaniesRow
@@ -211,7 +214,7 @@ Public Class xCompaniesDataAdapter
             Me.Cleanup()
         End Try
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     ''' <summary>
@@ -222,8 +225,9 @@ Public Class xCompaniesDataAdapter
     '''from startRow to the end is retrieved. Pass -1 to retrieve all rows.</param>
     ''' <param name="companyTypeID">The CompanyTypeID column to be filled in</param>
     ''' <param name="dataSet">An xCompaniesDataSet instance.</param>
-    ''' <returns>Always 0</returns>
+    ''' <returns>The number of rows added</returns>
     Public Overridable Function FillPageByCompanyTypeID(ByVal dataSet As xCompaniesDataSet, ByVal companyTypeID As Int64, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxCompaniesDataAdapter.FillPageByCompanyTypeID
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Me.InitializeMembers()
         Me.xCompaniesSet = dataSet
         Me.rowxCompanies = Me.xCompaniesSet.xCompanies.NewxCompaniesRow
@@ -240,7 +244,7 @@ Public Class xCompaniesDataAdapter
             Me.Cleanup()
         End Try
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Function GetRecordCountByCompanyTypeID(ByVal companyTypeID As Int64) As Integer Implements IxCompaniesDataAdapter.GetRecordCountByCompanyTypeID
@@ -286,7 +290,7 @@ Public Class xCompaniesDataAdapter
             Me.Fill(Me.xCompaniesSet)
 
             dataSet.Merge(Me.xCompaniesSet)
-            Return 0
+            Return xCompaniesSet.Tables(0).Rows.Count
         End If
     End Function
 
@@ -296,9 +300,10 @@ Public Class xCompaniesDataAdapter
     ''' <param name="startRow"> First row to be retrieved (0 = first row).</param>
     ''' <param name="maxRows">Number of rows to be retrieved. if greater than the number of available rows everything
     '''from startRow to the end is retrieved. Pass -1 to retrieve all rows.</param>
-    ''' <returns>Always 0</returns>
+    ''' <returns>The number of rows added</returns>
     ''' <remarks>All rows starting from key values set up in the current xCompaniesDataSet.xCompanies will be selected.</remarks>
     Public Overridable Function FillPage(ByVal dataSet As xCompaniesDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxCompaniesDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
         Me.InitializeMembers()
 
@@ -313,7 +318,7 @@ Public Class xCompaniesDataAdapter
             Me.Cleanup()
         End Try
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Function GetRecordCount() As Integer Implements IxCompaniesDataAdapter.GetRecordCount
@@ -364,7 +369,7 @@ Public Class xCompaniesDataAdapter
     ''' Update the data source from an xCompaniesDataSet instance.
     ''' </summary>
     ''' <param name="dataSet">The data set to be used for the update.</param>
-    ''' <returns>Always 0</returns>
+    ''' <returns>The number of rows added</returns>
     Public Overridable Function Update(ByVal dataSet As DataSet) As Integer Implements System.Data.IDataAdapter.Update, IxCompaniesDataAdapter.Update
         ' Initialize general members
         Me.InitializeMembers()

@@ -135,14 +135,16 @@ Public Class xCompanyTypesDataAdapter
   End Function
 
   Public Overridable Function Fill(ByVal dataSet As xCompanyTypesDataSet, ByVal companyTypeID As Long) As Integer Implements IxCompanyTypesDataAdapter.Fill
+      Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
       If Not Me.FillByCompanyTypeID(dataSet, companyTypeID) Then
           ' A missing record is reported as an exception rather than as a return value.
           Throw New xCompanyTypesNotFoundException(String.Format(System.Globalization.CultureInfo.InvariantCulture, resourceManager.GetString("inex"), resourceManagerTables.GetString("xCompanyTypes")))
       End If
-      Return 0
+      Return dataSet.Tables(0).Rows.Count - rowsBefore
   End Function ' Fill
 
   Public Overridable Function Fill(ByVal dataSet As xCompanyTypesDataSet) As Integer Implements IxCompanyTypesDataAdapter.Fill
+      Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
       If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
           ' Once GetFillParameters has been called and a value set, Fill loads only the row whose ID
           ' is in parameter 0. Its Value must convert to text that parses as a Long, or this throws.
@@ -157,7 +159,7 @@ Public Class xCompanyTypesDataAdapter
       Finally
           Me.Cleanup()
       End Try
-      Return 0
+      Return dataSet.Tables(0).Rows.Count - rowsBefore
   End Function ' Fill
 
   Public Overridable Function FillByCompanyTypeID(ByVal dataSet As xCompanyTypesDataSet, ByVal companyTypeID As Long) As Boolean Implements IxCompanyTypesDataAdapter.FillByCompanyTypeID
@@ -187,11 +189,12 @@ Public Class xCompanyTypesDataAdapter
           Me.xCompanyTypesSet = New xCompanyTypesDataSet()
           Me.Fill(Me.xCompanyTypesSet)
           dataSet.Merge(Me.xCompanyTypesSet)
-          Return 0
+          Return xCompanyTypesSet.Tables(0).Rows.Count
       End If
   End Function
 
   Public Overridable Function FillPage(ByVal dataSet As xCompanyTypesDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxCompanyTypesDataAdapter.FillPage
+      Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
       Me.InitializeMembers()
       Me.xCompanyTypesSet = dataSet
       Try
@@ -200,7 +203,7 @@ Public Class xCompanyTypesDataAdapter
       Finally
           Me.Cleanup()
       End Try
-      Return 0
+      Return dataSet.Tables(0).Rows.Count - rowsBefore
   End Function ' FillPage
 
 #End Region

@@ -79,16 +79,18 @@ End Function
 Public Overridable Function Fill(ByVal dataSet As xConfigurationsDataSet, ByVal configurationKey As String) As Integer Implements IxConfigurationsDataAdapter.Fill
 	' Unlike FillByConfigurationKey, a missing key raises xConfigurationsNotFoundException
 	' instead of returning False.
+	Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 	If Not FillByConfigurationKey(dataSet,configurationKey) THEN
 		Throw New xConfigurationsDataAdapter.xConfigurationsNotFoundException(String.Format(System.Globalization.CultureInfo.InvariantCulture, resourceManager.GetString("inex"), resourcemanagerTables.GetString("xConfigurations")))
 	End If 
-	Return 0
+	Return dataSet.Tables(0).Rows.Count - rowsBefore
 End Function
 
 ' Fills a ConfigurationsDataSet
    Public Overridable Function Fill(ByVal dataSet As xConfigurationsDataSet) As Integer Implements IxConfigurationsDataAdapter.Fill
 	' After GetFillParameters, Fill loads only the key in the parameter's Value, when it is
 	' set.
+	Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 	If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
 		Fill(dataSet,fillDataParameters(0).Value.ToString)      'this calls the primary-key Fill method
 	Else
@@ -101,7 +103,7 @@ End Function
 		Cleanup()
        End Try
 	End If
-	Return 0
+	Return dataSet.Tables(0).Rows.Count - rowsBefore
 End Function
 
 Public Overridable Function FillByConfigurationKey(ByVal dataSet As xConfigurationsDataSet, configurationKey As String) As Boolean Implements IxConfigurationsDataAdapter.FillByConfigurationKey
@@ -134,12 +136,13 @@ End Function
 		xConfigurationsSet = new xConfigurationsDataSet
 		Fill(xConfigurationsSet)
 		dataSet.Merge(xConfigurationsSet)
-		return 0
+		Return xConfigurationsSet.Tables(0).Rows.Count
 	End If
    End Function
 
    'This method fills the dataset according to specified paging parameters.
 Public Overridable Function FillPage(ByVal dataSet As xConfigurationsDataSet,ByVal startRow as Integer, ByVal maxRows as Integer) As Integer Implements IxConfigurationsDataAdapter.FillPage
+	Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 	InitializeMembers()
 	xConfigurationsSet = dataSet
 	Try
@@ -148,7 +151,7 @@ Public Overridable Function FillPage(ByVal dataSet As xConfigurationsDataSet,ByV
 	Finally
 		Cleanup()
 	End Try
-	Return 0
+	Return dataSet.Tables(0).Rows.Count - rowsBefore
 End Function
 
 ' Return records count 

@@ -131,15 +131,17 @@ Public Class xContactsDataAdapter
 	End Function
 
 	Public Overridable Function Fill(ByVal dataSet As xContactsDataSet, ByVal contactID As Int64) As Integer Implements IxContactsDataAdapter.Fill
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		If Not FillByContactID(dataSet, contactID) Then
 			Throw New xContactsNotFoundException(String.Format(CultureInfo.InvariantCulture, resourceManager.GetString("inex"), resourceManagerTables.GetString("xContacts")))
 		End If
 
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 
 	Public Overridable Function Fill(ByVal dataSet As xContactsDataSet) As Integer Implements IxContactsDataAdapter.Fill
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
 			' This branch runs only after GetFillParameters was called and its first Value set. That
 			' Value must hold a number, because non-numeric text throws. A
@@ -156,7 +158,7 @@ Public Class xContactsDataAdapter
 			End Try
 		End If
 
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 	Public Overridable Function FillByContactID(ByVal dataSet As xContactsDataSet, ByVal contactID As Int64) As Boolean Implements IxContactsDataAdapter.FillByContactID
@@ -182,6 +184,7 @@ Public Class xContactsDataAdapter
 	End Function
 
 	Public Overridable Function FillByCompanyID(ByVal dataSet As xContactsDataSet, ByVal companyID As Int64) As Integer Implements IxContactsDataAdapter.FillByCompanyID
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		InitializeMembers()
 		Me.xContactsSet = dataSet
 		rowxContacts = xContactsSet.xContacts.NewxContactsRow()
@@ -193,7 +196,7 @@ Public Class xContactsDataAdapter
 			Cleanup()
 		End Try
 
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 	''' <summary>
@@ -201,6 +204,7 @@ Public Class xContactsDataAdapter
 	''' maxRows = 10 gives the 21st to 30th contacts of the company by ContactID.
 	''' </summary>
 	Public Overridable Function FillPageByCompanyID(ByVal dataSet As xContactsDataSet, ByVal companyID As Int64, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxContactsDataAdapter.FillPageByCompanyID
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		InitializeMembers()
 		Me.xContactsSet = dataSet
 		rowxContacts = xContactsSet.xContacts.NewxContactsRow()
@@ -212,7 +216,7 @@ Public Class xContactsDataAdapter
 			Cleanup()
 		End Try
 
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 
@@ -249,6 +253,7 @@ Public Class xContactsDataAdapter
 	End Function
 
 	Public Overridable Function FillBySalutationID(ByVal dataSet As xContactsDataSet, ByVal salutationID As Int64) As Integer Implements IxContactsDataAdapter.FillBySalutationID
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		InitializeMembers()
 		Me.xContactsSet = dataSet
 		rowxContacts = xContactsSet.xContacts.NewxContactsRow()
@@ -260,10 +265,11 @@ Public Class xContactsDataAdapter
 			Cleanup()
 		End Try
 
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 	Public Overridable Function FillPageBySalutationID(ByVal dataSet As xContactsDataSet, ByVal salutationID As Int64, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxContactsDataAdapter.FillPageBySalutationID
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		InitializeMembers()
 		Me.xContactsSet = dataSet
 		rowxContacts = xContactsSet.xContacts.NewxContactsRow()
@@ -275,7 +281,7 @@ Public Class xContactsDataAdapter
 			Cleanup()
 		End Try
 
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 
@@ -311,6 +317,7 @@ Public Class xContactsDataAdapter
 	End Function
 
 	Public Overridable Function FillByDepartmentID(ByVal dataSet As xContactsDataSet, ByVal departmentID As Int64) As Integer Implements IxContactsDataAdapter.FillByDepartmentID
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		InitializeMembers()
 		Me.xContactsSet = dataSet
 		rowxContacts = xContactsSet.xContacts.NewxContactsRow()
@@ -322,10 +329,11 @@ Public Class xContactsDataAdapter
 			Cleanup()
 		End Try
 
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 	Public Overridable Function FillPageByDepartmentID(ByVal dataSet As xContactsDataSet, ByVal departmentID As Int64, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxContactsDataAdapter.FillPageByDepartmentID
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		InitializeMembers()
 		Me.xContactsSet = dataSet
 		rowxContacts = xContactsSet.xContacts.NewxContactsRow()
@@ -337,7 +345,7 @@ Public Class xContactsDataAdapter
 			Cleanup()
 		End Try
 
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 
@@ -383,11 +391,12 @@ Public Class xContactsDataAdapter
 			xContactsSet = New xContactsDataSet()
 			Fill(xContactsSet)
 			dataSet.Merge(xContactsSet)
-			Return 0
+			Return xContactsSet.Tables(0).Rows.Count
 		End If
 	End Function
 
 	Public Overridable Function FillPage(ByVal dataSet As xContactsDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxContactsDataAdapter.FillPage
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		InitializeMembers()
 		Me.xContactsSet = dataSet
 		Try
@@ -397,7 +406,7 @@ Public Class xContactsDataAdapter
 			Cleanup()
 		End Try
 
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 

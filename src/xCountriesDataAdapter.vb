@@ -273,10 +273,11 @@ Public Class xCountriesDataAdapter
     End Function
 
     Public Overridable Overloads Function Fill(ByVal dataSet As xCountriesDataSet, ByVal countryID As Long) As Integer Implements IxCountriesDataAdapter.Fill
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If Not FillByCountryID(dataSet, countryID) Then
             Throw New xCountriesNotFoundException(String.Format(CultureInfo.InvariantCulture, resourceManager.GetString("inex"), resourceManagerTables.GetString("xCountries")))
         Else
-            Return 0
+            Return dataSet.Tables(0).Rows.Count - rowsBefore
         End If
     End Function
 
@@ -289,6 +290,7 @@ Public Class xCountriesDataAdapter
         ' Once GetFillParameters has been called, Fill loads only the country whose ID is in
         ' that parameter's Value, and it throws xCountriesNotFoundException if that ID is
         ' absent. Without a Value every country is loaded.
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
             ' Optimized path, if we've cached the data params
             Fill(dataSet, Long.Parse(fillDataParameters(0).Value.ToString()))
@@ -302,7 +304,7 @@ Public Class xCountriesDataAdapter
                 Cleanup()
             End Try
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Overloads Function FillByCountryID(ByVal dataSet As xCountriesDataSet, ByVal countryID As Long) As Boolean Implements IxCountriesDataAdapter.FillByCountryID
@@ -341,7 +343,7 @@ Public Class xCountriesDataAdapter
             xCountriesSet = New xCountriesDataSet
             Fill(xCountriesSet)
             dataSet.Merge(xCountriesSet)
-            Return 0
+            Return xCountriesSet.Tables(0).Rows.Count
         End If
 
     End Function
@@ -351,6 +353,7 @@ Public Class xCountriesDataAdapter
     ''' rows and ignores startRow.
     ''' </summary>
     Public Overridable Overloads Function FillPage(ByVal dataSet As xCountriesDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxCountriesDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         InitializeMembers()
         xCountriesSet = dataSet
         Try
@@ -359,7 +362,7 @@ Public Class xCountriesDataAdapter
         Finally
             Cleanup()
         End Try
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Function GetRecordCount() As Integer Implements IxCountriesDataAdapter.GetRecordCount

@@ -103,17 +103,19 @@ Public Class xDefaultsDataAdapter
         Return Fill(dataSet, CType(dataRecord("DefaultID"), Long))
     End Function
     ''' <summary>
-    ''' Throws when no row has this ID. Otherwise it always returns 0.
+    ''' Throws when no row has this ID. Otherwise it returns the number of rows added.
     ''' </summary>
     Public Overridable Function Fill(ByVal dataSet As xDefaultsDataSet, ByVal defaultID As Long) As Integer Implements IxDefaultsDataAdapter.Fill
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If (Not FillByDefaultID(dataSet, defaultID)) Then
             Throw New xDefaultsNotFoundException(String.Format(CultureInfo.InvariantCulture, resourceManager.GetString("inex"), resourceManagerTables.GetString("xDefaults")))
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
     Public Overridable Function Fill(ByVal dataSet As xDefaultsDataSet) As Integer Implements IxDefaultsDataAdapter.Fill
         ' Once GetFillParameters has been called and its Value set, every Fill of a typed dataset
         ' loads by ID. Its text is parsed as a Long.
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If (Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing) Then
             Fill(dataSet, Long.Parse(fillDataParameters(0).Value.ToString))
         Else
@@ -127,7 +129,7 @@ Public Class xDefaultsDataAdapter
                 Cleanup()
             End Try
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
     Public Overridable Function FillByDefaultID(ByVal dataSet As xDefaultsDataSet, ByVal defaultID As Long) As Boolean Implements IxDefaultsDataAdapter.FillByDefaultID
         InitializeMembers()
@@ -161,12 +163,13 @@ Public Class xDefaultsDataAdapter
             Fill(xDefaultsSet)
             dataSet.Merge(xDefaultsSet)
             'this merge won't work if it contains dataset specific tables
-            Return 0
+            Return xDefaultsSet.Tables(0).Rows.Count
         End If
     End Function
 #End Region
 #Region "Paged Fill Methods"
     Public Overridable Function FillPage(ByVal dataSet As xDefaultsDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxDefaultsDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         InitializeMembers()
         xDefaultsSet = dataSet
         Try
@@ -175,7 +178,7 @@ Public Class xDefaultsDataAdapter
         Finally
             Cleanup()
         End Try
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 #End Region
 #Region "RecordCount Methods"

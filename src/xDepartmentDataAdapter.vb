@@ -98,15 +98,17 @@ Public Class xDepartmentDataAdapter
 
 	Public Overridable Overloads Function Fill(dataSet As xDepartmentDataSet, departmentID As Int64) As Integer Implements IxDepartmentDataAdapter.Fill
 		' A missing record is reported as an exception rather than as a return value.
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		If Not FillByDepartmentID(dataSet, departmentID) Then
 			Throw new xDepartmentNotFoundException(String.Format(CultureInfo.InvariantCulture, resourceManager.GetString("inex"), resourceManagerTables.GetString("xDepartment")))
 		End If
 		' The return value carries no record count.
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 
 	End Function
 
 	Public Overridable Overloads Function Fill(dataSet As xDepartmentDataSet) As Integer Implements IxDepartmentDataAdapter.Fill
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		If fillDataParameters IsNot Nothing AndAlso fillDataParameters(0).Value IsNot Nothing AndAlso Not Convert.IsDBNull(fillDataParameters(0).Value) Then
 			' The DepartmentID value placed in the array returned by GetFillParameters
 			' switches Fill to a single-row load. That load throws
@@ -123,7 +125,7 @@ Public Class xDepartmentDataAdapter
 				Cleanup()
 			End Try
 		End If
-		Return 0 ' for now, until some certain use for the record count...
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 	' Fill a single row given the primary key(s)
@@ -158,12 +160,13 @@ Public Class xDepartmentDataAdapter
 			xDepartmentSet = New xDepartmentDataSet()
 			Fill(xDepartmentSet)
 			dataSet.Merge(xDepartmentSet)
-			Return 0
+			Return xDepartmentSet.Tables(0).Rows.Count
 		End If
 	End Function
 
 
 	Public Overridable Function FillPage(dataSet As xDepartmentDataSet, startRow As Integer, maxRows As Integer) As Integer Implements IxDepartmentDataAdapter.FillPage
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		InitializeMembers()
 		xDepartmentSet = dataSet
 		Try
@@ -172,7 +175,7 @@ Public Class xDepartmentDataAdapter
 		Finally
 			Cleanup()
 		End Try
-		Return 0 ' for now, until some certain use for the record count...
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 
 	End Function
 

@@ -141,16 +141,18 @@ Public Class xErrorLoggingDataAdapter
     End Function
 
     Public Overridable Function Fill(ByVal dataSet As xErrorLoggingDataSet, ByVal logId As Long) As Integer Implements IxErrorLoggingDataAdapter.Fill
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If Not (Me.FillByLogId(dataSet, logId)) Then
             ' A missing LogId is reported as an exception here, whereas FillByLogId returns False.
             Throw New xErrorLoggingNotFoundException(String.Format(CultureInfo.InvariantCulture, resourceManager.GetString("inex"), resourceManagerTables.GetString("xErrorLogging")))
         End If
-        Return Nothing
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Function Fill(ByVal dataSet As xErrorLoggingDataSet) As Integer Implements IxErrorLoggingDataAdapter.Fill
         ' After GetFillParameters, Fill loads a single entry, so fillDataParameters(0).Value must
         ' hold a LogId first. An unknown LogId raises xErrorLoggingNotFoundException.
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If Not (fillDataParameters Is Nothing) AndAlso Not (fillDataParameters(0).Value Is Nothing) Then
             Me.Fill(dataSet, Long.Parse(fillDataParameters(0).Value.ToString()))
         Else
@@ -167,7 +169,7 @@ Public Class xErrorLoggingDataAdapter
             End Try
         End If
 
-        Return Nothing
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Function FillByLogId(ByVal dataSet As xErrorLoggingDataSet, ByVal logId As Long) As Boolean Implements IxErrorLoggingDataAdapter.FillByLogId
@@ -196,6 +198,7 @@ Public Class xErrorLoggingDataAdapter
     End Function
 
     Public Overridable Function FillByUserID(ByVal dataSet As xErrorLoggingDataSet, ByVal userID As Long) As Integer Implements IxErrorLoggingDataAdapter.FillByUserID
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Me.InitializeMembers()
 
         xErrorLoggingSet = dataSet
@@ -212,10 +215,11 @@ Public Class xErrorLoggingDataAdapter
             Cleanup()
         End Try
 
-        Return Nothing
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Function FillPageByUserID(ByVal dataSet As xErrorLoggingDataSet, ByVal userID As Long, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxErrorLoggingDataAdapter.FillPageByUserID
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Me.InitializeMembers()
 
         xErrorLoggingSet = dataSet
@@ -231,7 +235,7 @@ Public Class xErrorLoggingDataAdapter
             Cleanup()
         End Try
 
-        Return Nothing
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Function GetRecordCountByUserID(ByVal userID As Long) As Integer Implements IxErrorLoggingDataAdapter.GetRecordCountByUserID
@@ -288,7 +292,7 @@ Public Class xErrorLoggingDataAdapter
             Me.xErrorLoggingSet = New xErrorLoggingDataSet()
             Me.Fill(Me.xErrorLoggingSet)
             dataSet.Merge(Me.xErrorLoggingSet)
-            Return Nothing
+            Return Me.xErrorLoggingSet.Tables(0).Rows.Count
         End If
 
     End Function
@@ -296,6 +300,7 @@ Public Class xErrorLoggingDataAdapter
 #End Region
 
     Public Overridable Function FillPage(ByVal dataSet As xErrorLoggingDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxErrorLoggingDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         Me.InitializeMembers()
 
         xErrorLoggingSet = dataSet
@@ -308,7 +313,7 @@ Public Class xErrorLoggingDataAdapter
             Cleanup()
         End Try
 
-        Return Nothing
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Function GetRecordCount() As Integer Implements IxErrorLoggingDataAdapter.GetRecordCount

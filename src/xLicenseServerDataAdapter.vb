@@ -135,18 +135,20 @@ Public Class xLicenseServerDataAdapter
     End Function
 
     Public Overridable Function Fill(ByVal dataSet As xLicenseServerDataSet, ByVal licenseServerKey As String) As Integer Implements IxLicenseServerDataAdapter.Fill
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If Not FillByLicenseServerKey(dataSet, licenseServerKey) Then
             ' The key overload throws instead of returning an empty dataset when the key is
             ' absent.
             Throw New xLicenseServerNotFoundException(System.String.Format(System.Globalization.CultureInfo.InvariantCulture, resourceManager.GetString("inex"), New Object() {resourceManagerTables.GetString("xLicenseServer")}))
         End If
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Function Fill(ByVal dataSet As xLicenseServerDataSet) As Integer Implements IxLicenseServerDataAdapter.Fill
         ' Once GetFillParameters has created the parameters, this overload fills only the row
         ' whose key is in the first parameter, when it is set, instead of every row.
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If ((Not (fillDataParameters) Is Nothing AndAlso Not (fillDataParameters(0).Value) Is Nothing)) Then
             Fill(dataSet, fillDataParameters(0).Value.ToString())
         Else
@@ -161,7 +163,7 @@ Public Class xLicenseServerDataAdapter
             End Try
         End If
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     'NOTE: SELECT returns R/O Data  
@@ -204,7 +206,7 @@ Public Class xLicenseServerDataAdapter
         xLicenseServerSet = New xLicenseServerDataSet
         Fill(xLicenseServerSet)
         dataSet.Merge(xLicenseServerSet)
-        Return 0
+        Return xLicenseServerSet.Tables(0).Rows.Count
     End Function
 
 #End Region
@@ -216,6 +218,7 @@ Public Class xLicenseServerDataAdapter
     'NOTE:  FillPage, getting all rows of the first level and all 
     'child rows for each parent row.  The SELECT returns R/O Data.
     Public Overridable Function FillPage(ByVal dataSet As xLicenseServerDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxLicenseServerDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
         InitializeMembers()
         xLicenseServerSet = dataSet
@@ -226,7 +229,7 @@ Public Class xLicenseServerDataAdapter
             Cleanup()
         End Try
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
 #End Region

@@ -139,17 +139,19 @@ Public Class xLicensesDataAdapter
 	
 	
 	Overridable Overloads Function Fill(ByVal dataSet As xLicensesDataSet, ByVal licenseKey As String) As Integer Implements IxLicensesDataAdapter.Fill
-		' A missing key is an exception, not an empty result. The return value is always 0, not a
-		' row count.
+		' A missing key is an exception, not an empty result. The return value is the number
+		' of rows added.
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		If Not FillByLicenseKey(dataSet, licenseKey )  Then
 			Throw New xLicensesNotFoundException(String.Format(System.Globalization.CultureInfo.InvariantCulture, resManager.GetString("inex"), resourceManagerTables.GetString("xLicenses")))
 		End If
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 	
 	
 	Overridable Overloads Function Fill(ByVal dataSet as xLicensesDataSet) As Integer Implements IxLicensesDataAdapter.Fill
 		' Fill data by primary key if parameters are provided
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
 			' Once GetFillParameters has created the parameter and its Value is set, Fill loads only
 			' that key and throws if that key is missing.
@@ -165,7 +167,7 @@ Public Class xLicensesDataAdapter
 				Cleanup
 			End Try
 		End If
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 	
 	
@@ -204,7 +206,7 @@ Public Class xLicensesDataAdapter
 			xLicensesSet = New xLicensesDataSet
 			Fill(xLicensesSet)
 			dataSet.Merge(xLicensesSet)
-			Return 0
+			Return xLicensesSet.Tables(0).Rows.Count
 		End If
 	End Function
 	
@@ -213,6 +215,7 @@ Public Class xLicensesDataAdapter
 	''' </summary>
 	Overridable Overloads Function FillPage(ByVal dataSet as xLicensesDataSet,ByVal startRow As Int32, ByVal maxRows As Int32) As Integer Implements IxLicensesDataAdapter.FillPage
 		' Get records
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		InitializeMembers
 		xLicensesSet = dataSet
 		Try
@@ -221,7 +224,7 @@ Public Class xLicensesDataAdapter
 		Finally
 			Cleanup
 		End Try
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 	Public Overridable Function GetRecordCount() As Integer Implements IxLicensesDataAdapter.GetRecordCount

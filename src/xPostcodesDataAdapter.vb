@@ -149,6 +149,7 @@ Public Class xPostcodesDataAdapter
   Public Overloads Overridable Function Fill(
           ByVal dataSet As xPostcodesDataSet,
           ByVal postcodeID As Int64) As Int32 Implements IxPostcodesDataAdapter.Fill
+    Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
     If Not FillByPostcodeID(dataSet,
            postcodeID) Then
       Throw New xPostcodesNotFoundException(String.Format(System.Globalization.CultureInfo.InvariantCulture,
@@ -156,7 +157,7 @@ Public Class xPostcodesDataAdapter
                                  resourceManagerTables.GetString("xPostcodes")))
     End If
 
-    Return 0
+    Return dataSet.Tables(0).Rows.Count - rowsBefore
   End Function
 
   Public Overloads Overridable Function Fill(ByVal dataSet As xPostcodesDataSet) _
@@ -164,6 +165,7 @@ Public Class xPostcodesDataAdapter
     ' After GetFillParameters has been called and a value set, Fill loads only the record whose
     ' PostcodeID is in the first parameter, and throws xPostcodesNotFoundException if there is none. Otherwise
     ' every row is loaded.
+    Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
     If fillDataParameters IsNot Nothing AndAlso fillDataParameters(0).Value IsNot Nothing Then
       Fill(dataSet, Int64.Parse(fillDataParameters(0).Value.ToString()))
     Else
@@ -183,7 +185,7 @@ Public Class xPostcodesDataAdapter
       End Try
     End If
 
-    Return 0
+    Return dataSet.Tables(0).Rows.Count - rowsBefore
   End Function
 
   Public Overloads Overridable Function FillByPostcodeID(ByVal dataSet As xPostcodesDataSet,
@@ -219,7 +221,7 @@ Public Class xPostcodesDataAdapter
   Public Overloads Overridable Function Fill(ByVal dataSet As System.Data.DataSet) _
     As Int32 Implements System.Data.IDataAdapter.Fill, IxPostcodesDataAdapter.Fill
     ' A DataSet that is not an xPostcodesDataSet is filled through a temporary typed set and
-    ' merged in. The return value is 0 whatever is loaded.
+    ' merged in. The return value is the number of rows loaded.
     xPostcodesSet = TryCast(dataSet, xPostcodesDataSet)
 
     If (Not xPostcodesSet Is Nothing) Then
@@ -231,13 +233,14 @@ Public Class xPostcodesDataAdapter
       '-- Merge existing data --'
       dataSet.Merge(xPostcodesSet)
 
-      Return 0
+      Return xPostcodesSet.Tables(0).Rows.Count
     End If
   End Function
 
   Public Overloads Overridable Function FillPage(ByVal dataSet As xPostcodesDataSet,
           ByVal startRow As Int32, ByVal maxRows As Int32) As Int32 Implements IxPostcodesDataAdapter.FillPage
     '-- Initialize data members? --'
+    Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
     InitializeMembers()
 
     xPostcodesSet = dataSet
@@ -251,7 +254,7 @@ Public Class xPostcodesDataAdapter
       Cleanup()
     End Try
 
-    Return 0
+    Return dataSet.Tables(0).Rows.Count - rowsBefore
   End Function
 
   Public Overloads Overridable Function GetRecordCount() As Int32 Implements IxPostcodesDataAdapter.GetRecordCount

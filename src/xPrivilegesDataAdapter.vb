@@ -87,17 +87,19 @@ Public Class xPrivilegesDataAdapter
 
     Public Overridable Function Fill(ByVal dataSet As xPrivilegesDataSet, ByVal privilegeID As Long) As Integer Implements IxPrivilegesDataAdapter.Fill
         ' Loading by key throws when no row exists, so callers never get an empty result
-        ' silently. The return value is 0 even on success.
+        ' silently. The return value is the number of rows added.
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If Not FillByPrivilegeID(dataSet, privilegeID) Then
             Throw New xPrivilegesNotFoundException(String.Format(CultureInfo.InvariantCulture, resourceManager.GetString("inex"), resourceManagerTables.GetString("xPrivileges")))
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Function Fill(ByVal dataSet As xPrivilegesDataSet) As Integer Implements IxPrivilegesDataAdapter.Fill
         ' Once GetFillParameters has been called and a value set, this overload loads the single
         ' privilege whose ID is in parameter 0. The value must parse as a Long, and a missing row raises
         ' xPrivilegesNotFoundException.
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
             Fill(dataSet, Long.Parse(fillDataParameters(0).Value.ToString))
         Else
@@ -111,7 +113,7 @@ Public Class xPrivilegesDataAdapter
             End Try
         End If
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
 
     End Function
 
@@ -144,7 +146,7 @@ Public Class xPrivilegesDataAdapter
         xPrivilegesSet = New xPrivilegesDataSet
         Fill(xPrivilegesSet)
         dataSet.Merge(xPrivilegesSet)
-        Return 0
+        Return xPrivilegesSet.Tables(0).Rows.Count
 
     End Function
 
@@ -153,6 +155,7 @@ Public Class xPrivilegesDataAdapter
     ''' size. Loaded rows are accepted, so they are not seen as changes.
     ''' </summary>
     Public Overridable Function FillPage(ByVal dataSet As xPrivilegesDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxPrivilegesDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         InitializeMembers()
         xPrivilegesSet = dataSet
         Try
@@ -161,7 +164,7 @@ Public Class xPrivilegesDataAdapter
         Finally
             Cleanup()
         End Try
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     ''' <summary>

@@ -110,15 +110,17 @@ Public Class xSalutationDataAdapter
 
   Public Overridable Overloads Function Fill(ByVal dataSet As xSalutationDataSet, ByVal salutationID As Long) As Integer Implements IxSalutationDataAdapter.Fill
     ' Throws instead of returning when no row has the given key.
+    Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
     If (Not FillBySalutationID(dataSet, salutationID)) Then
       Throw (New xSalutationNotFoundException(String.Format(CultureInfo.InvariantCulture, resourceManager.GetString("inex"), New Object() {resourceManagerTables.GetString("xSalutation")})))
     End If
-    Return 0
+    Return dataSet.Tables(0).Rows.Count - rowsBefore
   End Function
 
   Public Overridable Overloads Function Fill(ByVal dataSet As xSalutationDataSet) As Integer Implements IxSalutationDataAdapter.Fill
     ' After GetFillParameters has been called, Fill loads the single row whose SalutationID is
     ' the parameter's Value, when it is set. That Value must parse as Long.
+    Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
     If (Not (fillDataParameters) Is Nothing AndAlso Not (fillDataParameters(0).Value) Is Nothing) Then
       Fill(dataSet, Long.Parse(fillDataParameters(0).Value.ToString))
     Else
@@ -132,7 +134,7 @@ Public Class xSalutationDataAdapter
         Cleanup()
       End Try
     End If
-    Return 0
+    Return dataSet.Tables(0).Rows.Count - rowsBefore
   End Function
 
 
@@ -170,7 +172,7 @@ Public Class xSalutationDataAdapter
     xSalutationSet = New xSalutationDataSet
     Fill(xSalutationSet)
     dataSet.Merge(xSalutationSet)
-    Return 0
+    Return xSalutationSet.Tables(0).Rows.Count
   End Function
 
   ''' <summary>
@@ -178,6 +180,7 @@ Public Class xSalutationDataAdapter
   ''' rows and ignores startRow.
   ''' </summary>
   Public Overridable Function FillPage(ByVal dataSet As xSalutationDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxSalutationDataAdapter.FillPage
+    Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
     InitializeMembers()
     xSalutationSet = dataSet
     Try
@@ -186,7 +189,7 @@ Public Class xSalutationDataAdapter
     Finally
       Cleanup()
     End Try
-    Return 0
+    Return dataSet.Tables(0).Rows.Count - rowsBefore
   End Function
 
   Public Overridable Function GetRecordCount() As Integer Implements IxSalutationDataAdapter.GetRecordCount

@@ -149,17 +149,19 @@ Implements IDataAdapter, IxStatesDataAdapter
   Public Overridable Function Fill(ByVal dataSet As xStatesDataSet, ByVal stateID As Long) As Integer Implements IxStatesDataAdapter.Fill
     ' Throws xStatesNotFoundException when no state has this key. The message is the "inex"
     ' resource formatted with the table name.
+    Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
     If Not FillByStateID(dataSet, stateID) Then Throw New xStatesNotFoundException(String.Format( _
       System.Globalization.CultureInfo.InvariantCulture, _
       resourceManager.GetString("inex"), _
       resourceManagerTables.GetString("xStates")))
-    Return 0
+    Return dataSet.Tables(0).Rows.Count - rowsBefore
   End Function
 
   '''<SUMMARY>
   ''' Fill will load the first page that has not been loaded yet
 	''' </SUMMARY>
 	Public Overridable Function Fill(ByVal dataSet As xStatesDataSet) As Integer Implements IxStatesDataAdapter.Fill
+    Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
     If Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing Then
       ' After GetFillParameters, the caller's StateID value is parsed from its string form and one
       ' state is loaded, when that value is set. It must be a number.
@@ -175,7 +177,7 @@ Implements IDataAdapter, IxStatesDataAdapter
         Cleanup()
       End Try
     End If
-    Return 0
+    Return dataSet.Tables(0).Rows.Count - rowsBefore
   End Function
 
   Public Overridable Function FillByStateID(ByVal dataSet As xStatesDataSet, ByVal stateID As Long) As Boolean Implements IxStatesDataAdapter.FillByStateID
@@ -208,7 +210,7 @@ Implements IDataAdapter, IxStatesDataAdapter
 			xStatesSet = New xStatesDataSet()
 			Fill(xStatesSet)
 			dataSet.Merge(xStatesSet)
-			Return 0
+			Return xStatesSet.Tables(0).Rows.Count
 		End If
 	End Function
 
@@ -217,6 +219,7 @@ Implements IDataAdapter, IxStatesDataAdapter
 	''' everything from there.
 	''' </summary>
 	Public Overridable Function FillPage(ByVal dataSet As xStatesDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxStatesDataAdapter.FillPage
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		InitializeMembers()
 		xStatesSet = dataSet
 		Try
@@ -225,7 +228,7 @@ Implements IDataAdapter, IxStatesDataAdapter
 		Finally
 			Cleanup()
 		End Try
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 

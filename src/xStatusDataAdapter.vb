@@ -99,19 +99,21 @@ Public Class xStatusDataAdapter
 
 
 	Public Overridable Function Fill(dataSet As xStatusDataSet, statusID As Int64) As Integer Implements IxStatusDataAdapter.Fill
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		If (Not FillByStatusID(dataSet, statusID)) Then
 			Throw New xStatusNotFoundException(String.Format(CultureInfo.InvariantCulture, resourceManagerMessages.GetString("inex"), resourceManagerTables.GetString("xStatus")))
 		End If
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 	Public Overridable Function Fill(dataSet As xStatusDataSet) As Integer Implements IxStatusDataAdapter.Fill
 		' Once GetFillParameters has been called, this overload loads only the row whose StatusID
 		' is in parameter 0, when its Value is set. That Value must be a number. A missing row throws
 		' xStatusNotFoundException.
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		If fillDataParameters IsNot Nothing AndAlso fillDataParameters(0).Value IsNot Nothing Then
 			Fill(dataSet, Long.Parse(fillDataParameters(0).Value.ToString()))
-			Return 0
+			Return dataSet.Tables(0).Rows.Count - rowsBefore
 		End If
 
 		Try
@@ -125,7 +127,7 @@ Public Class xStatusDataAdapter
 			Cleanup()
 		End Try
 
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 
@@ -167,7 +169,7 @@ Public Class xStatusDataAdapter
 			' and rows are kept.
 			Fill(xStatusSet)
 			dataSet.Merge(xStatusSet)
-			Return 0
+			Return xStatusSet.Tables(0).Rows.Count
 		End If
 	End Function
 
@@ -177,6 +179,7 @@ Public Class xStatusDataAdapter
 	' the startRow parameter is the starting row number to return.
 	' the maxRows parameter is the total number of rows to return, starting from the start row or row 0 if it is ommitted.
 	Public Overridable Function FillPage(ByVal dataSet As xStatusDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxStatusDataAdapter.FillPage
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		InitializeMembers()
 		xStatusSet = dataSet
 		Try
@@ -186,7 +189,7 @@ Public Class xStatusDataAdapter
 			Cleanup()
 		End Try
 
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 

@@ -129,19 +129,21 @@ Public Class xSuburbsDataAdapter
 	End Function
 
 	Overridable Function Fill(ByVal dataSet As xSuburbsDataSet, ByVal suburbID As System.Int64) As Integer Implements IxSuburbsDataAdapter.Fill
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
 		If FillBySuburbID(dataSet, suburbID) = False Then
 			' Loading by key throws when no suburb has that key, instead of returning an empty
 			' set.
 			Throw New xSuburbsNotFoundException(String.Format(Globalization.CultureInfo.InvariantCulture(), resourceManager.GetString("inex"), New Object() {resourceManagerTables.GetString("xSuburbs")}))
 		End If
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 	Overridable Function Fill(ByVal dataSet As xSuburbsDataSet) As Integer Implements IxSuburbsDataAdapter.Fill
 
 		' Once GetFillParameters has been called and a value set, Fill loads only the suburb whose
 		' key is in that parameter. Its value must parse as Int64.
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 		If Not (fillDataParameters Is Nothing) AndAlso Not (fillDataParameters(0).Value Is Nothing) Then
 			Fill(dataSet, Int64.Parse(fillDataParameters(0).Value.ToString))
 		Else
@@ -154,7 +156,7 @@ Public Class xSuburbsDataAdapter
 				Cleanup()
 			End Try
 		End If
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 
@@ -198,12 +200,13 @@ Public Class xSuburbsDataAdapter
 			' An untyped DataSet is filled through a typed one and then merged, so the
 			' caller's existing tables stay in place.
 			dataSet.Merge(xSuburbsSet)
-			Return 0
+			Return xSuburbsSet.Tables(0).Rows.Count
 		End If
 
 	End Function
 
 	Overridable Function FillPage(ByVal dataSet As xSuburbsDataSet, ByVal startRow As Integer, ByVal maxRows As Integer) As Integer Implements IxSuburbsDataAdapter.FillPage
+		Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
 		InitializeMembers()
 		xSuburbsSet = dataSet
@@ -215,7 +218,7 @@ Public Class xSuburbsDataAdapter
 			Cleanup()
 		End Try
 
-		Return 0
+		Return dataSet.Tables(0).Rows.Count - rowsBefore
 	End Function
 
 	Overridable Function GetRecordCount() As Integer Implements IxSuburbsDataAdapter.GetRecordCount

@@ -114,16 +114,18 @@ Public Class xUsersDataAdapter
 
     Public Overridable Overloads Function Fill(ByVal dataSet As xUsersDataSet, _
                                                 ByVal userID As Long) As Integer Implements IxUsersDataAdapter.Fill
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If (Not FillByUserID(dataSet, userID)) Then
             Dim CI As System.Globalization.CultureInfo
             CI = System.Globalization.CultureInfo.InvariantCulture
             Throw New xUsersNotFoundException(String.Format(CI, resourceManager.GetString("inex"), _
                 resourceManagerTables.GetString("xUsers")))
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Overloads Function Fill(ByVal dataSet As xUsersDataSet) As Integer Implements IxUsersDataAdapter.Fill
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         If (Not fillDataParameters Is Nothing AndAlso Not fillDataParameters(0).Value Is Nothing) Then
             Fill(dataSet, _
                  Long.Parse(fillDataParameters(0).Value.ToString))
@@ -139,7 +141,7 @@ Public Class xUsersDataAdapter
                 Cleanup()
             End Try
         End If
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Overloads Function FillByUserID(ByVal dataSet As xUsersDataSet, _
@@ -165,6 +167,7 @@ Public Class xUsersDataAdapter
 
     Public Overridable Overloads Function FillByPrivilegeID(ByVal dataSet As xUsersDataSet, _
                                             ByVal privilegeID As Long) As Integer Implements IxUsersDataAdapter.FillByPrivilegeID
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
         InitializeMembers()
         xUsersSet = dataSet
         rowxUsers = xUsersSet.xUsers.NewxUsersRow()
@@ -178,13 +181,14 @@ Public Class xUsersDataAdapter
             Cleanup()
         End Try
 
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Overloads Function FillPageByPrivilegeID(ByVal dataSet As xUsersDataSet, _
                                                  ByVal privilegeID As Long, _
                                                  ByVal startRow As Integer, _
                                                  ByVal maxRows As Integer) As Integer Implements IxUsersDataAdapter.FillPageByPrivilegeID
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
         InitializeMembers()
         xUsersSet = dataSet
@@ -198,7 +202,7 @@ Public Class xUsersDataAdapter
         Finally
             Cleanup()
         End Try
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
 
@@ -240,13 +244,14 @@ Public Class xUsersDataAdapter
             xUsersSet = New xUsersDataSet
             Fill(xUsersSet)
             dataSet.Merge(xUsersSet)
-            Return 0
+            Return xUsersSet.Tables(0).Rows.Count
         End If
     End Function
 
     Public Overridable Shadows Function FillPage(ByVal dataSet As xUsersDataSet, _
                                                  ByVal startRow As Integer, _
                                                  ByVal maxRows As Integer) As Integer Implements IxUsersDataAdapter.FillPage
+        Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count
 
         InitializeMembers()
         xUsersSet = dataSet
@@ -256,7 +261,7 @@ Public Class xUsersDataAdapter
         Finally
             Cleanup()
         End Try
-        Return 0
+        Return dataSet.Tables(0).Rows.Count - rowsBefore
     End Function
 
     Public Overridable Overloads Function GetRecordCount() As Integer Implements IxUsersDataAdapter.GetRecordCount
