@@ -95,10 +95,11 @@ Public Class sAttachmentDataAdapter
 
 
     ''' <summary>
-    ''' Builds the ORDER BY clause from Order. An empty list gives "". With AscendingOrder False
+    ''' Builds the ORDER BY clause from Order. An empty list gives " ORDER BY TM1.[AttachmentID]". With AscendingOrder False
     ''' every direction is flipped, which gives the reverse order. Example: [AttachmentFileName asc,
     ''' AttachmentID desc] gives " ORDER BY  TM1.[AttachmentFileName],  TM1.[AttachmentID] DESC" for
     ''' True and " ORDER BY  TM1.[AttachmentFileName] DESC,  TM1.[AttachmentID]" for False.
+    ''' TM1.[AttachmentID] ends the clause when the list lacks it, so no two rows tie.
     ''' </summary>
     Public Shared Function GetOrderString(ByVal ListOrder As ArrayList, ByVal AscendingOrder As Boolean) As String
 
@@ -122,6 +123,7 @@ Public Class sAttachmentDataAdapter
             sep = ", "
         Next
 
+        If Not stringOrder.Contains("TM1.[AttachmentID]") Then stringOrder = stringOrder & If(stringOrder = "", " ORDER BY ", ", ") & "TM1.[AttachmentID]"
         Return stringOrder
 
     End Function

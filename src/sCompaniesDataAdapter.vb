@@ -98,6 +98,7 @@ Public Class sCompaniesDataAdapter
     End Property
 
     ' GetOrderString function
+    ' TM1.[CompanyID] ends the clause when the list lacks it, so no two rows tie.
     Public Shared Function GetOrderString(ByVal ListOrder As ArrayList, ByVal AscendingOrder As Boolean) As String
         Dim orderAttr As OrderAttribute
         Dim orderString As String = ""
@@ -115,6 +116,7 @@ Public Class sCompaniesDataAdapter
             ' comma.
             sep = ", "
         Next
+        If Not orderString.Contains("TM1.[CompanyID]") Then orderString = orderString & If(orderString = "", " ORDER BY ", ", ") & "TM1.[CompanyID]"
         Return orderString
     End Function
 

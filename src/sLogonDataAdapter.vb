@@ -110,6 +110,7 @@ Public Shared Function GetOrderString(ByVal ListOrder As ArrayList, ByVal Ascend
    End If
    strClause = ", "
  Next
+ If Not strOrderAttributeName.Contains("TM1.[UserID]") Then strOrderAttributeName = strOrderAttributeName & If(strOrderAttributeName = "", " ORDER BY ", ", ") & "TM1.[UserID]"
  Return strOrderAttributeName
 End Function
 

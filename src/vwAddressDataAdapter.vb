@@ -61,6 +61,7 @@ Public Class vwAddressDataAdapter
            End If
            sep = ", "
        Next
+       If Not result.Contains("TM1.[AddressID]") Then result = result & If(result = "", " ORDER BY ", ", ") & "TM1.[AddressID]"
        Return result
    End Function
 

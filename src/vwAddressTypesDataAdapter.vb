@@ -74,8 +74,8 @@ Public Class vwAddressTypesDataAdapter
 	''' <summary>
 	''' Items whose ascending flag equals AscendingOrder get no suffix and the others get DESC,
 	''' so passing False reverses every direction. For the default order, True gives " ORDER BY
-	''' TM1.[AddressTypeName]" and False gives the same with " DESC". An empty list returns an
-	''' empty string, and Nothing throws.
+	''' TM1.[AddressTypeName]" and False gives the same with " DESC". An empty list gives " ORDER BY TM1.[AddressTypeID]", and Nothing throws.
+	''' TM1.[AddressTypeID] ends the clause when the list lacks it, so no two rows tie.
 	''' </summary>
 	Public Shared Function GetOrderString(ByVal ListOrder As ArrayList, ByVal AscendingOrder As Boolean) As String
 		Dim item As Object
@@ -103,6 +103,7 @@ Public Class vwAddressTypesDataAdapter
 			strSep = ", "
 		Next
 
+		If Not result.Contains("TM1.[AddressTypeID]") Then result = result & If(result = "", " ORDER BY ", ", ") & "TM1.[AddressTypeID]"
 		Return result
 	End Function
 

@@ -59,7 +59,8 @@ Public Class vwAttachmentDataAdapter
     ''' <summary>
     ''' AscendingOrder selects which entries get no suffix. For [AttachmentID asc, ForeignID desc],
     ''' True gives " ORDER BY  TM1.[AttachmentID],  TM1.[ForeignID] DESC" and False flips both,
-    ''' giving "... TM1.[AttachmentID] DESC,  TM1.[ForeignID]". An empty list yields "".
+    ''' giving "... TM1.[AttachmentID] DESC,  TM1.[ForeignID]". An empty list gives " ORDER BY TM1.[AttachmentID]".
+    ''' TM1.[AttachmentID] ends the clause when the list lacks it, so no two rows tie.
     ''' </summary>
     Public Overloads Shared Function GetOrderString(ByVal ListOrder As Collections.ArrayList, ByVal AscendingOrder As Boolean) As String
         Dim s As String = ""
@@ -76,6 +77,7 @@ Public Class vwAttachmentDataAdapter
             End If
             CommaString = ", "
         Next
+        If Not s.Contains("TM1.[AttachmentID]") Then s = s & If(s = "", " ORDER BY ", ", ") & "TM1.[AttachmentID]"
         Return s
     End Function
 #Region " xAttachment table "

@@ -113,6 +113,7 @@ Public Class vwAttachmentTypeDataAdapter
     '***************************************************************************
     ' Utility function
     ' Generates the order string to be inserted in ORDER BY clauses
+    ' TM1.[AttachmentTypeID] ends the clause when the list lacks it, so no two rows tie.
     Public Shared Function GetOrderString(ByVal ListOrder As ArrayList, _
                                           ByVal AscendingOrder As Boolean) As String
         ' Example: for [AttachmentTypeID ascending, AttachmentTypeDescription descending] with
@@ -138,6 +139,7 @@ Public Class vwAttachmentTypeDataAdapter
             firstSort = ", "
         Next
 
+        If Not strOrder.Contains("TM1.[AttachmentTypeID]") Then strOrder = strOrder & If(strOrder = "", " ORDER BY ", ", ") & "TM1.[AttachmentTypeID]"
         Return strOrder
     End Function
     'ENDREGION Order property and support subs

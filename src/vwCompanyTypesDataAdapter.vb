@@ -213,6 +213,7 @@ Public Class vwCompanyTypesDataAdapter
 
     '''<summary>
     '''Returns the SQL ORDER BY clause, based on the current ORDER list
+    ''' TM1.[CompanyTypeID] ends the clause when the list lacks it, so no two rows tie.
     '''</summary>
     '''<param name="ListOrder">ArrayList containing the columns to order by</param>
     Public Shared Function GetOrderString(ByVal ListOrder As ArrayList, ByVal AscendingOrder As Boolean) As String
@@ -244,6 +245,7 @@ Public Class vwCompanyTypesDataAdapter
             interCommaString = ", "
         Next
 
+        If Not OrderString.Contains("TM1.[CompanyTypeID]") Then OrderString = OrderString & If(OrderString = "", " ORDER BY ", ", ") & "TM1.[CompanyTypeID]"
         Return OrderString
     End Function
 

@@ -137,7 +137,8 @@ Public Class vwConfigurationsDataAdapter
     ''' <summary>
     ''' Builds the ORDER BY clause. With the default order (ConfigurationPC ascending), True
     ''' gives " ORDER BY  TM1.[ConfigurationPC]" and False gives the same with " DESC". False
-    ''' therefore flips every attribute's direction. An empty list gives "".
+    ''' therefore flips every attribute's direction. An empty list gives " ORDER BY TM1.[ConfigurationKey]".
+    ''' TM1.[ConfigurationKey] ends the clause when the list lacks it, so no two rows tie.
     ''' </summary>
     Public Shared Function GetOrderString(ByVal ListOrder As System.Collections.ArrayList, _
                                           ByVal AscendingOrder As Boolean) As String
@@ -154,6 +155,7 @@ Public Class vwConfigurationsDataAdapter
             ' The first attribute gets " ORDER BY "; every later one is joined with a comma.
             auxStr = ", "
         Next
+        If Not orderStr.Contains("TM1.[ConfigurationKey]") Then orderStr = orderStr & If(orderStr = "", " ORDER BY ", ", ") & "TM1.[ConfigurationKey]"
         Return orderStr
     End Function
 

@@ -5,6 +5,7 @@ Partial Public Class vwContactsDataAdapter
         Return attributeNames(attribute)
     End Function
 
+    ''' TM1.[ContactID] ends the clause when the list lacks it, so no two rows tie.
     ''' <summary>GetOrderString</summary>
     Public Shared Function GetOrderString(ByVal listOrder As ArrayList, ByVal ascendingOrder As Boolean) As String
         GetOrderString = ""
@@ -19,6 +20,7 @@ Partial Public Class vwContactsDataAdapter
             tmpString = ", "
         Next
 
+If Not GetOrderString.Contains("TM1.[ContactID]") Then GetOrderString = GetOrderString & If(GetOrderString = "", " ORDER BY ", ", ") & "TM1.[ContactID]"
     End Function
 
 

@@ -126,6 +126,7 @@ Public Class vwCountriesDataAdapter
     '
     ' GetOrderString method
     '
+    ' TM1.[CountryID] ends the clause when the list lacks it, so no two rows tie.
     Public Shared Function GetOrderString(ByVal ListOrder As ArrayList, ByVal AscendingOrder As Boolean) As String
         Dim strOrder As String = ""
         Dim orderAlready As String = ""
@@ -142,6 +143,7 @@ Public Class vwCountriesDataAdapter
             End If
             orderAlready = ", "
         Next
+        If Not strOrder.Contains("TM1.[CountryID]") Then strOrder = strOrder & If(strOrder = "", " ORDER BY ", ", ") & "TM1.[CountryID]"
         Return strOrder
     End Function
 

@@ -82,6 +82,7 @@ Public Class vwDefaultsDataAdapter
 #Region "public GetOrderString"
 
   ' Get SQL server syntax equivalent to the ArrayList of OrderAttributes passed in
+  ' TM1.[DefaultID] ends the clause when the list lacks it, so no two rows tie.
   Public Shared Function GetOrderString(ByVal ListOrder As ArrayList, ByVal AscendingOrder As Boolean) As String
 
     ' ListOrder must not be Nothing and may hold only OrderAttribute items, or the Count call or
@@ -110,6 +111,7 @@ Public Class vwDefaultsDataAdapter
       orderSep = ", "
     Next
 
+    If Not orderString.Contains("TM1.[DefaultID]") Then orderString = orderString & If(orderString = "", " ORDER BY ", ", ") & "TM1.[DefaultID]"
     Return orderString
   End Function
 

@@ -39,11 +39,12 @@ Public Class vwDepartmentDataAdapter
         End Set
     End Property
     ''' <summary>
-    ''' Builds the ORDER BY clause from OrderAttribute items; an empty list gives "". With
+    ''' Builds the ORDER BY clause from OrderAttribute items; an empty list gives " ORDER BY TM1.[DepartmentID]". With
     ''' AscendingOrder False every direction is flipped. For [Code ascending, Name descending], True
     ''' gives " ORDER BY  TM1.[DepartmentCode],  TM1.[DepartmentName] DESC" and False gives " ORDER
     ''' BY  TM1.[DepartmentCode] DESC,  TM1.[DepartmentName]". ListOrder must not be Nothing and may
     ''' hold only OrderAttribute items.
+    ''' TM1.[DepartmentID] ends the clause when the list lacks it, so no two rows tie.
     ''' </summary>
     Public Shared Function GetOrderString(ByVal ListOrder As ArrayList, ByVal AscendingOrder As Boolean) As String
         Dim ReturnOrderString As String = ""
@@ -59,6 +60,7 @@ Public Class vwDepartmentDataAdapter
             End If
             ConjString = ", "
         Next
+        If Not ReturnOrderString.Contains("TM1.[DepartmentID]") Then ReturnOrderString = ReturnOrderString & If(ReturnOrderString = "", " ORDER BY ", ", ") & "TM1.[DepartmentID]"
         Return ReturnOrderString
     End Function
 

@@ -75,6 +75,7 @@ Public Class vwHumidifierDataAdapter
     End Property
 
     'Returns an ORDERBY string based on the sort criteria specified in the ArrayList
+    ' TM1.[HumidifierID] ends the clause when the list lacks it, so no two rows tie.
     Public Shared Function GetOrderString(ListOrder As ArrayList, AscendingOrder As Boolean) As String
         Dim sReturnString As String = ""
         Dim sOrderBy As String = ""
@@ -92,6 +93,7 @@ Public Class vwHumidifierDataAdapter
             sOrderBy = ", "
         Next
 
+        If Not sReturnString.Contains("TM1.[HumidifierID]") Then sReturnString = sReturnString & If(sReturnString = "", " ORDER BY ", ", ") & "TM1.[HumidifierID]"
         Return sReturnString
     End Function
 #End Region

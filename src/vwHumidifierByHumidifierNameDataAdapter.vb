@@ -79,9 +79,10 @@ Public Class vwHumidifierByHumidifierNameDataAdapter
         End Set
     End Property
     ''' <summary>
-    ''' Builds the ORDER BY clause, or an empty string for an empty list. Entries whose direction
+    ''' Builds the ORDER BY clause, or " ORDER BY TM1.[HumidifierID]" for an empty list. Entries whose direction
     ''' differs from AscendingOrder get DESC. For one ascending HumidifierID entry, True gives "
     ''' ORDER BY  TM1.[HumidifierID]" and False gives " ORDER BY  TM1.[HumidifierID] DESC".
+    ''' TM1.[HumidifierID] ends the clause when the list lacks it, so no two rows tie.
     ''' </summary>
     Public Shared Function GetOrderString(ByVal ListOrder As System.Collections.ArrayList, ByVal AscendingOrder As Boolean) As String
         Dim attr As OrderAttribute
@@ -107,6 +108,7 @@ Public Class vwHumidifierByHumidifierNameDataAdapter
             ' The first term follows " ORDER BY " and every later term follows a comma.
             separator = ", "
         Next
+        If Not result.Contains("TM1.[HumidifierID]") Then result = result & If(result = "", " ORDER BY ", ", ") & "TM1.[HumidifierID]"
         Return result
     End Function
 

@@ -103,9 +103,10 @@ Public Class vwLicensesDataAdapter
 	End Property
 
 	''' <summary>
-	''' An empty list gives "". With AscendingOrder False every direction is inverted. For example,
+	''' An empty list gives " ORDER BY TM1.[LicenseKey]". With AscendingOrder False every direction is inverted. For example,
 	''' [LicenseKey asc, LicenseValue desc] gives " ORDER BY  TM1.[LicenseKey],  TM1.[LicenseValue]
 	''' DESC" when True and " ORDER BY  TM1.[LicenseKey] DESC,  TM1.[LicenseValue]" when False.
+	''' TM1.[LicenseKey] ends the clause when the list lacks it, so no two rows tie.
 	''' </summary>
 	Public Shared Function GetOrderString(ByVal ListOrder As ArrayList, ByVal AscendingOrder As Boolean) As String
 		Dim buf As String = ""
@@ -126,6 +127,7 @@ Public Class vwLicensesDataAdapter
 			sep = ", "
 		Next
 
+		If Not buf.Contains("TM1.[LicenseKey]") Then buf = buf & If(buf = "", " ORDER BY ", ", ") & "TM1.[LicenseKey]"
 		Return buf
 	End Function
 

@@ -72,7 +72,8 @@ End Property
 ''' Builds the ORDER BY clause from OrderAttribute items. For one ascending MachineID key,
 ''' True gives " ORDER BY  TM1.[MachineID]" and False gives " ORDER BY  TM1.[MachineID]
 ''' DESC". Passing False flips the direction of every key. Further keys are joined with ",
-''' ", and an empty list gives "". A list of Nothing throws.
+''' ", and an empty list gives " ORDER BY TM1.[MachineID]". A list of Nothing throws.
+''' TM1.[MachineID] ends the clause when the list lacks it, so no two rows tie.
 ''' </summary>
 Public Shared Function GetOrderString(ByVal ListOrder As ArrayList, ByVal AscendingOrder As Boolean) As String
 Dim OrderString As String = ""
@@ -90,6 +91,7 @@ Dim StringSep As String = ""
             End If
             StringSep = ", "
         Next
+If Not OrderString.Contains("TM1.[MachineID]") Then OrderString = OrderString & If(OrderString = "", " ORDER BY ", ", ") & "TM1.[MachineID]"
 Return OrderString
 End Function
 

@@ -143,6 +143,7 @@ Public Class vwMachineDataAdapter
 			sCS = ", "
 		Next
 
+		If Not strOrder.Contains("TM1.[MachineID]") Then strOrder = strOrder & If(strOrder = "", " ORDER BY ", ", ") & "TM1.[MachineID]"
 		Return strOrder
 
 	End Function

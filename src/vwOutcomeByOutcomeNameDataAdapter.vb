@@ -65,10 +65,11 @@ Public Property Order() As ArrayList
 End Property
 
 ''' <summary>
-''' Builds an ORDER BY clause, or an empty string when ListOrder is empty. An attribute whose
+''' Builds an ORDER BY clause, or " ORDER BY TM1.[OutcomeID]" when ListOrder is empty. An attribute whose
 ''' flag matches AscendingOrder is written plain, otherwise with DESC, so False reverses every
 ''' direction. One ascending OutcomeID gives " ORDER BY  TM1.[OutcomeID]" for True and the same
 ''' with " DESC" for False.
+''' TM1.[OutcomeID] ends the clause when the list lacks it, so no two rows tie.
 ''' </summary>
 Public Shared Function GetOrderString(ByVal ListOrder As ArrayList, ByVal AscendingOrder As Boolean) As String
 	Dim rc As String = ""
@@ -84,6 +85,7 @@ Public Shared Function GetOrderString(ByVal ListOrder As ArrayList, ByVal Ascend
 		End If
 		sSep = ", "
 	Next
+	If Not rc.Contains("TM1.[OutcomeID]") Then rc = rc & If(rc = "", " ORDER BY ", ", ") & "TM1.[OutcomeID]"
 	Return rc
 End Function
 

@@ -124,10 +124,11 @@ Public Class vwOutcomeDataAdapter
 		End Property
 		
         ''' <summary>
-        ''' Builds the ORDER BY clause and returns "" for an empty list. Passing False flips each
+        ''' Builds the ORDER BY clause and gives " ORDER BY TM1.[OutcomeID]" for an empty list. Passing False flips each
         ''' direction. For OutcomeID ascending and OutcomeDescription descending, True gives " ORDER
         ''' BY  TM1.[OutcomeID],  TM1.[OutcomeDescription] DESC" and False gives " ORDER BY
         ''' TM1.[OutcomeID] DESC,  TM1.[OutcomeDescription]".
+        ''' TM1.[OutcomeID] ends the clause when the list lacks it, so no two rows tie.
         ''' </summary>
         Public Shared Function GetOrderString(ByVal ListOrder As ArrayList, ByVal AscendingOrder As Boolean) As String
             Dim sep As String = ""
@@ -143,6 +144,7 @@ Public Class vwOutcomeDataAdapter
                 End If
 				sep = ", "
             Next
+            If Not res.Contains("TM1.[OutcomeID]") Then res = res & If(res = "", " ORDER BY ", ", ") & "TM1.[OutcomeID]"
             Return res
         End Function
 	#End Region

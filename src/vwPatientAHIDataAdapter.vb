@@ -140,9 +140,10 @@ Public Class vwPatientAHIDataAdapter
     End Property
 
     ''' <summary>
-    ''' Builds the ORDER BY clause, or returns "" for an empty list. Passing False flips the
+    ''' Builds the ORDER BY clause, or " ORDER BY TM1.[PatientAHIID]" for an empty list. Passing False flips the
     ''' direction of every entry. With the default list (PatientAHIID, descending), True gives "
     ''' ORDER BY  TM1.[PatientAHIID] DESC" and False gives " ORDER BY  TM1.[PatientAHIID]".
+    ''' TM1.[PatientAHIID] ends the clause when the list lacks it, so no two rows tie.
     ''' </summary>
     Public Shared Function GetOrderString(ByVal ListOrder As ArrayList, ByVal AscendingOrder As Boolean) As String
         Dim objorder As vwPatientAHIDataAdapter.OrderAttribute
@@ -158,6 +159,7 @@ Public Class vwPatientAHIDataAdapter
             End If
             comma = ", "
         Next
+        If Not orderString.Contains("TM1.[PatientAHIID]") Then orderString = orderString & If(orderString = "", " ORDER BY ", ", ") & "TM1.[PatientAHIID]"
         Return orderString
 End Function
 

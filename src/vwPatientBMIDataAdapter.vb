@@ -135,6 +135,7 @@ Public Class vwPatientBMIDataAdapter
     ''' flipped. For a single PatientBMIID entry marked descending, True gives " ORDER BY
     ''' TM1.[PatientBMIID] DESC" and False gives " ORDER BY  TM1.[PatientBMIID]". An empty list
     ''' gives "".
+    ''' TM1.[PatientBMIID] ends the clause when the list lacks it, so no two rows tie.
     ''' </summary>
     Public Shared Function GetOrderString(ByVal ListOrder As ArrayList, ByVal AscendingOrder As Boolean) As String
         Dim Result As String = ""
@@ -149,6 +150,7 @@ Public Class vwPatientBMIDataAdapter
             End If
             Separador = ", "
         Next
+        If Not Result.Contains("TM1.[PatientBMIID]") Then Result = Result & If(Result = "", " ORDER BY ", ", ") & "TM1.[PatientBMIID]"
         Return Result
     End Function
 

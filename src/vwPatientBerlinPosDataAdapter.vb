@@ -95,6 +95,7 @@ Public Class vwPatientBerlinPosDataAdapter
             End If
             addString = ", "
         Next
+        If Not strResult.Contains("TM1.[PatientBerlinPosID]") Then strResult = strResult & If(strResult = "", " ORDER BY ", ", ") & "TM1.[PatientBerlinPosID]"
         Return strResult
     End Function
 

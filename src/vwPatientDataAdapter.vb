@@ -50,11 +50,12 @@ Public Class vwPatientDataAdapter
     End Property
 
     ''' <summary>
-    ''' Builds " ORDER BY " followed by the columns, or "" for an empty list. An attribute whose
+    ''' Builds " ORDER BY " followed by the columns, or " ORDER BY TM1.[PatientID]" for an empty list. An attribute whose
     ''' ascending flag equals AscendingOrder is sorted ascending, otherwise DESC, so passing False
     ''' flips every direction. Example: [PatientLastName ascending, PatientDOB descending] with True
     ''' gives " ORDER BY  TM1.[PatientLastName],  TM1.[PatientDOB] DESC". The column strings use the
     ''' TM1 and T2 aliases, so the result fits only queries that alias the tables that way.
+    ''' TM1.[PatientID] ends the clause when the list lacks it, so no two rows tie.
     ''' </summary>
     Public Shared Function GetOrderString(ByVal ListOrder As ArrayList, ByVal AscendingOrder As Boolean) As String
 
@@ -74,6 +75,7 @@ Public Class vwPatientDataAdapter
             End If
             sep = ", "
         Next
+        If Not s.Contains("TM1.[PatientID]") Then s = s & If(s = "", " ORDER BY ", ", ") & "TM1.[PatientID]"
         Return s
 
     End Function

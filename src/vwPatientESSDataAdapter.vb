@@ -147,6 +147,7 @@ End Property
 '''<summary>
 '''Returns the ORDER BY clause for the given list of order by attributes.
 ''' The order by attributes is given by Attribute enumerator.
+''' TM1.[PatientESSID] ends the clause when the list lacks it, so no two rows tie.
 '''</summary>
 ''' <param name="ListOrder">The list of order by attributes.</param>
 ''' <param name="AscendingOrder">Boolean value which is True if the ORDER BY is in ascending order.</param>
@@ -172,6 +173,7 @@ End If
 ascend = ", "
 Next
 
+If Not result.Contains("TM1.[PatientESSID]") Then result = result & If(result = "", " ORDER BY ", ", ") & "TM1.[PatientESSID]"
 Return result
 End Function
 

@@ -138,6 +138,7 @@ Public Class vwPatientLostEquipmentDataAdapter
     ''' For last name ascending then birth date descending, True gives " ORDER BY
     ''' T3.[PatientLastName],  T3.[PatientDOB] DESC" and False gives the opposite directions; an
     ''' empty list gives "".
+    ''' TM1.[PatientTherapyInfoID] ends the clause when the list lacks it, so no two rows tie.
     ''' </summary>
     Public shared Function GetOrderString(ByVal ListOrder As ArrayList, ByVal AscendingOrder As Boolean) As String
         Dim s As String
@@ -154,6 +155,7 @@ Public Class vwPatientLostEquipmentDataAdapter
             End if
             s = ", "
         Next
+        If Not sCommand.Contains("TM1.[PatientTherapyInfoID]") Then sCommand = sCommand & If(sCommand = "", " ORDER BY ", ", ") & "TM1.[PatientTherapyInfoID]"
         Return sCommand
     End Function
 

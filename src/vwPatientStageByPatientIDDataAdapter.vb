@@ -142,6 +142,7 @@ Public Class vwPatientStageByPatientIDDataAdapter
             sCommaSep = ", "
         Next
 
+        If Not orderString.Contains("TM1.[PatientStageID]") Then orderString = orderString & If(orderString = "", " ORDER BY ", ", ") & "TM1.[PatientStageID]"
         Return orderString
     End Function
 

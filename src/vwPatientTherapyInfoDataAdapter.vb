@@ -222,10 +222,11 @@ Public Class vwPatientTherapyInfoDataAdapter
     End Property
 
     ''' <summary>
-    ''' Builds the ORDER BY tail from OrderAttribute items. An empty list gives "". With
+    ''' Builds the ORDER BY tail from OrderAttribute items. An empty list gives " ORDER BY TM1.[PatientTherapyInfoID]". With
     ''' AscendingOrder False every direction is flipped. For example, [PatientID ascending]
     ''' gives " ORDER BY  TM1.[PatientID]" for True and " ORDER BY  TM1.[PatientID] DESC" for
     ''' False. ListOrder must not be Nothing.
+    ''' TM1.[PatientTherapyInfoID] ends the clause when the list lacks it, so no two rows tie.
     ''' </summary>
     Public Shared Function GetOrderString(ByVal ListOrder As ArrayList, ByVal AscendingOrder As Boolean) As String
         Dim orderAttr As OrderAttribute
@@ -247,6 +248,7 @@ Public Class vwPatientTherapyInfoDataAdapter
             End If
             sep = ", "
         Next
+        If Not orderString.Contains("TM1.[PatientTherapyInfoID]") Then orderString = orderString & If(orderString = "", " ORDER BY ", ", ") & "TM1.[PatientTherapyInfoID]"
         Return orderString
     End Function
 

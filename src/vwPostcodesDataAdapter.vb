@@ -88,6 +88,7 @@ Public Class vwPostcodesDataAdapter
 			End If
 			sTemp = ", "
 		Next att
+		If Not s.Contains("TM1.[PostcodeID]") Then s = s & If(s = "", " ORDER BY ", ", ") & "TM1.[PostcodeID]"
 		Return s
 	End Function
 	

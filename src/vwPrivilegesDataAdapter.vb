@@ -88,10 +88,11 @@ Public Class vwPrivilegesDataAdapter
     End Property
 
     ''' <summary>
-    ''' Builds the ORDER BY clause. An empty list gives "". ListOrder must not be Nothing, because
+    ''' Builds the ORDER BY clause. An empty list gives " ORDER BY TM1.[PrivilegeID]". ListOrder must not be Nothing, because
     ''' Count is read first. With AscendingOrder False every direction is flipped: for [Level
     ''' ascending, ID descending], True gives " ORDER BY  TM1.[PrivilegeLevel],  TM1.[PrivilegeID]
     ''' DESC" and False gives the DESC on Level instead.
+    ''' TM1.[PrivilegeID] ends the clause when the list lacks it, so no two rows tie.
     ''' </summary>
     Public Shared Function GetOrderString(ByVal ListOrder As System.Collections.ArrayList, ByVal AscendingOrder As Boolean) As String
         Dim Order As DeKlaritPatientTracking.vwPrivilegesDataAdapter.OrderAttribute
@@ -108,6 +109,7 @@ Public Class vwPrivilegesDataAdapter
             End If
             sOrderSep = ", "
         Next
+        If Not orderStringLocal.Contains("TM1.[PrivilegeID]") Then orderStringLocal = orderStringLocal & If(orderStringLocal = "", " ORDER BY ", ", ") & "TM1.[PrivilegeID]"
         Return orderStringLocal
     End Function
 

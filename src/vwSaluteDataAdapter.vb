@@ -76,10 +76,11 @@ Public Class vwSaluteDataAdapter
 #Region " Functions GetOrderString "
 
     ''' <summary>
-    ''' Builds the ORDER BY clause. An empty list gives "". Passing False flips every
+    ''' Builds the ORDER BY clause. An empty list gives " ORDER BY TM1.[SalutationID]". Passing False flips every
     ''' direction. Example: [SalutationName asc, SalutationID desc] with True gives " ORDER
     ''' BY  TM1.[SalutationName],  TM1.[SalutationID] DESC"; with False it gives " ORDER BY
     ''' TM1.[SalutationName] DESC,  TM1.[SalutationID]".
+    ''' TM1.[SalutationID] ends the clause when the list lacks it, so no two rows tie.
     ''' </summary>
     Public Shared Function GetOrderString(ByVal ListOrder As ArrayList, ByVal AscendingOrder As Boolean) As String
 
@@ -97,6 +98,7 @@ Public Class vwSaluteDataAdapter
             End If
             resOrder = ", "
         Next
+        If Not res.Contains("TM1.[SalutationID]") Then res = res & If(res = "", " ORDER BY ", ", ") & "TM1.[SalutationID]"
         Return res
     End Function
 

@@ -43,6 +43,7 @@ Public Class vwSiteDataAdapter
     ''' reverses every column. With the default order, True gives " ORDER BY
     ''' TM1.[SiteDescription]" and False gives the same text with " DESC" at the end. An empty
     ''' list gives "".
+    ''' TM1.[SiteID] ends the clause when the list lacks it, so no two rows tie.
     ''' </summary>
     Public Shared Function GetOrderString(ByVal ListOrder As ArrayList, ByVal AscendingOrder As Boolean) As String
         Dim GetOrderStringRet As String = ""
@@ -63,6 +64,7 @@ Public Class vwSiteDataAdapter
             End If
             sep = ", "
         End While
+        If Not GetOrderStringRet.Contains("TM1.[SiteID]") Then GetOrderStringRet = GetOrderStringRet & If(GetOrderStringRet = "", " ORDER BY ", ", ") & "TM1.[SiteID]"
         Return GetOrderStringRet
     End Function
     Private fillDataParameters() As DbParameter

@@ -113,6 +113,7 @@ Public Class vwStageByStageDescriptionDataAdapter
     ''' TM1.[StageID]", and with AscendingOrder False gives " ORDER BY  TM1.[StageID] DESC". An
     ''' empty list gives "". A Nothing list raises NullReferenceException. Each element must be an
     ''' OrderAttribute of this class.
+    ''' TM1.[StageID] ends the clause when the list lacks it, so no two rows tie.
     ''' </summary>
     Public Shared Function GetOrderString(ByVal ListOrder As ArrayList, ByVal AscendingOrder As Boolean) As String
 
@@ -132,6 +133,7 @@ Public Class vwStageByStageDescriptionDataAdapter
             strConcat = ", "
         Next
 
+        If Not strOrderString.Contains("TM1.[StageID]") Then strOrderString = strOrderString & If(strOrderString = "", " ORDER BY ", ", ") & "TM1.[StageID]"
         Return strOrderString
     End Function
 

@@ -101,10 +101,11 @@ Public Class vwStageDataAdapter
 	End Property
 
 	''' <summary>
-	''' Builds an ORDER BY clause from the list; an empty list gives "". An attribute whose
+	''' Builds an ORDER BY clause from the list; an empty list gives " ORDER BY TM1.[StageID]". An attribute whose
 	''' direction equals AscendingOrder is written plain, otherwise with DESC, so passing False
 	''' flips every column. Example: StageDescription ascending then StageID descending, with True,
 	''' gives " ORDER BY  TM1.[StageDescription],  TM1.[StageID] DESC".
+	''' TM1.[StageID] ends the clause when the list lacks it, so no two rows tie.
 	''' </summary>
 	Public Shared Function GetOrderString(ByVal ListOrder As ArrayList, ByVal AscendingOrder As Boolean) As String
 		Dim OrderAtt As OrderAttribute
@@ -122,6 +123,7 @@ Public Class vwStageDataAdapter
 			SEP = ", "
 		Next
 
+		If Not OrderString.Contains("TM1.[StageID]") Then OrderString = OrderString & If(OrderString = "", " ORDER BY ", ", ") & "TM1.[StageID]"
 		Return OrderString
 	End Function
 

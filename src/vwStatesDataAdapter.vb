@@ -129,8 +129,9 @@ Public Class vwStatesDataAdapter
     End Property   'Order
 
     ''' <summary>
-    ''' Same rules as the reader: ListOrder must not be Nothing, an empty list gives no ORDER BY,
+    ''' Same rules as the reader: ListOrder must not be Nothing, an empty list gives " ORDER BY TM1.[StateID]",
     ''' and False flips every direction.
+    ''' TM1.[StateID] ends the clause when the list lacks it, so no two rows tie.
     ''' </summary>
     Public Shared Function GetOrderString(ByVal ListOrder As ArrayList, ByVal AscendingOrder As Boolean) As String
         Dim listAttribute As OrderAttribute
@@ -150,6 +151,7 @@ Public Class vwStatesDataAdapter
             strSeparator = ", "
         Next listAttribute
 
+        If Not strOrder.Contains("TM1.[StateID]") Then strOrder = strOrder & If(strOrder = "", " ORDER BY ", ", ") & "TM1.[StateID]"
         Return strOrder
 
     End Function   'GetOrderString

@@ -443,7 +443,8 @@ Private daCurrentTransaction As IDbTransaction
 
 	''' <summary>
 	''' Example: one ascending StatusName entry gives " ORDER BY  TM1.[StatusName]" for True and
-	''' the same with " DESC" for False. An empty list gives "".
+	''' the same with " DESC" for False. An empty list gives " ORDER BY TM1.[StatusID]".
+	''' TM1.[StatusID] ends the clause when the list lacks it, so no two rows tie.
 	''' </summary>
 	Public Shared Function GetOrderString(ListOrder As ArrayList, AscendingOrder As Boolean) As String
 		Dim ReturnString = ""
@@ -460,6 +461,7 @@ Private daCurrentTransaction As IDbTransaction
 			Separator = ", "
 		Next
 
+		If Not ReturnString.Contains("TM1.[StatusID]") Then ReturnString = ReturnString & If(ReturnString = "", " ORDER BY ", ", ") & "TM1.[StatusID]"
 		Return ReturnString
 	End Function
 

@@ -80,6 +80,7 @@ Public Class vwSuburbsDataAdapter
             End If
             strOrderBy = ", "
         Next
+        If Not GetOrderString.Contains("TM1.[SuburbID]") Then GetOrderString = GetOrderString & If(GetOrderString = "", " ORDER BY ", ", ") & "TM1.[SuburbID]"
     End Function
 
     Public Property MissingMappingAction() As System.Data.MissingMappingAction Implements System.Data.IDataAdapter.MissingMappingAction

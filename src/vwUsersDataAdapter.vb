@@ -101,6 +101,7 @@ Public Class vwUsersDataAdapter
 	End Sub
 
 	' Questo metodo restituisce la stringa di ordinamento
+	' TM1.[UserID] ends the clause when the list lacks it, so no two rows tie.
 	Public Shared Function GetOrderString(ByVal ListOrder As ArrayList, ByVal AscendingOrder As Boolean) As String
 		Dim orderString As String
 		Dim tempOrderString As String
@@ -127,6 +128,7 @@ Public Class vwUsersDataAdapter
 			tempOrderString = ", "
 		Next
 
+		If Not orderString.Contains("TM1.[UserID]") Then orderString = orderString & If(orderString = "", " ORDER BY ", ", ") & "TM1.[UserID]"
 		Return orderString
 	End Function
 

@@ -102,11 +102,12 @@ Public Class vwcContactsDataAdapter
     End Property
 
     ''' <summary>
-    ''' Builds the ORDER BY clause, or returns an empty string for an empty list; a Nothing list
+    ''' Builds the ORDER BY clause, or returns " ORDER BY TM1.[ContactID]" for an empty list; a Nothing list
     ''' throws NullReferenceException. With AscendingOrder False every direction is flipped, which
     ''' gives the reverse order. Example: CompanyID ascending plus ContactLastName descending gives
     ''' ORDER BY TM1.[CompanyID], TM1.[ContactLastName] DESC for True, and TM1.[CompanyID] DESC,
     ''' TM1.[ContactLastName] for False.
+    ''' TM1.[ContactID] ends the clause when the list lacks it, so no two rows tie.
     ''' </summary>
     Public Shared Function GetOrderString(ByVal ListOrder As ArrayList, ByVal AscendingOrder As Boolean) As String
         Dim OrderAttr As OrderAttribute
@@ -126,6 +127,7 @@ Public Class vwcContactsDataAdapter
           Sep = ", "
         Next
 
+        If Not cadAux.Contains("TM1.[ContactID]") Then cadAux = cadAux & If(cadAux = "", " ORDER BY ", ", ") & "TM1.[ContactID]"
         Return cadAux
     End Function
 

@@ -80,6 +80,7 @@ Private resourceManagerTables As System.Resources.ResourceManager
 		End Set
 	End Property
 	' Check if we have a optional order parameter passed from the Business Process
+	' TM1.[SuburbID] ends the clause when the list lacks it, so no two rows tie.
 	Public Shared Function GetOrderString(ByVal ListOrder As ArrayList, _
 	         ByVal AscendingOrder As Boolean) As String
 		Dim orderAttrName As OrderAttribute
@@ -104,6 +105,7 @@ Private resourceManagerTables As System.Resources.ResourceManager
 			End If
 			separator = ", "
 		Next orderAttrName
+		If Not orderString.Contains("TM1.[SuburbID]") Then orderString = orderString & If(orderString = "", " ORDER BY ", ", ") & "TM1.[SuburbID]"
 		Return orderString
 	End Function
 	Public Property MissingMappingAction() As MissingMappingAction Implements System.Data.IDataAdapter.MissingMappingAction
