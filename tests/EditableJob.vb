@@ -2,8 +2,9 @@ Imports System.Collections.Generic
 
 ''' <summary>
 ''' The job every editable object shares, called by name as a program written against any of the
-''' adapter interfaces would: save rows, give the first the changed value, delete the last, then Fill, Fill by key,
-''' FillBy(key), FillPage past the first page, GetRecordCount and the reader's Open and OpenBy(key);
+''' adapter interfaces would: save rows, give the first the changed value, delete the last, then Fill (a plain
+''' DataSet's too), Fill by key, FillBy(key), FillPage past the first page, GetRecordCount and one reader's Open
+''' and OpenBy(key);
 ''' each write is told by the adapter's Updating and Updated events.
 ''' </summary>
 Public Module EditableJob
@@ -49,9 +50,14 @@ Public Module EditableJob
 
         Dim expected As New List(Of Object) From {changed}
         expected.AddRange(rows.Skip(1).Take(last - 1).Select(Function(r) r(field)))
+        adapter.GetFillParameters()
         Dim all As DataSet = newSet()
-        adapter.Fill(all)
+        Assert.Equal(last, CInt(adapter.Fill(all)))
         Assert.Equal(expected, Column(all.Tables(table), field))
+        Assert.Equal(all.Tables.Cast(Of DataTable)().ToArray(), CType(adapter.FillSchema(all, SchemaType.Source), DataTable()))
+        Dim plain As New DataSet()
+        Assert.Equal(last, CInt(adapter.Fill(plain)))
+        Assert.Equal(expected, Column(plain.Tables(table), field))
         Assert.Equal(last, CInt(adapter.GetRecordCount()))
 
         Dim one As DataSet = newSet()
@@ -63,11 +69,12 @@ Public Module EditableJob
         adapter.FillPage(page, 1, keys.Length)
         Assert.Equal(keys.Skip(1).Take(last - 1), Column(page.Tables(table), key))
 
+        newReader().Dispose()
         Dim reader As Object = newReader()
-        Assert.Equal(expected, TestDatabase.ReadColumn(reader.Open(), field))
-        reader.Close()
-        reader = newReader()
+        Dim first As IDataReader = reader.Open()
+        Assert.Equal(expected, TestDatabase.ReadColumn(first, field))
         Assert.Equal({rows(1)(field)}, TestDatabase.ReadColumn(CallByName(reader, "OpenBy" & key, CallType.Method, keys(1)), field))
+        Assert.True(first.IsClosed)
         reader.Close()
         Return keys
     End Function

@@ -60,6 +60,8 @@ Public Class FactoryTests
         Dim saved As Integer = If(keep, 1, 0)
         Assert.Equal(saved, DataAdapterFactory.GetptSiteDataAdapter().GetRecordCount())
         Assert.Equal(saved, DataAdapterFactory.GetptMachineDataAdapter().GetRecordCount())
+        Assert.Equal(saved, TestDatabase.ReadColumn(reader.Open(), "SiteDescription").Count)
+        reader.Close()
     End Sub
 
     <Fact>
@@ -97,6 +99,31 @@ Public Class FactoryTests
             factory.IDeklaritConfiguration = original
         End Try
         Assert.Equal(0, DataAdapterFactory.GetptSiteDataAdapter().GetRecordCount())
+    End Sub
+
+    <Fact>
+    Public Sub ASearchGivenATransactionCountsAndPagesTheRowsSavedInIt()
+        TestDatabase.Create()
+        Dim connection As IDbConnection = Configuration.GetConnection()
+        Dim transaction As IDbTransaction = connection.BeginTransaction()
+        Dim sites As New ptSiteDataSet()
+        For Each description As String In {"North", "Northwest"}
+            Dim site As ptSiteDataSet.ptSiteRow = sites.ptSite.NewptSiteRow()
+            site.SiteDescription = description
+            site.SiteIsActive = True
+            sites.ptSite.AddptSiteRow(site)
+        Next
+        Dim save As New ptSiteDataAdapter()
+        save.Transaction = transaction
+        save.Update(sites)
+        Dim search As New vwSiteDataAdapter()
+        search.Transaction = transaction
+        Assert.Equal(2, search.GetRecordCount("North", True))
+        Dim page As New vwSiteDataSet()
+        search.FillPage(page, "North", True, 1, 5)
+        Assert.Equal(New Object() {"Northwest"}, EditableJob.Column(page.ptSite, "SiteDescription"))
+        transaction.Rollback()
+        connection.Close()
     End Sub
 
 End Class
