@@ -565,23 +565,23 @@ Public Class sAttachmentDataAdapter
         resourceManager = Deklarit.Utils.ResourceManager.Instance
         resourceManagerTables = New System.Resources.ResourceManager("Tables", [Assembly].GetExecutingAssembly())
 
-        AV8intFore = CType(0, Int32)
+        AV8intFore = 0
 
         scmdbuf = ""
         m_WhereString = ""
-        m_RecordCount = CType(0, Int32)
+        m_RecordCount = 0
         sWhereSep = ""
-        m_TopRowCount = CType(0, Int32)
+        m_TopRowCount = 0
         m__AttachmentIDIsNull = False
-        m_AttachmentID = CType(0, Int64)
+        m_AttachmentID = 0
         m__AttachmentFileNameIsNull = False
         m_AttachmentFileName = ""
         m__AttachmentTypeDescriptionIsNull = False
         m_AttachmentTypeDescription = ""
         m__AttachmentTypeIDIsNull = False
-        m_AttachmentTypeID = CType(0, Int64)
+        m_AttachmentTypeID = 0
         m__ForeignIDIsNull = False
-        m_ForeignID = CType(0, Int16)
+        m_ForeignID = 0
 
         If (Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing) Then
             Me.Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)

@@ -640,7 +640,7 @@ Initialize()
         m__PatientIDIsNull = False
         m_PatientID = 0
         m__AHIIsNull = False
-        m_AHI = CType(0, Decimal)
+        m_AHI = 0
         m__PatientAHIDateIsNull = False
         m_PatientAHIDate = DateTime.MinValue
 

@@ -176,7 +176,7 @@ Public Class xContactsDataAdapter
 		End Try
 
 		' RcdFound15 is 1 only when the scan added at least one row.
-		If RcdFound15 = (CType(0, Int16)) Then
+		If RcdFound15 = 0 Then
 			Return False
 		End If
 
@@ -634,7 +634,7 @@ Public Class xContactsDataAdapter
 
 		Dim xxContacts7 As IDataReader = cmxxContacts7.FetchData()
 		If cmxxContacts7.HasMoreRows Then
-			RcdFound15 = CType(1, Int16)
+			RcdFound15 = 1
 			rowxContacts("ContactID") = dsDefault.Db.GetInt64(xxContacts7, 0)
 			rowxContacts("ContactCode") = dsDefault.Db.GetString(xxContacts7, 1)
 			rowxContacts("ContactPosition") = dsDefault.Db.GetString(xxContacts7, 2)
@@ -1078,7 +1078,7 @@ Public Class xContactsDataAdapter
 	Private Sub ScanLoadXcontacts()
 		Gx_mode = StatementType.Select
 		If cmxContactsSelect7.HasMoreRows Then
-			RcdFound15 = CType(1, Int16)
+			RcdFound15 = 1
 			rowxContacts("ContactID") = dsDefault.Db.GetInt64(xContactsSelect7, 0)
 			rowxContacts("ContactCode") = dsDefault.Db.GetString(xContactsSelect7, 1)
 			rowxContacts("ContactPosition") = dsDefault.Db.GetString(xContactsSelect7, 2)
@@ -1127,12 +1127,12 @@ Public Class xContactsDataAdapter
 
 	Private Sub LoadDataXcontacts(ByVal maxRows As Integer)
 		Dim nCur As Int32 = 0
-		If RcdFound15 <> (CType(0, Int16)) Then
+		If RcdFound15 <> 0 Then
 			ScanLoadXcontacts()
 			' The loop ends when the reader has no more rows or when nCur reaches maxRows. For an
 			' unpaged load maxRows is -1, and nCur starts at 0 and only grows, so the limit is
 			' never reached and every row is read.
-			Do While CType(IIf(RcdFound15 <> (CType(0, Int16)) AndAlso nCur <> maxRows, 1, 0), Boolean)
+			Do While RcdFound15 <> 0 AndAlso nCur <> maxRows
 				nCur = nCur + 1
 				LoadRowXcontacts()
 				' A new detached row is made for the next reader record. The one made after the
@@ -1144,7 +1144,7 @@ Public Class xContactsDataAdapter
 		' Once the reader runs out, RcdFound15 has dropped back to 0. Setting it to 1 here lets
 		' FillByContactID report success whenever at least one row was added.
 		If nCur > 0 Then
-			RcdFound15 = CType(1, Int16)
+			RcdFound15 = 1
 		End If
 		ScanEndXcontacts()
 		If (xContactsSet.xContacts.Count > 0) Then
