@@ -245,9 +245,8 @@ Public Class xAttachmentTypeDataAdapter
     End Function
 
     Public Overridable Overloads Function Update(ByVal dataSet As DataSet) As Integer Implements IDataAdapter.Update, IxAttachmentTypeDataAdapter.Update
-        Dim typedSet As xAttachmentTypeDataSet = CType(dataSet, xAttachmentTypeDataSet)
         InitializeMembers()
-        xAttachmentTypeSet = typedSet
+        xAttachmentTypeSet = TryCast(dataSet, xAttachmentTypeDataSet)
         connDefault = dsDefault.GetReadWriteConnection(daCurrentTransaction)
         If Not xAttachmentTypeSet Is Nothing Then
             Try
@@ -283,7 +282,7 @@ Public Class xAttachmentTypeDataAdapter
                 Cleanup()
             End Try
         Else
-            ' A Nothing DataSet is rejected with ArgumentException before any SQL runs.
+            ' Nothing or another DataSet type is rejected with ArgumentException before any SQL runs.
             Cleanup()
             Throw New System.ArgumentException(resourceManager.GetString("nulldset"))
         End If

@@ -404,11 +404,10 @@ Public Class xCountriesDataAdapter
 
     Public Overridable Overloads Function Update(ByVal dataSet As System.Data.DataSet) As Integer Implements System.Data.IDataAdapter.Update, IxCountriesDataAdapter.Update
 
-        ' CType throws InvalidCastException for a DataSet that is not an xCountriesDataSet.
-        ' Only Nothing reaches the ArgumentException branch.
-        Dim typedSet As xCountriesDataSet = CType(dataSet, xCountriesDataSet)
         InitializeMembers()
-        xCountriesSet = typedSet
+        ' A DataSet that is not an xCountriesDataSet, like Nothing, reaches the ArgumentException
+        ' branch.
+        xCountriesSet = TryCast(dataSet, xCountriesDataSet)
         ' The write connection is bound to daCurrentTransaction, which may come from the
         ' caller or from the thread slot.
         connDefault = dsDefault.GetReadWriteConnection(daCurrentTransaction)
