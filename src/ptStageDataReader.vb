@@ -5,7 +5,6 @@ Public Class ptStageDataReader
     Implements IDisposable
 
 	Private daCurrentTransaction As IDbTransaction
-	Private m_TransactionFromSlot As Boolean
 
     Dim scmdbuf As String
     Dim m_Disposed, m_Closed As Boolean
@@ -38,7 +37,6 @@ Public Class ptStageDataReader
         End Get
         Set(ByVal Value As System.Data.IDbTransaction)
             daCurrentTransaction = Value
-            m_TransactionFromSlot = False
         End Set
     End Property
 
@@ -150,13 +148,12 @@ Public Class ptStageDataReader
 
 		scmdbuf = ""
 
-		' An explicitly set Transaction wins; only when none is set explicitly is the transaction stored in
-		' the thread's named slot joined, read again on each open, so a caller already inside a transaction on this thread
-		' reads through it.
-		If Me.Transaction Is Nothing OrElse m_TransactionFromSlot Then
+		' An explicitly set Transaction wins; only when none is set, or the set one has completed, is
+		' the transaction stored in the thread's named slot joined, so a caller already inside a
+		' transaction on this thread reads through it.
+		If Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing Then
 			Me.Transaction = CType(System.Threading.Thread.GetData( _
 				Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
-			m_TransactionFromSlot = Not (Me.Transaction Is Nothing)
 		End If
 	End Sub
 

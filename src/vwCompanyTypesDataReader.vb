@@ -21,11 +21,6 @@ Public Class vwCompanyTypesDataReader
     Private daCurrentTransaction As IDbTransaction
 
     '''<summary>
-    '''True when the current transaction was taken from the thread's named slot
-    '''</summary>
-    Private daTransactionFromSlot As Boolean
-
-    '''<summary>
     ''' Variable to store a filter condition
     '''</summary>
     Private filterCondition As String
@@ -172,7 +167,6 @@ Public Class vwCompanyTypesDataReader
         End Get
         Set(ByVal Value As IDbTransaction)
             daCurrentTransaction = Value
-            daTransactionFromSlot = False
         End Set
     End Property
 
@@ -368,12 +362,11 @@ Public Class vwCompanyTypesDataReader
         ' To hold parameter value
         lV8strComp = ""
 
-        ' An explicitly set Transaction takes precedence. Otherwise the thread's named slot
-        ' supplies one, and it is read again on each Open.
-        If Transaction Is Nothing OrElse daTransactionFromSlot Then
-            daCurrentTransaction = CType(System.Threading.Thread.GetData( _
+        ' An explicitly set Transaction takes precedence until it completes. Otherwise the
+        ' thread's named slot supplies one.
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
+            Transaction = CType(System.Threading.Thread.GetData( _
                 System.Threading.Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
-            daTransactionFromSlot = True
         End If
 
     End Sub

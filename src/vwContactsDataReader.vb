@@ -16,7 +16,6 @@ Public Class vwContactsDataReader
     Private m_WhereString As String
     Private m_Disposed As Boolean
     Private m_Closed As Boolean
-    Private m_TransactionFromSlot As Boolean
 
     Private lV8strCode As String
     Private lV9strFirs As String
@@ -52,7 +51,6 @@ Public Class vwContactsDataReader
         End Get
         Set(ByVal Value As IDbTransaction)
             daCurrentTransaction = Value
-            m_TransactionFromSlot = False
         End Set
     End Property
 
@@ -242,9 +240,8 @@ Public Class vwContactsDataReader
 
         ' When no transaction was assigned, the one stored in the thread's named slot is
         ' picked up. This is the same slot name the DataStore is given.
-        If Transaction Is Nothing OrElse m_TransactionFromSlot Then
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
             Transaction = Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName))
-            m_TransactionFromSlot = True
         End If
     End Sub
 

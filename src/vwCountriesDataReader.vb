@@ -15,7 +15,6 @@ Public Class vwCountriesDataReader
     ' members
     ' transactions
     Private daCurrentTransaction As IDbTransaction
-    Private m_TransactionFromThread As Boolean
     '
     Private filterCondition As String
     Private filterString As String
@@ -75,7 +74,6 @@ Public Class vwCountriesDataReader
         End Get
         Set(ByVal Value As IDbTransaction)
             daCurrentTransaction = Value
-            m_TransactionFromThread = False
         End Set
     End Property
 
@@ -245,12 +243,11 @@ Public Class vwCountriesDataReader
         
         ' An explicitly set Transaction takes precedence. Otherwise the one stored in the thread's
         ' named slot is used, or Nothing if the slot is empty.
-        If Me.Transaction Is Nothing OrElse m_TransactionFromThread Then
+        If Me.Transaction Is Nothing OrElse Me.Transaction.Connection Is Nothing Then
             ' Tries to get the transaction from the thread
             Dim TransactionContainerSlot As System.LocalDataStoreSlot = Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)
             Dim TransactionContainer As IDbTransaction = Thread.GetData(TransactionContainerSlot)
             Me.Transaction = TransactionContainer
-            m_TransactionFromThread = True
         End If
 
     End Sub

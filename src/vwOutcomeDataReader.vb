@@ -14,7 +14,6 @@ Public Class vwOutcomeDataReader
 	Implements IDisposable
 	
 	Private daCurrentTransaction As IDbTransaction
-	Private m_SlotTransaction As Boolean
 	Private filterCondition As String
 	Private filterString As String
 	Private filterStringCond As String	
@@ -102,7 +101,6 @@ Public Class vwOutcomeDataReader
 			End Get
 			Set
 				daCurrentTransaction = Value
-				m_SlotTransaction = False
 			End Set
 		End Property
  
@@ -215,12 +213,8 @@ Public Class vwOutcomeDataReader
 		scmdbuf = ""
 		m_WhereString = ""
 	
-		If m_SlotTransaction Then
-			daCurrentTransaction = Nothing
-		End If
 		If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
 			Transaction = Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName))
-			m_SlotTransaction = Not Transaction Is Nothing
 		End If
 	End Sub
 

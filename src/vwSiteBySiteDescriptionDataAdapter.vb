@@ -18,7 +18,6 @@ Public Class vwSiteBySiteDescriptionDataAdapter
     ' Member Data Variables
     Private vwSiteBySiteDescriptionSet As vwSiteBySiteDescriptionDataSet
     Private daCurrentTransaction As IDbTransaction
-    Private transactionFromSlot As Boolean
     Private filterCondition As String
     Private filterString As String
     Private filterStringCond As String
@@ -78,7 +77,6 @@ Public Class vwSiteBySiteDescriptionDataAdapter
         End Get
         Set(ByVal Value As IDbTransaction)
             Me.daCurrentTransaction = Value
-            Me.transactionFromSlot = False
         End Set
     End Property
 
@@ -445,10 +443,9 @@ Public Class vwSiteBySiteDescriptionDataAdapter
 
         ' An explicitly set Transaction wins. Only when none is set is the one in the thread's
         ' named data slot used.
-        If Transaction Is Nothing OrElse transactionFromSlot Then
-            daCurrentTransaction = CType(Thread.GetData( _
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
+            Transaction = CType(Thread.GetData( _
                      Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), System.Data.IDbTransaction)
-            transactionFromSlot = Not (daCurrentTransaction Is Nothing)
         End If
     End Sub
 

@@ -24,11 +24,9 @@ Public Class vwSiteDataReader
         End Get
         Set(ByVal Value As IDbTransaction)
             daCurrentTransaction = Value
-            m_TransactionFromSlot = False
         End Set
     End Property
     Dim daCurrentTransaction As IDbTransaction
-    Private m_TransactionFromSlot As Boolean
 
     Private filterCondition As String
     Private filterString As String
@@ -198,9 +196,8 @@ Public Class vwSiteDataReader
         m_WhereString = ""
         lV8strSite = ""
         ' With no transaction set, the one stored in the thread's named slot is used.
-        If Transaction Is Nothing OrElse m_TransactionFromSlot Then
-            daCurrentTransaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
-            m_TransactionFromSlot = True
+        If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
+            Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
         End If
     End Sub
 End Class

@@ -21,7 +21,6 @@ Public Class xAddressesDataReader : Implements IDisposable
 
 	Private m_Disposed As Boolean 'use to detect redundant calls. Starts equal false.
 	Private m_Closed As Boolean
-	Private m_TransactionFromSlot As Boolean
 
 	Private dsDefault As DataStore
 	Private connDefault As ReadWriteConnection
@@ -70,7 +69,6 @@ Public Class xAddressesDataReader : Implements IDisposable
            End Get
            Set(ByVal Value As IDbTransaction)
                daCurrentTransaction = Value
-               m_TransactionFromSlot = False
            End Set
        End Property
 
@@ -420,13 +418,12 @@ Public Class xAddressesDataReader : Implements IDisposable
 		m_Closed = false
 		scmdbuf = ""
 
-		If Transaction Is Nothing OrElse m_TransactionFromSlot Then
+		If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
 			' When no transaction was assigned, the one stored in this thread's named data
 			' slot is joined, so a transaction begun elsewhere on the same thread also covers
 			' these reads and deletes. An explicitly set Transaction always takes precedence
 			' over the slot.
-			daCurrentTransaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
-			m_TransactionFromSlot = True
+			Transaction = CType(Thread.GetData(Thread.GetNamedDataSlot(DeklaritTransaction.TransactionSlotName)), IDbTransaction)
 		End If
 	End Sub
 

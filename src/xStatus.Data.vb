@@ -1,7 +1,6 @@
 Public Class xStatusDataReader
   Implements IDisposable
   Private daCurrentTransaction As System.Data.IDbTransaction
-  Private m_SlotTransaction As Boolean
   Private scmdbuf As String
   Private m_Disposed As Boolean
   Private m_Closed As Boolean
@@ -32,7 +31,6 @@ Public Class xStatusDataReader
     End Get
     Set(ByVal Value As System.Data.IDbTransaction)
       daCurrentTransaction = Value
-      m_SlotTransaction = False
     End Set
   End Property
 
@@ -113,9 +111,8 @@ Public Class xStatusDataReader
 
     ' A transaction set through the property wins; otherwise the one stored in the named thread
     ' slot is joined.
-    If daCurrentTransaction Is Nothing OrElse m_SlotTransaction Then
-      daCurrentTransaction = CType(Threading.Thread.GetData(Threading.Thread.GetNamedDataSlot(DeKlaritPatientTracking.DeklaritTransaction.TransactionSlotName)), System.Data.IDbTransaction)
-      m_SlotTransaction = True
+    If Transaction Is Nothing OrElse Transaction.Connection Is Nothing Then
+      Transaction = CType(Threading.Thread.GetData(Threading.Thread.GetNamedDataSlot(DeKlaritPatientTracking.DeklaritTransaction.TransactionSlotName)), System.Data.IDbTransaction)
     End If
   End Sub
 End Class
