@@ -418,6 +418,7 @@ Public Class vwAddressDataAdapter
            rowxAddresses("StateName") = IIf(m__StateNameIsNull, System.Convert.DBNull, m_StateName)
            rowxAddresses("CountryName") = IIf(m__CountryNameIsNull, System.Convert.DBNull, m_CountryName)
            rowxAddresses("AddressTypeID") = IIf(m__AddressTypeIDIsNull, System.Convert.DBNull, m_AddressTypeID)
+           rowxAddresses("CompanyID") = IIf(m__CompanyIDIsNull, System.Convert.DBNull, m_CompanyID)
            AddRowXaddresses()
            Counter = Counter + 1
            ' Read is called only after the current row has been copied. Its result decides

@@ -63,6 +63,9 @@ Public Class vwAddressDataSet
 			column = New DataColumn("AddressTypeID", GetType(System.Int64), "", MappingType.Element)
 			column.Caption = "Address Type ID"
 			Columns.Add(column)
+			column = New DataColumn("CompanyID", GetType(System.Int64), "", MappingType.Element)
+			column.Caption = "Company ID"
+			Columns.Add(column)
 		End Sub
 
 		<System.ComponentModel.Browsable(False)> _

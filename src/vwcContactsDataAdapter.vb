@@ -448,6 +448,7 @@ Public Class vwcContactsDataAdapter
             rowxContacts("ContactID") = IIf(m__ContactIDIsNull, Convert.DBNull, m_ContactID)
             rowxContacts("ContactFirstName") = IIf(m__ContactFirstNameIsNull, Convert.DBNull, m_ContactFirstName)
             rowxContacts("ContactLastName") = IIf(m__ContactLastNameIsNull, Convert.DBNull, m_ContactLastName)
+            rowxContacts("CompanyID") = IIf(m__CompanyIDIsNull, Convert.DBNull, m_CompanyID)
             AddRowXcontacts()
             xContactsSelect2RowCount = xContactsSelect2RowCount + 1
             cmxContactsSelect2.HasMoreRows = xContactsSelect2.Read
@@ -485,8 +486,8 @@ Public Class vwcContactsDataAdapter
     ' Sets the default order to be used by the Fill method if no order
     ' criteria is already set.
     Private Sub Init_order_Xcontacts()
-        ' Every selected row has the requested CompanyID, so this default order alone leaves the
-        ' order among those rows to the database, and the TOP-based paging depends on that order.
+        ' Every selected row has the requested CompanyID. GetOrderString ends the order with
+        ' ContactID, so the TOP-based paging keeps one order among those rows.
         Order = New System.Collections.ArrayList
         Order.Add(New OrderAttribute(Attribute.CompanyID, True))
     End Sub

@@ -41,6 +41,9 @@ Public Class vwcContactsDataSet
 			column.Caption = "Contact Last Name"
 			column.MaxLength = 50
 			Columns.Add(column)
+			column = New DataColumn("CompanyID", GetType(System.Int64), "", MappingType.Element)
+			column.Caption = "Company ID"
+			Columns.Add(column)
 		End Sub
 
 		<System.ComponentModel.Browsable(False)> _

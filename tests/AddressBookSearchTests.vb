@@ -34,6 +34,9 @@ Public Class AddressBookSearchTests
         TestDatabase.Execute(Book)
         Search(New vwAddressDataAdapter(), Function() New vwAddressDataSet(), Function() New vwAddressDataReader(), "xAddresses", "AddressLine1",
                {1}, "TM1.[AddressID] <> 1", "1 Main St", "3 Low St")
+        Dim found As New vwAddressDataSet()
+        Call New vwAddressDataAdapter().Fill(found, 1)
+        Assert.Equal(New Object() {1L, 1L}, EditableJob.Column(found.xAddresses, "CompanyID"))
     End Sub
 
     <Fact>
@@ -74,6 +77,9 @@ Public Class AddressBookSearchTests
         TestDatabase.Execute(Book)
         Search(New vwcContactsDataAdapter(), Function() New vwcContactsDataSet(), Function() New vwcContactsDataReader(), "xContacts", "ContactLastName",
                {1L}, "TM1.[ContactID] <> 1", "Lee", "Ng", "Lee")
+        Dim found As New vwcContactsDataSet()
+        Call New vwcContactsDataAdapter().Fill(found, 1L)
+        Assert.Equal(New Object() {1L, 1L, 1L}, EditableJob.Column(found.xContacts, "CompanyID"))
     End Sub
 
     <Fact>
