@@ -79,12 +79,12 @@ Public Class ptHumidifierDataSet
     End Property
 
     ''' <summary>
-    ''' Builds only the name, namespace and table. The extended properties that InitClass adds are
-    ''' not set here.
+    ''' Builds the name, namespace, table and extended properties of the fresh instance that the
+    ''' base class deserializes into.
     ''' </summary>
     Protected Overrides Sub InitializeDerivedDataSet()
         BeginInit()
-        InitClassBase()
+        InitClass()
         EndInit()
     End Sub
 

@@ -72,12 +72,12 @@ Public Class ptPatientStageDataSet
     End Property
     
     ''' <summary>
-    ''' The base calls this when it needs the schema without it being serialized. Only InitClassBase
-    ''' runs, so the DataSet-level extended properties set in InitClass are not added here.
+    ''' The base calls this when it needs the schema without it being serialized. InitClass runs on
+    ''' that fresh instance, so the DataSet-level extended properties are added here too.
     ''' </summary>
     Protected Overrides Sub InitializeDerivedDataSet()
         Me.BeginInit
-        Me.InitClassBase
+        Me.InitClass
         Me.EndInit
     End Sub
     
@@ -253,7 +253,7 @@ Public Class ptPatientStageDataSet
     Private Sub InitClass()
         Me.InitClassBase
         ' ExtendedProperties.Add throws on a duplicate key, so InitClass may run only once per
-        ' instance. The deserialising paths do not call it.
+        ' instance.
         Me.ExtendedProperties.Add("DataAdapterName","ptPatientStageDataAdapter")
         Me.ExtendedProperties.Add("BigImage"," ")
         Me.ExtendedProperties.Add("SmallImage"," ")

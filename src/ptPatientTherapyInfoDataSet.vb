@@ -88,12 +88,12 @@ Public Class ptPatientTherapyInfoDataSet
     End Property
 
     ''' <summary>
-    ''' Called by the DataSet base class to build the schema of a derived set. It creates only the
-    ''' table, not the set-level extended properties that InitClass adds.
+    ''' Called by the DataSet base class to build the schema of a derived set. It creates the table
+    ''' and the set-level extended properties that InitClass adds.
     ''' </summary>
     Protected Overrides Sub InitializeDerivedDataSet()
         Me.BeginInit()
-        Me.InitClassBase()
+        Me.InitClass()
         Me.EndInit()
     End Sub
 
@@ -342,8 +342,8 @@ Public Class ptPatientTherapyInfoDataSet
     End Sub
 
     ''' <summary>
-    ''' Shared by the public constructor and InitializeDerivedDataSet. It names the set, sets its
-    ''' XML namespace, and creates the one typed table and registers it.
+    ''' Called by InitClass. It names the set, sets its XML namespace, and creates the one typed
+    ''' table and registers it.
     ''' </summary>
     Private Sub InitClassBase()
         Me.DataSetName = "ptPatientTherapyInfoDataSet"

@@ -73,12 +73,12 @@ Public Class ptStageDataSet
     End Property
 
     ''' <summary>
-    ''' This is used when the base class builds a fresh instance. It recreates the table without
-    ''' re-adding the set's extended properties.
+    ''' This is used when the base class builds a fresh instance. It recreates the table and the
+    ''' set's extended properties.
     ''' </summary>
     Protected Overrides Sub InitializeDerivedDataSet()
         Me.BeginInit()
-        Me.InitClassBase()
+        Me.InitClass()
         Me.EndInit()
     End Sub
 
@@ -234,8 +234,7 @@ Public Class ptStageDataSet
     Private Sub InitClass()
         Me.InitClassBase()
         ' ExtendedProperties.Add throws on a key already present. These entries can therefore be
-        ' added only once per instance, which is why InitializeDerivedDataSet calls InitClassBase
-        ' alone.
+        ' added only once per instance.
         Me.ExtendedProperties.Add("DataAdapterName", "ptStageDataAdapter")
         Me.ExtendedProperties.Add("BigImage", " ")
         Me.ExtendedProperties.Add("SmallImage", " ")

@@ -75,12 +75,12 @@ Public Class sCompaniesDataSet
 
 #Region "Overridden methods"
     ''' <summary>
-    ''' Only InitClassBase runs here, so a dataset built this way has the table but none of the
-    ''' extended properties from InitClass.
+    ''' InitClass runs here, so a dataset built this way has the table and the extended properties
+    ''' too.
     ''' </summary>
     Protected Overrides Sub InitializeDerivedDataSet()
         BeginInit()
-        Me.InitClassBase()
+        Me.InitClass()
         EndInit()
     End Sub
 

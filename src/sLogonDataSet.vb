@@ -76,12 +76,12 @@ Public Class sLogonDataSet
     End Property
 
     ''' <summary>
-    ''' This builds only the table and names. It adds none of the extended properties that InitClass
-    ''' adds.
+    ''' This builds the table, names and extended properties of the fresh instance that the base
+    ''' class deserializes into.
     ''' </summary>
     Protected Overrides Sub InitializeDerivedDataSet()
         Me.BeginInit()
-        Me.InitClassBase()
+        Me.InitClass()
         Me.EndInit()
     End Sub
 
@@ -253,7 +253,7 @@ Public Class sLogonDataSet
         InitClassBase()
 
         ' ExtendedProperties.Add throws on a duplicate key, so this block can run only once per
-        ' instance. The constructor is its only caller.
+        ' instance.
         ExtendedProperties.Add("DataAdapterName", "sLogonDataAdapter")
         ExtendedProperties.Add("BigImage", " ")
         ExtendedProperties.Add("SmallImage", " ")

@@ -83,12 +83,11 @@ Public Class vwAttachmentDataSet
     End Property
 
     ''' <summary>
-    ''' Rebuilds the name, namespace and table inside BeginInit/EndInit, without the extended
-    ''' properties InitClass adds.
+    ''' Rebuilds the name, namespace, table and extended properties inside BeginInit/EndInit.
     ''' </summary>
     Protected Overrides Sub InitializeDerivedDataSet()
         Me.BeginInit()
-        Me.InitClassBase()
+        Me.InitClass()
         Me.EndInit()
     End Sub
 
@@ -257,8 +256,8 @@ Public Class vwAttachmentDataSet
 
 
     ''' <summary>
-    ''' InitializeDerivedDataSet calls InitClassBase only, so instances built that way carry none of
-    ''' these dataset-level properties.
+    ''' InitializeDerivedDataSet calls this too, so instances built that way carry these
+    ''' dataset-level properties.
     ''' </summary>
     Private Sub InitClass()
         Me.InitClassBase()

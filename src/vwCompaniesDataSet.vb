@@ -77,12 +77,12 @@ Public Class vwCompaniesDataSet
     End Property
 
     ''' <summary>
-    ''' Rebuilds only the name, namespace and table; the DataSet-level extended properties added by
-    ''' InitClass are not restored on this path.
+    ''' Rebuilds the name, namespace, table and the DataSet-level extended properties added by
+    ''' InitClass.
     ''' </summary>
     Protected Overrides Sub InitializeDerivedDataSet()
         Me.BeginInit()
-        Me.InitClassBase()
+        Me.InitClass()
         Me.EndInit()
     End Sub
 
@@ -245,8 +245,8 @@ Public Class vwCompaniesDataSet
 
     ''' <summary>
     ''' ExtendedProperties.Add throws on a duplicate key, so this may run only once per instance; it
-    ''' is called only from the parameterless constructor. The values are metadata strings for the
-    ''' generating tool and are not read anywhere in this file.
+    ''' is called from the parameterless constructor and InitializeDerivedDataSet. The values are
+    ''' metadata strings for the generating tool and are not read anywhere in this file.
     ''' </summary>
     Private Sub InitClass()
         Me.InitClassBase()

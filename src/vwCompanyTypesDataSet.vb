@@ -77,12 +77,11 @@ Public Class vwCompanyTypesDataSet
     End Property
 
     ''' <summary>
-    ''' Sets up only the name, namespace and table, without the extended properties that InitClass
-    ''' adds.
+    ''' Sets up the name, namespace, table and the extended properties that InitClass adds.
     ''' </summary>
     Protected Overrides Sub InitializeDerivedDataSet()
         BeginInit()
-        InitClassBase()
+        InitClass()
         EndInit()
     End Sub
     Public Overrides Function Clone() As DataSet

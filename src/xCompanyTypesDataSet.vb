@@ -70,12 +70,11 @@ Public Class xCompanyTypesDataSet
     End Property
 
     ''' <summary>
-    ''' Rebuilds only the table and names, without the ExtendedProperties entries that InitClass
-    ''' adds.
+    ''' Rebuilds the table, names and the ExtendedProperties entries that InitClass adds.
     ''' </summary>
     Protected Overrides Sub InitializeDerivedDataSet()
         Me.BeginInit()
-        Me.InitClassBase()
+        Me.InitClass()
         Me.EndInit()
     End Sub
 
@@ -225,7 +224,7 @@ Public Class xCompanyTypesDataSet
     Private Sub InitClass()
         Me.InitClassBase()
         ' ExtendedProperties.Add throws on a duplicate key, so InitClass may run only once per
-        ' instance; only the public constructor calls it.
+        ' instance.
         Me.ExtendedProperties.Add("DataAdapterName", "xCompanyTypesDataAdapter")
         Me.ExtendedProperties.Add("BigImage", " ")
         Me.ExtendedProperties.Add("SmallImage", " ")

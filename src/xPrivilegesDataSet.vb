@@ -78,9 +78,7 @@ Public Class xPrivilegesDataSet
 
     Protected Overrides Sub InitializeDerivedDataSet()
         Me.BeginInit()
-        ' Only the table is rebuilt here. The extended properties that InitClass adds are not
-        ' restored by this path.
-        Me.InitClassBase()
+        Me.InitClass()
         Me.EndInit()
     End Sub
 

@@ -69,7 +69,7 @@ Public Class xStatesDataSet
 
 	Protected Overrides Sub InitializeDerivedDataSet()
 		BeginInit
-		InitClassBase
+		InitClass
 		EndInit
 	End Sub
 
