@@ -283,7 +283,7 @@ End Function
 
 ''' <summary>
 ''' Reuses the value already placed in the fill parameter. This throws ArgumentException when no
-''' parameter array exists yet, and a Nothing value fails on ToString.
+''' parameter array or no value exists yet.
 ''' </summary>
 Public Overridable Function Fill(ByVal dataSet As vwOutcomeByOutcomeNameDataSet) As Integer Implements IvwOutcomeByOutcomeNameDataAdapter.Fill
 	Dim rowsBefore As Integer = dataSet.Tables(0).Rows.Count

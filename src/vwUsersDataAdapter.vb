@@ -318,8 +318,6 @@ Public Class vwUsersDataAdapter
 
 		' Reset the WhereString because we use it to build the filter
 		Dim sWhereString As String
-		' Uses alias T1, not TM1. attributeNames and filterString refer to TM1, so neither the
-		' order nor the filter can be appended to this statement.
 		sWhereString = " WHERE " + filterString + "  (TM1.[UserName] like '%' + @strName + '%') AND (T2.[PrivilegeDescription] like '%' + @strDescription + '%') AND (TM1.[UserIsActive] = @blnIsActive)"
 
 		' Command
@@ -484,9 +482,8 @@ Public Class vwUsersDataAdapter
 				' Later pages are built from nested TOP queries. The inner query takes the
 				' first startRow UserIDs, the middle one takes the next maxRows UserIDs not
 				' among them, and the outer one returns those rows sorted. All three use the
-				' same orderString, so page boundaries only stay consistent when that order is
-				' total. With the default UserName-only order, rows with equal names can move
-				' between pages.
+				' same orderString, which GetOrderString ends with UserID, so page boundaries
+				' stay consistent.
 				scmdbuf = "SELECT TM1.[UserID], TM1.[UserName], TM1.[UserPassword], T2.[PrivilegeDescription], TM1.[PrivilegeID], TM1.[UserIsActive] FROM ([xUsers] TM1 INNER JOIN [xPrivileges] T2 ON T2.[PrivilegeID] = TM1.[PrivilegeID]) WHERE TM1.[UserID] IN ( SELECT TOP " & maxRows.ToString & " TM1.[UserID]  FROM ([xUsers] TM1 INNER JOIN [xPrivileges] T2 ON T2.[PrivilegeID] = TM1.[PrivilegeID])" + m_WhereString + "" + sWhereSep + "TM1.[UserID] NOT IN ( SELECT TOP " & startRow.ToString & " TM1.[UserID]  FROM ([xUsers] TM1 INNER JOIN [xPrivileges] T2 ON T2.[PrivilegeID] = TM1.[PrivilegeID])" + m_WhereString + "" + orderString + ")" + orderString + ")" + orderString + ""
 			End If
 		Else
